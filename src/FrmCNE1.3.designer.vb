@@ -1,0 +1,55 @@
+Partial Class FrmCNE1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ACC_T_Note3 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_NumDoc3 As System.Windows.Forms.TextBox
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents ACC_T_Note4 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_NumDoc4 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Amount1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label45 As System.Windows.Forms.Label
+    Friend WithEvents ACC_T_Num6 As System.Windows.Forms.CheckBox
+    Friend WithEvents ACC_T_Num5 As System.Windows.Forms.CheckBox
+    Friend WithEvents ACC_T_Num1 As System.Windows.Forms.CheckBox
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents ACC_T_Users_Footer4 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Footer3 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Footer2 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Footer1 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Footer0 As System.Windows.Forms.TextBox
+    Friend WithEvents Label50 As System.Windows.Forms.Label
+    Friend WithEvents ACC_T_Users_Header4 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Header3 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Header2 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Header1 As System.Windows.Forms.TextBox
+    Friend WithEvents ACC_T_Users_Header0 As System.Windows.Forms.TextBox
+    Friend WithEvents Label49 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents ACC_T_NumDoc1 As System.Windows.Forms.TextBox
+    Friend WithEvents Check8 As System.Windows.Forms.CheckBox
+    Friend WithEvents ACC_T_Note6 As System.Windows.Forms.CheckBox
+    Friend WithEvents ACC_T_Note5 As System.Windows.Forms.CheckBox
+    Friend WithEvents txtUsers_ACC_T_InvDigit As System.Windows.Forms.TextBox
+    Friend WithEvents txtUsers_ACC_T_Year As System.Windows.Forms.TextBox
+    Friend WithEvents Label64 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_Currency As System.Windows.Forms.TextBox
+    Friend WithEvents Label58 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_ChangeText As System.Windows.Forms.TextBox
+    Friend WithEvents Label57 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_TotalText As System.Windows.Forms.TextBox
+    Friend WithEvents Label56 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_AmountDueText As System.Windows.Forms.TextBox
+    Friend WithEvents Label55 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_WelcomeText As System.Windows.Forms.TextBox
+    Friend WithEvents Label54 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_ComPort As System.Windows.Forms.TextBox
+    Friend WithEvents Label52 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_MaxChar As System.Windows.Forms.TextBox
+    Friend WithEvents Label53 As System.Windows.Forms.Label
+    Friend WithEvents txtUsers_ACC_T_Pole As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label59 As System.Windows.Forms.Label
+    Friend WithEvents Option2 As System.Windows.Forms.RadioButton
+    Friend WithEvents Option1 As System.Windows.Forms.RadioButton
+    Friend WithEvents Label60 As System.Windows.Forms.Label
+End Class

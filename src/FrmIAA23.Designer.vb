@@ -1,0 +1,116 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FrmIAA23
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmIAA23))
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.SDate = New System.Windows.Forms.DateTimePicker()
+        Me.Label8 = New System.Windows.Forms.Label()
+        Me.NumInv = New System.Windows.Forms.TextBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.CmdOk = New System.Windows.Forms.Button()
+        Me.CmdCancel = New System.Windows.Forms.Button()
+        Me.GroupBox1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.SDate)
+        Me.GroupBox1.Controls.Add(Me.Label8)
+        Me.GroupBox1.Controls.Add(Me.NumInv)
+        Me.GroupBox1.Controls.Add(Me.Label3)
+        Me.GroupBox1.ForeColor = System.Drawing.Color.Purple
+        resources.ApplyResources(Me.GroupBox1, "GroupBox1")
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.TabStop = False
+        '
+        'SDate
+        '
+        resources.ApplyResources(Me.SDate, "SDate")
+        Me.SDate.CalendarForeColor = System.Drawing.Color.Navy
+        Me.SDate.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
+        Me.SDate.Name = "SDate"
+        '
+        'Label8
+        '
+        resources.ApplyResources(Me.Label8, "Label8")
+        Me.Label8.ForeColor = System.Drawing.Color.Navy
+        Me.Label8.Name = "Label8"
+        '
+        'NumInv
+        '
+        resources.ApplyResources(Me.NumInv, "NumInv")
+        Me.NumInv.Name = "NumInv"
+        '
+        'Label3
+        '
+        resources.ApplyResources(Me.Label3, "Label3")
+        Me.Label3.ForeColor = System.Drawing.Color.Navy
+        Me.Label3.Name = "Label3"
+        '
+        'CmdOk
+        '
+        resources.ApplyResources(Me.CmdOk, "CmdOk")
+        Me.CmdOk.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.CmdOk.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.CmdOk.Name = "CmdOk"
+        Me.CmdOk.UseVisualStyleBackColor = True
+        '
+        'CmdCancel
+        '
+        resources.ApplyResources(Me.CmdCancel, "CmdCancel")
+        Me.CmdCancel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.CmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.CmdCancel.Name = "CmdCancel"
+        Me.CmdCancel.UseVisualStyleBackColor = True
+        '
+        'FrmIAA23
+        '
+        Me.AcceptButton = Me.CmdOk
+        resources.ApplyResources(Me, "$this")
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.Lavender
+        Me.CancelButton = Me.CmdCancel
+        Me.Controls.Add(Me.CmdCancel)
+        Me.Controls.Add(Me.CmdOk)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.DoubleBuffered = True
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.KeyPreview = True
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "FrmIAA23"
+        Me.ShowInTaskbar = False
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox1.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents CmdOk As System.Windows.Forms.Button
+    Friend WithEvents CmdCancel As System.Windows.Forms.Button
+    Friend WithEvents NumInv As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents SDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+End Class

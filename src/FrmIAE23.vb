@@ -1,0 +1,71 @@
+Public Class FrmIAE23
+    Private Sub FrmIAE23_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        SDate.Value = Now.Date
+    End Sub
+    Private Sub CmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOk.Click
+
+        ' Any error moves on to the next line, so a failed query leaves Dt empty and shows the
+        ' not-found message.
+        On Error Resume Next
+        Dim Dt As New DataTable
+        If DatabaseType = 0 Then
+            ' Val turns text that is not a number into 0 and reads only leading digits, so "12a"
+            ' searches for invoice 12.
+            GSQLCmd = New SqlClient.SqlCommand("Select * From Stock_F WHERE [Date] = '" & Format(SDate.Value, R_Date) & "' And [PayTime] = " & Val(NumInv.Text), GSQLConnection)
+            GDR = GSQLCmd.ExecuteReader
+            Dt.Load(GDR)
+            GDR.Close()
+
+        ElseIf DatabaseType = 1 Then
+                AccessCmd = New OleDb.OleDbCommand("Select * From Stock_F WHERE [Date] = #" & Format(SDate.Value, R_Date) & "# And [PayTime] = " & Val(NumInv.Text), AccessConnection)
+                AccessDR = AccessCmd.ExecuteReader
+                Dt.Load(AccessDR)
+                AccessDR.Close()
+        ElseIf DatabaseType = 2 Then
+            MySQLCmd = New MySql.Data.MySqlClient.MySqlCommand("Select * From Stock_F WHERE Date = '" & Format(SDate.Value, R_Date) & "' And PayTime = " & Val(NumInv.Text), MySQLConnection)
+            MyDR = MySQLCmd.ExecuteReader
+            Dt.Load(MyDR)
+            MyDR.Close()
+        End If
+        If Dt.Rows.Count > 0 Then
+            ' Only the first matching row is used.
+            T_NumRec = Dt.Rows(0)("Number").ToString
+            tNoInv = "POS Cash"
+            New_Edit(18) = False
+            ' The text of CodeInv is converted to Double for this comparison, so "8" and "8.0"
+            ' both match; codes other than 8, 9 and 10 open no form.
+            If Dt.Rows(0)("CodeInv").ToString = 8.0# Then
+                Dim F As New FrmSNE1
+                ' When true, the sales form opens modeless; otherwise this waits until it closes.
+                If Users_Check(10) Then
+                    F.Show(Me)
+                Else
+                    F.ShowDialog(Me)
+                End If
+
+            ElseIf Dt.Rows(0)("CodeInv").ToString = 9.0# Then
+                Dim F As New FrmSNE2
+                If Users_Check(10) Then
+                    F.Show(Me)
+                Else
+                    F.ShowDialog(Me)
+                End If
+            ElseIf Dt.Rows(0)("CodeInv").ToString = 10.0# Then
+                Dim F As New FrmSNE3
+                If Users_Check(10) Then
+                    F.Show(Me)
+                Else
+                    F.ShowDialog(Me)
+                End If
+            End If
+        Else
+            MsgBox("The Invoice Not Found", MsgBoxStyle.Information, STitle)
+        End If
+        Dt.Clear()
+
+
+    End Sub
+    Private Sub CmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdCancel.Click
+        Me.Close()
+    End Sub
+End Class

@@ -1,0 +1,239 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FrmTransferA
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmTransferA))
+        Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
+        Me.OK_Button = New System.Windows.Forms.Button()
+        Me.Cancel_Button = New System.Windows.Forms.Button()
+        Me.lblColumnsToPrint = New System.Windows.Forms.Label()
+        Me.List2 = New System.Windows.Forms.ListBox()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.SDate = New System.Windows.Forms.DateTimePicker()
+        Me.ListCode2 = New System.Windows.Forms.ListBox()
+        Me.ListCode1 = New System.Windows.Forms.ListBox()
+        Me.Btn2 = New System.Windows.Forms.Button()
+        Me.Btn1 = New System.Windows.Forms.Button()
+        Me.List1 = New System.Windows.Forms.ListBox()
+        Me.TableLayoutPanel1.SuspendLayout()
+        Me.GroupBox1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'TableLayoutPanel1
+        '
+        Me.TableLayoutPanel1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TableLayoutPanel1.ColumnCount = 2
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel1.Controls.Add(Me.OK_Button, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.Cancel_Button, 1, 0)
+        Me.TableLayoutPanel1.Location = New System.Drawing.Point(358, 286)
+        Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
+        Me.TableLayoutPanel1.RowCount = 1
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(222, 33)
+        Me.TableLayoutPanel1.TabIndex = 4
+        '
+        'OK_Button
+        '
+        Me.OK_Button.Anchor = System.Windows.Forms.AnchorStyles.None
+        Me.OK_Button.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.OK_Button.Image = CType(resources.GetObject("OK_Button.Image"), System.Drawing.Image)
+        Me.OK_Button.Location = New System.Drawing.Point(114, 3)
+        Me.OK_Button.Name = "OK_Button"
+        Me.OK_Button.Size = New System.Drawing.Size(105, 27)
+        Me.OK_Button.TabIndex = 0
+        Me.OK_Button.Text = "حفظ"
+        Me.OK_Button.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
+        Me.OK_Button.UseVisualStyleBackColor = True
+        '
+        'Cancel_Button
+        '
+        Me.Cancel_Button.Anchor = System.Windows.Forms.AnchorStyles.None
+        Me.Cancel_Button.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.Cancel_Button.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Cancel_Button.Image = CType(resources.GetObject("Cancel_Button.Image"), System.Drawing.Image)
+        Me.Cancel_Button.Location = New System.Drawing.Point(3, 3)
+        Me.Cancel_Button.Name = "Cancel_Button"
+        Me.Cancel_Button.Size = New System.Drawing.Size(105, 27)
+        Me.Cancel_Button.TabIndex = 1
+        Me.Cancel_Button.Text = "إلغاء الأمر"
+        Me.Cancel_Button.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
+        Me.Cancel_Button.UseVisualStyleBackColor = True
+        '
+        'lblColumnsToPrint
+        '
+        Me.lblColumnsToPrint.AutoSize = True
+        Me.lblColumnsToPrint.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(178, Byte))
+        Me.lblColumnsToPrint.ForeColor = System.Drawing.Color.Purple
+        Me.lblColumnsToPrint.Location = New System.Drawing.Point(489, 18)
+        Me.lblColumnsToPrint.Name = "lblColumnsToPrint"
+        Me.lblColumnsToPrint.Size = New System.Drawing.Size(67, 16)
+        Me.lblColumnsToPrint.TabIndex = 15
+        Me.lblColumnsToPrint.Text = "المصدر ..."
+        '
+        'List2
+        '
+        Me.List2.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.List2.ForeColor = System.Drawing.Color.Navy
+        Me.List2.FormattingEnabled = True
+        Me.List2.ItemHeight = 16
+        Me.List2.Location = New System.Drawing.Point(19, 43)
+        Me.List2.Name = "List2"
+        Me.List2.Size = New System.Drawing.Size(230, 196)
+        Me.List2.TabIndex = 3
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(178, Byte))
+        Me.Label1.ForeColor = System.Drawing.Color.Purple
+        Me.Label1.Location = New System.Drawing.Point(192, 18)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(60, 16)
+        Me.Label1.TabIndex = 20
+        Me.Label1.Text = "الهدف ..."
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.SDate)
+        Me.GroupBox1.Controls.Add(Me.ListCode2)
+        Me.GroupBox1.Controls.Add(Me.ListCode1)
+        Me.GroupBox1.Controls.Add(Me.Btn2)
+        Me.GroupBox1.Controls.Add(Me.Btn1)
+        Me.GroupBox1.Controls.Add(Me.List1)
+        Me.GroupBox1.Controls.Add(Me.List2)
+        Me.GroupBox1.Controls.Add(Me.lblColumnsToPrint)
+        Me.GroupBox1.Controls.Add(Me.Label1)
+        Me.GroupBox1.Location = New System.Drawing.Point(12, 12)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(571, 259)
+        Me.GroupBox1.TabIndex = 0
+        Me.GroupBox1.TabStop = False
+        '
+        'SDate
+        '
+        Me.SDate.CalendarFont = New System.Drawing.Font("Tahoma", 9.75!)
+        Me.SDate.CalendarForeColor = System.Drawing.Color.Navy
+        Me.SDate.Font = New System.Drawing.Font("Tahoma", 9.75!)
+        Me.SDate.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
+        Me.SDate.Location = New System.Drawing.Point(139, 158)
+        Me.SDate.Name = "SDate"
+        Me.SDate.Size = New System.Drawing.Size(110, 23)
+        Me.SDate.TabIndex = 5
+        Me.SDate.Visible = False
+        '
+        'ListCode2
+        '
+        Me.ListCode2.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ListCode2.ForeColor = System.Drawing.Color.Navy
+        Me.ListCode2.FormattingEnabled = True
+        Me.ListCode2.ItemHeight = 16
+        Me.ListCode2.Location = New System.Drawing.Point(19, 187)
+        Me.ListCode2.Name = "ListCode2"
+        Me.ListCode2.Size = New System.Drawing.Size(230, 52)
+        Me.ListCode2.TabIndex = 22
+        Me.ListCode2.Visible = False
+        '
+        'ListCode1
+        '
+        Me.ListCode1.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ListCode1.ForeColor = System.Drawing.Color.Navy
+        Me.ListCode1.FormattingEnabled = True
+        Me.ListCode1.ItemHeight = 16
+        Me.ListCode1.Location = New System.Drawing.Point(323, 187)
+        Me.ListCode1.Name = "ListCode1"
+        Me.ListCode1.Size = New System.Drawing.Size(230, 52)
+        Me.ListCode1.TabIndex = 21
+        Me.ListCode1.Visible = False
+        '
+        'Btn2
+        '
+        Me.Btn2.Location = New System.Drawing.Point(261, 123)
+        Me.Btn2.Name = "Btn2"
+        Me.Btn2.Size = New System.Drawing.Size(50, 23)
+        Me.Btn2.TabIndex = 2
+        Me.Btn2.Text = "<"
+        Me.Btn2.UseVisualStyleBackColor = True
+        '
+        'Btn1
+        '
+        Me.Btn1.Location = New System.Drawing.Point(261, 66)
+        Me.Btn1.Name = "Btn1"
+        Me.Btn1.Size = New System.Drawing.Size(50, 23)
+        Me.Btn1.TabIndex = 1
+        Me.Btn1.Text = ">"
+        Me.Btn1.UseVisualStyleBackColor = True
+        '
+        'List1
+        '
+        Me.List1.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.List1.ForeColor = System.Drawing.Color.Navy
+        Me.List1.FormattingEnabled = True
+        Me.List1.ItemHeight = 16
+        Me.List1.Location = New System.Drawing.Point(323, 43)
+        Me.List1.Name = "List1"
+        Me.List1.Size = New System.Drawing.Size(230, 196)
+        Me.List1.TabIndex = 0
+        '
+        'FrmTransferA
+        '
+        Me.AcceptButton = Me.OK_Button
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.Lavender
+        Me.CancelButton = Me.Cancel_Button
+        Me.ClientSize = New System.Drawing.Size(595, 331)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.TableLayoutPanel1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "FrmTransferA"
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.Yes
+        Me.RightToLeftLayout = True
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "نقل المواد ..."
+        Me.TableLayoutPanel1.ResumeLayout(False)
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox1.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents OK_Button As System.Windows.Forms.Button
+    Friend WithEvents Cancel_Button As System.Windows.Forms.Button
+    Friend WithEvents lblColumnsToPrint As System.Windows.Forms.Label
+    Friend WithEvents List2 As System.Windows.Forms.ListBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents List1 As System.Windows.Forms.ListBox
+    Friend WithEvents Btn2 As System.Windows.Forms.Button
+    Friend WithEvents Btn1 As System.Windows.Forms.Button
+    Friend WithEvents ListCode1 As System.Windows.Forms.ListBox
+    Friend WithEvents ListCode2 As System.Windows.Forms.ListBox
+    Friend WithEvents SDate As System.Windows.Forms.DateTimePicker
+End Class
