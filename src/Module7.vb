@@ -52,7 +52,11 @@ Module Module7
     Dim Sources As New ListBox
     Dim Section As String
     Dim Source As String
-    Dim gStr As String
+    ''' <summary>
+    ''' gStr and gStr1 are Public: Module3 and the forms use them as shared scratch strings.
+    ''' </summary>
+    Public gStr As String
+    Public gStr1 As String
     Dim t_Mensure As String
     Dim t_Color As String
     Dim CCode As String
@@ -253,7 +257,7 @@ Module Module7
                         Dim i As Integer
                         ' One section ticket is sent per entry in Sections, all to the
                         ' Users_Text02 printer. An empty list prints nothing.
-                        Fill_Sections(Users_Text02)
+                        Fill_Sections(Section, Sections, Nothing, Users_Text02)
                         For i = 0 To Sections.Items.Count - 1
                             Section = Sections.Items(i)
                             x.PrinterSettings.PrinterName = Users_Text02
@@ -269,7 +273,7 @@ Module Module7
                         Next
                         ' The same PrintDocument then prints one source ticket per entry in
                         ' Sources, to the same printer.
-                        Fill_Sources(Users_Text02)
+                        Fill_Sources(Source, Sources, Nothing, Users_Text02)
                         For i = 0 To Sources.Items.Count - 1
                             Source = Sources.Items(i)
                             x.PrinterSettings.PrinterName = Users_Text02
@@ -286,7 +290,7 @@ Module Module7
                     ElseIf DS.Tables("Temp").Rows(J).Item("Text03").ToString = "X" Then
                         Dim x As New System.Drawing.Printing.PrintDocument
                         Dim i As Integer
-                        Fill_Sections(Users_Text03)
+                        Fill_Sections(Section, Sections, Nothing, Users_Text03)
                         For i = 0 To Sections.Items.Count - 1
                             Section = Sections.Items(i)
                             x.PrinterSettings.PrinterName = Users_Text03
@@ -300,7 +304,7 @@ Module Module7
                                 RemoveHandler x.PrintPage, AddressOf PrintPageHandler_E3
                             End If
                         Next
-                        Fill_Sources(Users_Text03)
+                        Fill_Sources(Source, Sources, Nothing, Users_Text03)
                         For i = 0 To Sources.Items.Count - 1
                             Source = Sources.Items(i)
                             x.PrinterSettings.PrinterName = Users_Text03
@@ -346,7 +350,7 @@ Module Module7
                             ' Users_Check(25) sends one ticket per section to the printer named in
                             ' ACC_Z.UserName for that Ras. Sections with no ACC_Z row are skipped.
                             If Users_Check(25) Then
-                                Fill_Sections("")
+                                Fill_Sections(Section, Sections, Nothing, "")
                                 Dim i As Integer
                                 For i = 0 To Sections.Items.Count - 1
                                     If DatabaseType = DatabaseName.SQL Then
@@ -382,7 +386,7 @@ Module Module7
                                     ' printer for every later section.
                                     DS.Tables("ACC_Z").Clear()
                                 Next
-                                Fill_Sources("")
+                                Fill_Sources(Source, Sources, Nothing, "")
                                 For i = 0 To Sources.Items.Count - 1
                                     If DatabaseType = DatabaseName.SQL Then
                                         Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [ACC_Z] Where [Ras] = @Ras", GSQLConnection)
@@ -419,7 +423,7 @@ Module Module7
                         ' Users_Check(25) path, without the A2/E2 print and without the
                         ' installed-printer check.
                         Dim x As New System.Drawing.Printing.PrintDocument
-                        Fill_Sections("")
+                        Fill_Sections(Section, Sections, Nothing, "")
                         Dim i As Integer
                         For i = 0 To Sections.Items.Count - 1
                             If DatabaseType = DatabaseName.SQL Then
@@ -450,7 +454,7 @@ Module Module7
                             End If
                             DS.Tables("ACC_Z").Clear()
                         Next
-                        Fill_Sources("")
+                        Fill_Sources(Source, Sources, Nothing, "")
                         For i = 0 To Sources.Items.Count - 1
                             If DatabaseType = DatabaseName.SQL Then
                                 Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [ACC_Z] Where [Ras] = @Ras", GSQLConnection)
@@ -599,15 +603,19 @@ Module Module7
     ''' <summary>
     ''' Lists in Sections each ACC_Z Ras value that at least one order item belongs to. A non-empty
     ''' PrintName narrows ACC_Z to that user; an empty one takes every row with a non-empty
-    ''' UserName.
+    ''' UserName. The order items are the Stock_G rows loaded in DS when DG is Nothing (the
+    ''' queued print), else the lines of a POS form's grid DG. Section is the running Ras value.
     ''' </summary>
-    Private Sub Fill_Sections(ByVal PrintName As String)
+    Public Sub Fill_Sections(ByRef Section As String, ByVal Sections As ListBox, ByVal DG As DataGridView, ByVal PrintName As String)
         ' Any failing statement is skipped and execution goes on. A missing table or closed
         ' connection therefore yields an empty or partial list instead of an error.
         On Error Resume Next
         Dim i, j, k, n As Integer
         Dim FF As Boolean
-        If Users_ACC_T_Num2 <> 0 Then
+        Dim DS As DataSet = Module7.DS
+        If DG IsNot Nothing Then DS = Grid_To_Stock_G(DG)
+        ' A grid's order is saved by its form, so only the queued print rewrites gathered lines.
+        If Users_ACC_T_Num2 <> 0 And DG Is Nothing Then
             Data_Delete("Stock_G", " Where [Number] = " & NumRec & " And [TypeE] = 'X'")
             If DS.Tables("Stock_G").Rows.Count > 0 Then
                 ' The next number follows the last loaded row: a last Num of "14" gives 15. Val
@@ -710,10 +718,12 @@ Module Module7
     ''' Works like Fill_Sections but for sources. Gathered items are resolved through their Stock_C
     ''' components to the Source column of Stock_A.
     ''' </summary>
-    Private Sub Fill_Sources(ByVal PrintName As String)
+    Public Sub Fill_Sources(ByRef Source As String, ByVal Sources As ListBox, ByVal DG As DataGridView, ByVal PrintName As String)
         On Error Resume Next
         Dim i, j, k As Integer
         Dim FF As Boolean
+        Dim DS As DataSet = Module7.DS
+        If DG IsNot Nothing Then DS = Grid_To_Stock_G(DG)
         Sources.Items.Clear()
         If PrintName = "" Then
             If DatabaseType = 0 Then
@@ -805,6 +815,42 @@ Module Module7
         ' Emptied so the next call's Fill does not add to these rows.
         DS.Tables("ACC_Z").Clear()
     End Sub
+    ''' <summary>
+    ''' Copies the lines of a POS form's order grid into the Stock_G table of a new DataSet, with
+    ''' the columns Fill_Sections and Fill_Sources read: Code (grid column 2), BarCode (4, the
+    ''' source), Serial (5), Mensure (6), Gather (17) and NumCode, the Stock_A Number of a
+    ''' gathered item's Code.
+    ''' </summary>
+    Private Function Grid_To_Stock_G(ByVal DG As DataGridView) As DataSet
+        On Error Resume Next
+        Dim G As New DataSet
+        Dim r As Integer
+        G.Tables.Add("Stock_G")
+        For Each Col As String In New String() {"Code", "BarCode", "Serial", "Mensure", "Gather", "NumCode"}
+            G.Tables("Stock_G").Columns.Add(Col)
+        Next
+        For r = 0 To DG.RowCount - 1
+            G.Tables("Stock_G").Rows.Add(DG.Item(2, r).Value & "", DG.Item(4, r).Value & "", DG.Item(5, r).Value & "", DG.Item(6, r).Value & "", CBool(DG.Item(17, r).Value).ToString, "")
+            If CBool(DG.Item(17, r).Value) Then
+                If DatabaseType = 0 Then
+                    Adapt = New SqlDataAdapter("SELECT [Number] FROM [Stock_A] Where [Code] = @Code", GSQLConnection)
+                    Adapt.SelectCommand.Parameters.AddWithValue("@Code", DG.Item(2, r).Value & "")
+                    Adapt.Fill(G, "Stock_A")
+                ElseIf DatabaseType = 1 Then
+                    AAdapt = New OleDbDataAdapter("SELECT [Number] FROM [Stock_A] Where [Code] = ?", AccessConnection)
+                    AAdapt.SelectCommand.Parameters.AddWithValue("@Code", DG.Item(2, r).Value & "")
+                    AAdapt.Fill(G, "Stock_A")
+                ElseIf DatabaseType = 2 Then
+                    MAdapt = New MySqlDataAdapter("SELECT Number FROM Stock_A Where Code = @Code", MySQLConnection)
+                    MAdapt.SelectCommand.Parameters.AddWithValue("@Code", DG.Item(2, r).Value & "")
+                    MAdapt.Fill(G, "Stock_A")
+                End If
+                If G.Tables("Stock_A").Rows.Count > 0 Then G.Tables("Stock_G").Rows(r).Item("NumCode") = G.Tables("Stock_A").Rows(0).Item("Number").ToString
+                G.Tables("Stock_A").Clear()
+            End If
+        Next
+        Return G
+    End Function
     ''' <summary>
     ''' Draws the one-page Arabic receipt from the module fields. PayTime, PayE, CodeInv, Customer,
     ''' the totals and the names must be set before printing.
@@ -938,6 +984,8 @@ Module Module7
         Dim gAmount, T_Total1, T_Total2, T_Total3 As Double
 
         Dim C1 As Integer
+
+        Dim C As Integer
 
         Dim Font8, FontB8, FontB14, FontB10 As Drawing.Font
 
@@ -1569,6 +1617,7 @@ Module Module7
         Dim SoltOth As Double, SoltOth2 As Double, SoltOth3 As Double
         Dim Font As Font, FontB As Font, Fontb2 As Font, FontE As Font
         Dim Height As Integer = 0
+        Dim txtMargin As Integer
 
         Font = New Font("Tahoma", 8)
         FontB = New Font("Tahoma", 8, FontStyle.Bold)
