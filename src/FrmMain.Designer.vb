@@ -920,4 +920,65 @@ Partial Class FrmMain
 
     End Sub
 
+
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents SP1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents SP2 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents SP3 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents SP4 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents SP5 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents SP6 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents FilesMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuF1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuF2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuF3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuF4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuF5 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuF6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConstantsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuC1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuC2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CardsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ReportsMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ServicesMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuZ1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem30 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuZ2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem31 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MenuZ3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolF2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolI1 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolExit As System.Windows.Forms.ToolStripButton
+    Friend WithEvents MenuC4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuB1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuC3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As ToolStripSeparator
+    Friend WithEvents MenuC7 As ToolStripMenuItem
+    Friend WithEvents MenuC5 As ToolStripMenuItem
+    Friend WithEvents POSMenu As ToolStripMenuItem
+    Friend WithEvents MenuI1 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem11 As ToolStripSeparator
+    Friend WithEvents MenuI2 As ToolStripMenuItem
+    Friend WithEvents MenuI3 As ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem12 As ToolStripSeparator
+    Friend WithEvents ToolI3 As ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents ToolS32 As ToolStripButton
+    Friend WithEvents ToolS33 As ToolStripButton
+    Friend WithEvents ToolStripSeparator10 As ToolStripSeparator
 End Class
