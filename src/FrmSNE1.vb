@@ -240,7 +240,7 @@ Partial Class FrmSNE1
             Btn.Text = DS.Tables("Stock_W").Rows(i).Item("UserName").ToString
             Me.Panel2.Controls.Add(Btn)
             GroupList.Add(Btn)
-            AddHandler Btn.Click, AddressOf CmdGroup_Click
+            AddHandler Btn.Click, AddressOf ButtonHandler
             ' GroupList(i) is Btn, because both lists were cleared before the loop and one button
             ' is added per row.
             GroupList(i).ForeColor = Color.Black
@@ -355,7 +355,7 @@ Partial Class FrmSNE1
                 Btn.Text = "Return To Back"
                 Me.Panel2.Controls.Add(Btn)
                 GroupList.Add(Btn)
-                AddHandler Btn.Click, AddressOf CmdReturn_Click
+                AddHandler Btn.Click, AddressOf ButtonHandler
                 GroupList(i).ForeColor = Color.Black
                 GroupList(i).BackColor = Color.White
                 GroupList(i).TextAlign = ContentAlignment.BottomCenter
@@ -379,7 +379,7 @@ Partial Class FrmSNE1
                 Btn.Text = DS.Tables("Stock_W").Rows(i - 1).Item("Name").ToString
                 Me.Panel2.Controls.Add(Btn)
                 GroupList.Add(Btn)
-                AddHandler Btn.Click, AddressOf CmdGroup1_Click
+                AddHandler Btn.Click, AddressOf ButtonHandler
                 GroupList(i).ForeColor = Color.Black
                 If System.IO.File.Exists(Users_Text04 & DS.Tables("Stock_W").Rows(i - 1).Item("Note").ToString) And DS.Tables("Stock_W").Rows(i - 1).Item("Note").ToString <> "" Then
                     GroupList(i).BackColor = Color.White
@@ -459,7 +459,7 @@ Partial Class FrmSNE1
             Btn.TabIndex = DS.Tables("Stock_A").Rows(i).Item("Number").ToString
             Me.Panel1.Controls.Add(Btn)
             ItemsList.Add(Btn)
-            AddHandler Btn.Click, AddressOf cmdItem_Click
+            AddHandler Btn.Click, AddressOf ButtonHandler
             ItemsList(i).ForeColor = Color.Black
             ItemsList(i).BackColor = Color.White
             ItemsList(i).Cursor = Cursors.Hand
@@ -922,7 +922,7 @@ Partial Class FrmSNE1
 
         ' A failing assignment is skipped, so that field keeps the default set below.
         On Error Resume Next
-        ' dano stays False through loading and becomes True only after Majed runs. Keep that
+        ' dano stays False through loading and becomes True only after Garsarex runs. Keep that
         ' order.
         dano = False
         SDate.Value = Now.Date
@@ -1058,7 +1058,7 @@ Partial Class FrmSNE1
 
         DS.Clear()
 
-        Majed()
+        Garsarex()
 
         dano = True
 
@@ -1261,7 +1261,7 @@ Partial Class FrmSNE1
             SMT = "غير مرحل"
         End If
         Data_UpDate("Stock_F", "[NumB] = " & NumB & ", [CodeInv] = 8, [Date] = '" & Format(SDate.Value, S_Date) & "', [NumInv] = '" & Replace(NumInv.Text, "'", "''") & "', [NumOrder] = '" & Now.Hour & ":" & Now.Minute & "', [NoInv] = 'نقاط البيع', [NoInvE] = 'POS Cash', [Total] = " & Val(Total.Text) & ", [SolNet] = " & Val(SolNet.Text) & ", [SolH] = " & Val(SolH.Text) & ", [SolD] = " & SolD & ", [SolPay] = " & SolPay & ", [SolRet] = " & NSolRet & ", [MVAT] = " & Val(MVAT.Text) & ", [Discount] = " & Discount & ", [Payment] = " & Payment & ", [SolOther] = " & Val(SolOther.Text) & ", [Money] = '" & SMoney & "', [RMoney] = '" & RMoney & "', [SolM] = " & SolM & ", [NumCode] = " & NumCode & ", [Code] = '" & SCode & "', [Name] = '" & Replace(SName.Text, "'", "''") & "', [NCustomer] = " & NCustomer & ", [CCode] = '" & Replace(CCode.Text, "'", "''") & "', [Customer] = '" & Replace(Customer.Text, "'", "''") & "', [TSale] = '" & To_Arabic(TSale.Text) & "', [TSaleE] = '" & TSale.Text & "', [PayTime] = " & Val(PayTime.Text) & ", [TPayE] = '" & TPay.Text & "', [Pay] = '" & Pay & "', [TPay] = '" & To_Arabic(TPay.Text) & "', [Note] = '" & Replace(Note.Text, "'", "''") & "', [SalesMan] = '" & Replace(SalesMan.Text, "'", "''") & "', [Audit] = " & Change_To_String(Audit.Checked) & ", [Send] = " & Change_To_String(Send) & ", [SSend] = '" & SMT & "', [PayE] = '" & PayE & "', [SSendE] = '" & To_English(SMT) & "', [SP] = " & Change_To_String(False) & ", [UserName] = '" & Users_UserName & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
-        Majed() : Cursor = Cursors.Default
+        Garsarex() : Cursor = Cursors.Default
         Me.Text = "Point of Sale (Eat in) / " & Users_UserName & " - " & NumB
 
     End Sub
