@@ -260,7 +260,7 @@ Partial Public Class FrmSNE2
             Panel2.Controls.Add(BtnList)
             GroupList.Add(BtnList)
 
-            AddHandler BtnList.Click, AddressOf Btn_Main_Group_Click
+            AddHandler BtnList.Click, AddressOf ButtonHandler
 
             GroupList(N).ForeColor = Color.Black
 
@@ -390,7 +390,7 @@ Partial Public Class FrmSNE2
                     Panel2.Controls.Add(BtnList)
                     GroupList.Add(BtnList)
 
-                    AddHandler BtnList.Click, AddressOf btn_Return_Click
+                    AddHandler BtnList.Click, AddressOf ButtonHandler
 
                     GroupList(N).ForeColor = Color.Black
                     GroupList(N).BackColor = Color.White
@@ -415,7 +415,7 @@ Partial Public Class FrmSNE2
                     Panel2.Controls.Add(BtnList)
                     GroupList.Add(BtnList)
 
-                    AddHandler BtnList.Click, AddressOf Btn_Group_Click
+                    AddHandler BtnList.Click, AddressOf ButtonHandler
 
                     GroupList(N).ForeColor = Color.Black
                     If IO.File.Exists(Users_Text04 & DS.Tables("Stock_W").Rows(N - 1).Item("Note").ToString) And DS.Tables("Stock_W").Rows(N - 1).Item("Note").ToString <> "" Then
@@ -509,7 +509,7 @@ Partial Public Class FrmSNE2
             Panel1.Controls.Add(BtnList)
             ItemsList.Add(BtnList)
 
-            AddHandler BtnList.Click, AddressOf Btn_Item_Click
+            AddHandler BtnList.Click, AddressOf ButtonHandler
 
             ItemsList(N).ForeColor = Color.Black
             ItemsList(N).BackColor = Color.White
