@@ -232,7 +232,7 @@ Partial Public Class FrmSNE3
             Btn1.Text = DS.Tables("Stock_W").Rows(I)("UserName").ToString
             Panel2.Controls.Add(Btn1)
             GroupList.Add(Btn1)
-            AddHandler GroupList(I).Click, AddressOf GroupBtn_Click
+            AddHandler GroupList(I).Click, AddressOf ButtonHandler
             GroupList(I).ForeColor = Color.Black
             ' Both checks run, because VB And does not short-circuit; an empty note never loads an
             ' image.
@@ -352,7 +352,7 @@ Partial Public Class FrmSNE3
                 Btn1.Text = "Return To " + "Back"
                 Panel2.Controls.Add(Btn1)
                 GroupList.Add(Btn1)
-                AddHandler GroupList(I).Click, AddressOf btn_Return_Click
+                AddHandler GroupList(I).Click, AddressOf ButtonHandler
                 GroupList(I).ForeColor = Color.Black
                 GroupList(I).BackColor = Color.White
                 GroupList(I).TextAlign = ContentAlignment.BottomCenter
@@ -375,7 +375,7 @@ Partial Public Class FrmSNE3
                 Btn1.Text = DS.Tables("Stock_W").Rows(I - 1)("Name").ToString
                 Panel2.Controls.Add(Btn1)
                 GroupList.Add(Btn1)
-                AddHandler GroupList(I).Click, AddressOf SGroupBtn_Click
+                AddHandler GroupList(I).Click, AddressOf ButtonHandler
                 GroupList(I).ForeColor = Color.Black
                 If IO.File.Exists(Users_Text04 & DS.Tables("Stock_W").Rows(I - 1)("Note").ToString) = True And DS.Tables("Stock_W").Rows(I - 1)("Note").ToString <> "" Then
                     GroupList(I).BackColor = Color.White
@@ -459,7 +459,7 @@ Partial Public Class FrmSNE3
             Btn1.TabIndex = DS.Tables("Stock_A").Rows(I)("Number").ToString
             Panel1.Controls.Add(Btn1)
             ItemsList.Add(Btn1)
-            AddHandler ItemsList(I).Click, AddressOf ItemBtn_Click
+            AddHandler ItemsList(I).Click, AddressOf ButtonHandler
             ItemsList(I).ForeColor = Color.Black
             ItemsList(I).BackColor = Color.White
             ItemsList(I).Cursor = Cursors.Hand
