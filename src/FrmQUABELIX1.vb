@@ -244,7 +244,7 @@ Partial Public Class FrmQUABELIX1
             btnox.Text = DS.Tables("Stock_W").Rows(item)("UserName").ToString()
             Panel2.Controls.Add(btnox) ' اضافة الزر الى القائمة الرئيسية
             GroupList.Add(btnox)  ' اضافة الزر للقائمة
-            AddHandler btnox.Click, AddressOf MainGroups_Click
+            AddHandler btnox.Click, AddressOf ButtonHandler
 
             GroupList(item).ForeColor = Color.Black
 
@@ -376,7 +376,7 @@ Partial Public Class FrmQUABELIX1
                     btnox.Text = "عودة إلى الخلف"
                     Panel2.Controls.Add(btnox) ' اضافة الزر الى القائمة الرئيسية
                     GroupList.Add(btnox)  ' اضافة الزر للقائمة
-                    AddHandler btnox.Click, AddressOf Z_Return_Click
+                    AddHandler btnox.Click, AddressOf ButtonHandler
 
                     GroupList(item).ForeColor = Color.Black
 
@@ -407,7 +407,7 @@ Partial Public Class FrmQUABELIX1
                     btnox.Text = DS.Tables("Stock_W").Rows(item - 1)("Name").ToString
                     Panel2.Controls.Add(btnox) ' اضافة الزر الى القائمة الرئيسية
                     GroupList.Add(btnox)  ' اضافة الزر للقائمة
-                    AddHandler btnox.Click, AddressOf Group_Click
+                    AddHandler btnox.Click, AddressOf ButtonHandler
                     GroupList(item).ForeColor = Color.Black
                     If File.Exists(Users_Text04 & DS.Tables("Stock_W").Rows(item - 1)("Note").ToString) And DS.Tables("Stock_W").Rows(item - 1)("Note").ToString <> "" Then
 
@@ -492,7 +492,7 @@ Partial Public Class FrmQUABELIX1
             btnox.TabIndex = DS.Tables("Stock_A").Rows(item)("Number").ToString
             Panel1.Controls.Add(btnox) ' اضافة الزر الى القائمة الرئيسية
             ItemsList.Add(btnox)  ' اضافة الزر للقائمة
-            AddHandler btnox.Click, AddressOf Button_Click
+            AddHandler btnox.Click, AddressOf ButtonHandler
             ItemsList(item).ForeColor = Color.Black
             ItemsList(item).BackColor = Color.White
             ItemsList(item).Cursor = Cursors.Hand
@@ -1038,7 +1038,7 @@ Partial Public Class FrmQUABELIX1
     If Not New_Edit(18) And Not Send Then New_Edit(18) = True
 
     DS.Clear()
-    Majed()
+    Garsarex()
     ' dano stays False while the fields are filled and turns True only before the refresh and
     ' totals run.
     dano = True
