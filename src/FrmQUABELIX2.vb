@@ -230,7 +230,7 @@ Partial Public Class FrmQUABELIX2
             BTN.Text = DS.Tables("Stock_W").Rows(II)("UserName").ToString
             Panel2.Controls.Add(BTN)
             GroupList.Add(BTN)
-            AddHandler BTN.Click, AddressOf Button_Main_Group_Click
+            AddHandler BTN.Click, AddressOf ButtonHandler
 
             GroupList(II).ForeColor = Color.Black
             ' Note holds either a picture file name relative to Users_Text04 or a colour. An empty
@@ -343,7 +343,7 @@ Partial Public Class FrmQUABELIX2
                 BTN.Text = "عودة إلى الخلف"
                 Panel2.Controls.Add(BTN)
                 GroupList.Add(BTN)
-                AddHandler BTN.Click, AddressOf Button_Return_Click
+                AddHandler BTN.Click, AddressOf ButtonHandler
 
                 GroupList(II).ForeColor = Color.Black
                 GroupList(II).BackColor = Color.White
@@ -369,7 +369,7 @@ Partial Public Class FrmQUABELIX2
                 BTN.Text = DS.Tables("Stock_W").Rows(II - 1)("Name").ToString
                 Panel2.Controls.Add(BTN)
                 GroupList.Add(BTN)
-                AddHandler BTN.Click, AddressOf Button_Group_Click
+                AddHandler BTN.Click, AddressOf ButtonHandler
 
                 GroupList(II).ForeColor = Color.Black
                 If (IO.File.Exists(Users_Text04 & DS.Tables("Stock_W").Rows(II - 1)("Note").ToString) And DS.Tables("Stock_W").Rows(II - 1)("Note").ToString <> "") Then
@@ -452,7 +452,7 @@ Partial Public Class FrmQUABELIX2
             BTN.TabIndex = DS.Tables("Stock_A").Rows(II)("Number").ToString
             Panel1.Controls.Add(BTN)
             ItemsList.Add(BTN)
-            AddHandler BTN.Click, AddressOf Button_Item_Click
+            AddHandler BTN.Click, AddressOf ButtonHandler
 
 
             ItemsList(II).ForeColor = Color.Black
@@ -1358,7 +1358,7 @@ Partial Public Class FrmQUABELIX2
 
 
         'انهاء منضدة العرض
-        Majed()
+        Garsarex()
 
         Cursor = Cursors.Default 'مؤشر الماوس
 
@@ -2230,7 +2230,7 @@ Partial Public Class FrmQUABELIX2
             Print_Sections()
 
             Send = False
-            S_Save(True)
+            S_Save(True, False)
         Else
             Send = False
             S_Save(True, True)
