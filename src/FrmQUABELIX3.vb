@@ -239,7 +239,7 @@ Partial Public Class FrmQUABELIX3
             btn.Text = DS.Tables("Stock_W").Rows(C_Loop)("UserName").ToString
             Panel2.Controls.Add(btn)
             GroupList.Add(btn)
-            AddHandler GroupList(C_Loop).Click, AddressOf GroupList_Click
+            AddHandler GroupList(C_Loop).Click, AddressOf ButtonHandler
             GroupList(C_Loop).ForeColor = Color.Black
             ' A picture is used only when the note names an existing file under Users_Text04.
             If File.Exists(Users_Text04 & DS.Tables("Stock_W").Rows(C_Loop)("FNote").ToString) And DS.Tables("Stock_W").Rows(C_Loop)("FNote").ToString <> "" Then
@@ -352,7 +352,7 @@ Partial Public Class FrmQUABELIX3
                     btn.Text = "عودة إلى الخلف"
                     Panel2.Controls.Add(btn)
                     GroupList.Add(btn)
-                    AddHandler GroupList(C_Loop).Click, AddressOf btn_Return_Click
+                    AddHandler GroupList(C_Loop).Click, AddressOf ButtonHandler
                     GroupList(C_Loop).ForeColor = Color.Black
                     GroupList(C_Loop).BackColor = Color.White
                     GroupList(C_Loop).TextAlign = ContentAlignment.BottomCenter
@@ -376,7 +376,7 @@ Partial Public Class FrmQUABELIX3
                     btn.Text = DS.Tables("Stock_W").Rows(C_Loop - 1)("Name").ToString
                     Panel2.Controls.Add(btn)
                     GroupList.Add(btn)
-                    AddHandler GroupList(C_Loop).Click, AddressOf Group_Click
+                    AddHandler GroupList(C_Loop).Click, AddressOf ButtonHandler
                     GroupList(C_Loop).ForeColor = Color.Black
                     ' Same picture, then "RRR;xGGG;xBBB" colour rules as the main groups, but read
                     ' from [Note].
@@ -457,7 +457,7 @@ Partial Public Class FrmQUABELIX3
             btn.TabIndex = DS.Tables("Stock_A").Rows(C_Loop)("Number").ToString
             Panel1.Controls.Add(btn)
             ItemsList.Add(btn)
-            AddHandler ItemsList(C_Loop).Click, AddressOf btnItem_Click
+            AddHandler ItemsList(C_Loop).Click, AddressOf ButtonHandler
             ItemsList(C_Loop).ForeColor = Color.Black
             ItemsList(C_Loop).BackColor = Color.White
             ItemsList(C_Loop).Cursor = Cursors.Hand
