@@ -2228,4 +2228,62 @@ Partial Class FrmDORLEZO1
         Me.PerformLayout()
 
     End Sub
+
+    Friend WithEvents CmdExit As System.Windows.Forms.Button
+    Friend WithEvents CmdSave As System.Windows.Forms.Button
+    Friend WithEvents lblColumnsToPrint As System.Windows.Forms.Label
+    Friend WithEvents Users_List As System.Windows.Forms.ListBox
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents Money As System.Windows.Forms.ComboBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Check0 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check10 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check3 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check1 As System.Windows.Forms.CheckBox
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents PurPrice As System.Windows.Forms.ComboBox
+    Friend WithEvents SalePrice As System.Windows.Forms.ComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Stock As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents SGroup As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Digits As System.Windows.Forms.ComboBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Text01 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Check2 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check4 As System.Windows.Forms.CheckBox
+    Friend WithEvents Title3 As System.Windows.Forms.TextBox
+    Friend WithEvents Title2 As System.Windows.Forms.TextBox
+    Friend WithEvents Title1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Check29 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check28 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check6 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check21 As System.Windows.Forms.CheckBox
+    Friend WithEvents Check22 As System.Windows.Forms.CheckBox
+    Friend WithEvents Code1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Check33 As System.Windows.Forms.CheckBox
+    Friend WithEvents Money1 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Text03 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Text02 As System.Windows.Forms.ComboBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Text04 As System.Windows.Forms.TextBox
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents CmdEdit1 As System.Windows.Forms.Button
+    Friend WithEvents Kind As System.Windows.Forms.ComboBox
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents Text05 As System.Windows.Forms.TextBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents TabPage7 As System.Windows.Forms.TabPage
+
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
 End Class
