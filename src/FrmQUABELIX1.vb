@@ -3045,7 +3045,9 @@ NotPay:
         End If
     End Sub
 
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As System.EventArgs)
+    ' sender is an Object so AddressOf ButtonHandler fits EventHandler as it is; converting to a Button
+    ' parameter needs a lambda, which VB refuses in the On Error Resume Next subs that add it.
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         If sender.Name = "btn_Main_Group" Then
             Dim Vars As Button
             Dim MyColor As Color

@@ -3611,7 +3611,9 @@ Partial Public Class FrmQUABELIX2
             End If
         Else : Close() : End If
     End Sub
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As System.EventArgs)
+    ' sender is an Object so AddressOf ButtonHandler fits EventHandler as it is; converting to a Button
+    ' parameter needs a lambda, which VB refuses in the On Error Resume Next subs that add it.
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Buttons are told apart by Name, not by instance.
         If sender.Name = "btn_Main_Group" Then
             Dim Buttons As Button

@@ -3814,7 +3814,9 @@ COC1:
         End If
     End Sub
     '-----------------------------------------------------------------------------------------------------
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As System.EventArgs)
+    ' sender is an Object so AddressOf ButtonHandler fits EventHandler as it is; converting to a Button
+    ' parameter needs a lambda, which VB refuses in the On Error Resume Next subs that add it.
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Buttons are told apart by Name. Each button's Tag must hold its normal colour, because
         ' every Tag is copied back to BackColor before the clicked one is highlighted.
         If sender.Name = "btn_Main_Group" Then

@@ -3502,7 +3502,9 @@ Partial Class FrmSNE1
     End Sub
 
 
-    Sub ButtonHandler(sender As System.Windows.Forms.Button, e As System.EventArgs)
+    ' sender is an Object so AddressOf ButtonHandler fits EventHandler as it is; converting to a Button
+    ' parameter needs a lambda, which VB refuses in the On Error Resume Next subs that add it.
+    Sub ButtonHandler(sender As Object, e As System.EventArgs)
         Dim xBTN As Button
         Dim yBTN As Button
         Dim xcolor As Color

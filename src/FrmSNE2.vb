@@ -3689,7 +3689,9 @@ Partial Public Class FrmSNE2
         End If
     End Sub
 
-    Sub ButtonHandler(ByVal sender As Button, ByVal e As System.EventArgs)
+    ' sender is an Object so AddressOf ButtonHandler fits EventHandler as it is; converting to a Button
+    ' parameter needs a lambda, which VB refuses in the On Error Resume Next subs that add it.
+    Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim xButton As Button, cDefaultColor As Color
         If sender.Name = "btn_Main_Group" Then
             ' Each button keeps its normal colour in Tag, and this restores it before the pressed

@@ -3710,7 +3710,9 @@ NextRec:
         End If
     End Sub
 
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As EventArgs)
+    ' sender is an Object so AddressOf ButtonHandler fits EventHandler as it is; converting to a Button
+    ' parameter needs a lambda, which VB refuses in the On Error Resume Next subs that add it.
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As EventArgs)
         If sender.Name = "btn_Main_Group" Then
             For Each Btn As Button In Panel2.Controls
                 ' Each button's Tag must hold its normal Color. All buttons are restored to that
