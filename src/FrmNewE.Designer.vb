@@ -1,0 +1,177 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class FrmNewE
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.SName = New System.Windows.Forms.TextBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.SFile = New System.Windows.Forms.TextBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.UserName = New System.Windows.Forms.TextBox()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.PassWord = New System.Windows.Forms.TextBox()
+        Me.CmdOk = New System.Windows.Forms.Button()
+        Me.CmdCancel = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.ForeColor = System.Drawing.Color.Navy
+        Me.Label1.Location = New System.Drawing.Point(20, 20)
+        Me.Label1.Name = "Label1"
+        Me.Label1.TabIndex = 8
+        Me.Label1.Text = "Database Name :"
+        '
+        'SName
+        '
+        Me.SName.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SName.Location = New System.Drawing.Point(175, 17)
+        Me.SName.MaxLength = 50
+        Me.SName.Name = "SName"
+        Me.SName.Size = New System.Drawing.Size(240, 23)
+        Me.SName.TabIndex = 0
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label2.ForeColor = System.Drawing.Color.Navy
+        Me.Label2.Location = New System.Drawing.Point(20, 55)
+        Me.Label2.Name = "Label2"
+        Me.Label2.TabIndex = 9
+        Me.Label2.Text = "Database File :"
+        '
+        'SFile
+        '
+        Me.SFile.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SFile.Location = New System.Drawing.Point(175, 52)
+        Me.SFile.MaxLength = 50
+        Me.SFile.Name = "SFile"
+        Me.SFile.Size = New System.Drawing.Size(240, 23)
+        Me.SFile.TabIndex = 1
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label3.ForeColor = System.Drawing.Color.Navy
+        Me.Label3.Location = New System.Drawing.Point(20, 90)
+        Me.Label3.Name = "Label3"
+        Me.Label3.TabIndex = 10
+        Me.Label3.Text = "User Name :"
+        '
+        'UserName
+        '
+        Me.UserName.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.UserName.Location = New System.Drawing.Point(175, 87)
+        Me.UserName.MaxLength = 50
+        Me.UserName.Name = "UserName"
+        Me.UserName.Size = New System.Drawing.Size(240, 23)
+        Me.UserName.TabIndex = 2
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label4.ForeColor = System.Drawing.Color.Navy
+        Me.Label4.Location = New System.Drawing.Point(20, 125)
+        Me.Label4.Name = "Label4"
+        Me.Label4.TabIndex = 11
+        Me.Label4.Text = "Password :"
+        '
+        'PassWord
+        '
+        Me.PassWord.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.PassWord.Location = New System.Drawing.Point(175, 122)
+        Me.PassWord.MaxLength = 50
+        Me.PassWord.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
+        Me.PassWord.Name = "PassWord"
+        Me.PassWord.Size = New System.Drawing.Size(240, 23)
+        Me.PassWord.TabIndex = 3
+        '
+        'CmdOk
+        '
+        Me.CmdOk.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.CmdOk.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CmdOk.Location = New System.Drawing.Point(175, 168)
+        Me.CmdOk.Name = "CmdOk"
+        Me.CmdOk.Size = New System.Drawing.Size(115, 30)
+        Me.CmdOk.TabIndex = 4
+        Me.CmdOk.Text = "Crea&te"
+        Me.CmdOk.UseVisualStyleBackColor = True
+        '
+        'CmdCancel
+        '
+        Me.CmdCancel.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.CmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.CmdCancel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CmdCancel.Location = New System.Drawing.Point(300, 168)
+        Me.CmdCancel.Name = "CmdCancel"
+        Me.CmdCancel.Size = New System.Drawing.Size(115, 30)
+        Me.CmdCancel.TabIndex = 5
+        Me.CmdCancel.Text = "&Cancel"
+        Me.CmdCancel.UseVisualStyleBackColor = True
+        '
+        'FrmNewE
+        '
+        Me.AcceptButton = Me.CmdOk
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.Lavender
+        Me.CancelButton = Me.CmdCancel
+        Me.ClientSize = New System.Drawing.Size(435, 215)
+        Me.Controls.Add(Me.CmdCancel)
+        Me.Controls.Add(Me.CmdOk)
+        Me.Controls.Add(Me.PassWord)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.UserName)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.SFile)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.SName)
+        Me.Controls.Add(Me.Label1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.KeyPreview = True
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "FrmNewE"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Create New Database ..."
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents SName As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents SFile As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents UserName As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents PassWord As System.Windows.Forms.TextBox
+    Friend WithEvents CmdOk As System.Windows.Forms.Button
+    Friend WithEvents CmdCancel As System.Windows.Forms.Button
+End Class
