@@ -279,7 +279,7 @@ Public Class FrmIAA22
     Private Sub P06_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles P06.Click
         Header = "الحركة اليومية للمجموعات - خلال الفترة من " & FDate.Value & " ولغاية " & TDate.Value
         Footer = TQtyIn.Text + "    " + SumIn.Text + "    " + TQtyOut.Text + "    " + SumOut.Text + "    " + SumRet.Text + "    " + NH.Text
-        Call Print_DataGridView(DG)
+        Call ClassPrinterA.Print_DataGridView(DG)
     End Sub
     Private Sub P07_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles P07.Click
         Call Get_Dates(FDate.Value, TDate.Value, "Stock_F")
