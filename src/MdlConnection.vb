@@ -67,9 +67,29 @@ Module MdlConnection
     Public tGSQLConnection As New SqlConnection
     Public tAccessConnection As New OleDbConnection
     Public tMySQLConnection As New MySql.Data.MySqlClient.MySqlConnection
-    Public tSQLiteConnection As New SQLiteConnection
-    Public tSQLiteCmd As New SQLiteCommand("", tSQLiteConnection)
     Public tSQLiteDR As SQLiteDataReader
+    ' The SQLite pair is made on first use: creating an SQLiteConnection loads the native
+    ' library, which only the SQLite import and copy need.
+    Private SQLiteConnection_ As SQLiteConnection
+    Private SQLiteCmd_ As SQLiteCommand
+    Public Property tSQLiteConnection As SQLiteConnection
+        Get
+            If SQLiteConnection_ Is Nothing Then SQLiteConnection_ = New SQLiteConnection
+            Return SQLiteConnection_
+        End Get
+        Set(ByVal Value As SQLiteConnection)
+            SQLiteConnection_ = Value
+        End Set
+    End Property
+    Public Property tSQLiteCmd As SQLiteCommand
+        Get
+            If SQLiteCmd_ Is Nothing Then SQLiteCmd_ = New SQLiteCommand("", tSQLiteConnection)
+            Return SQLiteCmd_
+        End Get
+        Set(ByVal Value As SQLiteCommand)
+            SQLiteCmd_ = Value
+        End Set
+    End Property
 
     ' Jet scratch files: dbTemp is opened on Temp\Temp.mdb, Report\Report.mdb or a backup file.
     Public dbTemp As New ADODB.Connection
@@ -1411,57 +1431,7 @@ Module MdlConnection
         FrmMain.Cursor = Cursors.WaitCursor
         FrmMain.Bar1.Visible = True
         Try
-            Using Con As New SQLiteConnection("Data Source=" & SFile & ";Version=3;")
-                Con.Open()
-                For Each STable As String In {"ACC_A", "ACC_B", "ACC_D", "ACC_E", "ACC_K", "ACC_S", "ACC_T", "ACC_X", "ACC_Y", "ACC_Z", "Employee", "Emp_A", "Emp_B", "Emp_C", "Emp_S", "Phones", "Constants", "Others", "Users", "Emp_Users", "List", "Panel", "Stock_A", "Stock_B", "Stock_C", "Stock_D", "Stock_F", "Stock_G", "Stock_I", "Stock_J", "Stock_L", "Stock_M", "Stock_V", "Stock_W"}
-                    If xLang = 0 Then FrmMain.SP7.Text = "جاري نسخ جدول " & STable Else FrmMain.SP7.Text = "Copying " & STable & " Table ..."
-                    Dim T As DataTable = Read_Table("SELECT * FROM [" & STable & "]")
-                    Dim Defs As New List(Of String)
-                    Dim Names As New List(Of String)
-                    Dim Marks As New List(Of String)
-                    For i As Integer = 0 To T.Columns.Count - 1
-                        Dim C As DataColumn = T.Columns(i)
-                        Dim SType As String = "nvarchar"
-                        Select Case Type.GetTypeCode(C.DataType)
-                            Case TypeCode.Byte, TypeCode.SByte, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64, TypeCode.UInt16, TypeCode.UInt32, TypeCode.UInt64
-                                SType = "bigint"
-                            Case TypeCode.Single, TypeCode.Double, TypeCode.Decimal
-                                SType = "float"
-                            Case TypeCode.DateTime
-                                SType = "date"
-                        End Select
-                        Defs.Add("[" & C.ColumnName & "] " & SType)
-                        Names.Add("[" & C.ColumnName & "]")
-                        Marks.Add("@P" & i)
-                    Next
-                    Using K As New SQLiteCommand("CREATE TABLE [" & STable & "] (" & String.Join(", ", Defs) & ")", Con)
-                        K.ExecuteNonQuery()
-                    End Using
-                    FrmMain.Bar1.Maximum = Math.Max(T.Rows.Count, 1)
-                    FrmMain.Bar1.Value = 0
-                    Using Tr As SQLiteTransaction = Con.BeginTransaction()
-                        Using K As New SQLiteCommand("INSERT INTO [" & STable & "] (" & String.Join(", ", Names) & ") VALUES (" & String.Join(", ", Marks) & ")", Con, Tr)
-                            For r As Integer = 0 To T.Rows.Count - 1
-                                K.Parameters.Clear()
-                                For i As Integer = 0 To T.Columns.Count - 1
-                                    Dim V As Object = T.Rows(r)(i)
-                                    If TypeOf V Is Boolean Then
-                                        V = If(CBool(V), "True", "False")
-                                    ElseIf TypeOf V Is Date Then
-                                        V = Format(CDate(V), "yyyy-MM-dd")
-                                    End If
-                                    K.Parameters.AddWithValue("@P" & i, V)
-                                Next
-                                K.ExecuteNonQuery()
-                                FrmMain.Bar1.Value = r + 1
-                            Next
-                        End Using
-                        Tr.Commit()
-                    End Using
-                    System.Windows.Forms.Application.DoEvents()
-                Next
-                Con.Close()
-            End Using
+            Copy_To_SQLite(SFile)
             FrmMain.Cursor = Cursors.Default
             FrmMain.Bar1.Visible = False
             FrmMain.SP7.Text = NameData
@@ -1472,6 +1442,61 @@ Module MdlConnection
             FrmMain.SP7.Text = NameData
             MessageBox.Show(ex.Message, STitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    ' Writes every company table into the new SQLite file SFile.
+    Private Sub Copy_To_SQLite(ByVal SFile As String)
+        Using Con As New SQLiteConnection("Data Source=" & SFile & ";Version=3;")
+            Con.Open()
+            For Each STable As String In {"ACC_A", "ACC_B", "ACC_D", "ACC_E", "ACC_K", "ACC_S", "ACC_T", "ACC_X", "ACC_Y", "ACC_Z", "Employee", "Emp_A", "Emp_B", "Emp_C", "Emp_S", "Phones", "Constants", "Others", "Users", "Emp_Users", "List", "Panel", "Stock_A", "Stock_B", "Stock_C", "Stock_D", "Stock_F", "Stock_G", "Stock_I", "Stock_J", "Stock_L", "Stock_M", "Stock_V", "Stock_W"}
+                If xLang = 0 Then FrmMain.SP7.Text = "جاري نسخ جدول " & STable Else FrmMain.SP7.Text = "Copying " & STable & " Table ..."
+                Dim T As DataTable = Read_Table("SELECT * FROM [" & STable & "]")
+                Dim Defs As New List(Of String)
+                Dim Names As New List(Of String)
+                Dim Marks As New List(Of String)
+                For i As Integer = 0 To T.Columns.Count - 1
+                    Dim C As DataColumn = T.Columns(i)
+                    Dim SType As String = "nvarchar"
+                    Select Case Type.GetTypeCode(C.DataType)
+                        Case TypeCode.Byte, TypeCode.SByte, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64, TypeCode.UInt16, TypeCode.UInt32, TypeCode.UInt64
+                            SType = "bigint"
+                        Case TypeCode.Single, TypeCode.Double, TypeCode.Decimal
+                            SType = "float"
+                        Case TypeCode.DateTime
+                            SType = "date"
+                    End Select
+                    Defs.Add("[" & C.ColumnName & "] " & SType)
+                    Names.Add("[" & C.ColumnName & "]")
+                    Marks.Add("@P" & i)
+                Next
+                Using K As New SQLiteCommand("CREATE TABLE [" & STable & "] (" & String.Join(", ", Defs) & ")", Con)
+                    K.ExecuteNonQuery()
+                End Using
+                FrmMain.Bar1.Maximum = Math.Max(T.Rows.Count, 1)
+                FrmMain.Bar1.Value = 0
+                Using Tr As SQLiteTransaction = Con.BeginTransaction()
+                    Using K As New SQLiteCommand("INSERT INTO [" & STable & "] (" & String.Join(", ", Names) & ") VALUES (" & String.Join(", ", Marks) & ")", Con, Tr)
+                        For r As Integer = 0 To T.Rows.Count - 1
+                            K.Parameters.Clear()
+                            For i As Integer = 0 To T.Columns.Count - 1
+                                Dim V As Object = T.Rows(r)(i)
+                                If TypeOf V Is Boolean Then
+                                    V = If(CBool(V), "True", "False")
+                                ElseIf TypeOf V Is Date Then
+                                    V = Format(CDate(V), "yyyy-MM-dd")
+                                End If
+                                K.Parameters.AddWithValue("@P" & i, V)
+                            Next
+                            K.ExecuteNonQuery()
+                            FrmMain.Bar1.Value = r + 1
+                        Next
+                    End Using
+                    Tr.Commit()
+                End Using
+                System.Windows.Forms.Application.DoEvents()
+            Next
+            Con.Close()
+        End Using
     End Sub
 #End Region
 
