@@ -260,57 +260,67 @@ Module MdlConnection
     End Sub
 
     ''' <summary>
-    ''' Reads the engine (SType) and the server fields of ConnectionToServer, at start-up.
+    ''' At start-up: takes the engine (SType) of ConnectionToServer into DatabaseType and builds
+    ''' SrvrConnectionString from its server fields.
     ''' </summary>
     Public Sub GetConnection()
-        Read_SrvrConnectionString()
+        Read_ConnectionToServer(True)
     End Sub
 
     ''' <summary>
-    ''' Builds SrvrConnectionString from the one row of ConnectionToServer in DataBase.Mdb and
-    ''' sets DatabaseType from its SType, the same way the import and export screens build
+    ''' Builds SrvrConnectionString for the engine of DatabaseType from the one row of
+    ''' ConnectionToServer in DataBase.Mdb, the same way the import and export screens build
     ''' theirs from ConnectionImport.
     ''' </summary>
     Public Sub Read_SrvrConnectionString()
-        If Not Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb") Then Exit Sub
-        Cmd.CommandText = "SELECT * FROM [ConnectionToServer]"
-        Cmd.Connection = Cn
-        DR = Cmd.ExecuteReader
-        If DR.Read() Then
-            DatabaseType = Val(DR("SType").ToString)
-            If DatabaseType = 0 Then
-                If CBool(DR("OnLocalComputer")) Then
-                    SrvrConnectionString = "Data Source=" & My.Computer.Name & ";Integrated Security=SSPI;"
-                ElseIf CBool(DR("OnComputerServer")) Then
-                    SrvrConnectionString = "Data Source=" & DR("ServerIPAddress").ToString & ";Network Library=DBMSSOCN;User Id=" & _
-                                           DR("UserName").ToString & ";Password=" & DR("UserPassword").ToString & ";"
+        Read_ConnectionToServer(False)
+    End Sub
+
+    ' Reads ConnectionToServer (on connections of its own, so Cn, Cmd and DR of a caller stay as
+    ' they are); SetType first takes its SType into DatabaseType.
+    Private Sub Read_ConnectionToServer(ByVal SetType As Boolean)
+        Dim C As OleDbConnection = Nothing
+        If Not Open_DatabaseAccess(C, Application.StartupPath & "\DataBase.Mdb") Then Exit Sub
+        Using K As New OleDbCommand("SELECT * FROM [ConnectionToServer]", C)
+            Dim R As OleDbDataReader = K.ExecuteReader
+            If R.Read() Then
+                If SetType Then DatabaseType = Val(R("SType").ToString)
+                If DatabaseType = 0 Then
+                    If CBool(R("OnLocalComputer")) Then
+                        SrvrConnectionString = "Data Source=" & My.Computer.Name & ";Integrated Security=SSPI;"
+                    ElseIf CBool(R("OnComputerServer")) Then
+                        SrvrConnectionString = "Data Source=" & R("ServerIPAddress").ToString & ";Network Library=DBMSSOCN;User Id=" & _
+                                               R("UserName").ToString & ";Password=" & R("UserPassword").ToString & ";"
+                    Else
+                        SrvrConnectionString = "Data Source=" & R("ServerIPAddress").ToString & "\SQLExpress;Integrated Security=SSPI;User Id=" & _
+                                               R("UserName").ToString & ";Password=" & R("UserPassword").ToString & ";"
+                    End If
+                ElseIf DatabaseType = 2 Then
+                    If CBool(R("OnLocalComputer")) Then
+                        SrvrConnectionString = "Server=localhost;Port=3306;User Id=" & R("UserName").ToString & ";Pwd=" & R("UserPassword").ToString & ";"
+                    Else
+                        SrvrConnectionString = "Server=" & R("ServerIPAddress").ToString & ";Port=3306;User Id=" & R("UserName").ToString & ";Pwd=" & R("UserPassword").ToString & ";"
+                    End If
                 Else
-                    SrvrConnectionString = "Data Source=" & DR("ServerIPAddress").ToString & "\SQLExpress;Integrated Security=SSPI;User Id=" & _
-                                           DR("UserName").ToString & ";Password=" & DR("UserPassword").ToString & ";"
+                    SrvrConnectionString = ""
                 End If
-            ElseIf DatabaseType = 2 Then
-                If CBool(DR("OnLocalComputer")) Then
-                    SrvrConnectionString = "Server=localhost;Port=3306;User Id=" & DR("UserName").ToString & ";Pwd=" & DR("UserPassword").ToString & ";"
-                Else
-                    SrvrConnectionString = "Server=" & DR("ServerIPAddress").ToString & ";Port=3306;User Id=" & DR("UserName").ToString & ";Pwd=" & DR("UserPassword").ToString & ";"
-                End If
-            Else
-                SrvrConnectionString = ""
             End If
-        End If
-        DR.Close()
-        Cn.Close()
+            R.Close()
+        End Using
+        C.Close()
     End Sub
 
     ''' <summary>
-    ''' Opens the company database SName on the engine of DatabaseType, sets the date formats of
-    ''' that engine and binds GSQLCmd, AccessCmd and MySQLCmd to it. The result is left in
-    ''' PassGo. With Msg True (opening from the list or at start-up) a database that cannot be
-    ''' opened, or that has no Users table, is reported with LMessage(28); with Msg False (reopening
-    ''' after a compaction, backup or restore) nothing is shown.
+    ''' Opens the company database SName on the engine of DatabaseType (server settings read
+    ''' afresh from ConnectionToServer), sets the date formats of that engine and binds GSQLCmd,
+    ''' AccessCmd and MySQLCmd to it. The result is left in PassGo. With Msg True (opening from
+    ''' the list or at start-up) a database that cannot be opened, or that has no Users table, is
+    ''' reported with LMessage(28); with Msg False (reopening after a compaction, backup or
+    ''' restore) nothing is shown.
     ''' </summary>
     Public Sub GeneralConnection(ByVal SName As String, ByVal Msg As Boolean)
         PassGo = False
+        If DatabaseType <> 1 Then Read_SrvrConnectionString()
         Try
             GSQLConnection.Close()
             AccessConnection.Close()
