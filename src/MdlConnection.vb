@@ -364,7 +364,7 @@ Module MdlConnection
         Try
             If DatabaseType = 0 Then
                 If GSQLConnection.State <> ConnectionState.Open Then GSQLConnection.Open()
-                Using C As New SqlCommand("EXEC sp_getapplock @Resource = @P0, @LockMode = 'Exclusive', @LockOwner = 'Session', @LockTimeout = 30000", GSQLConnection)
+                Using C As New SqlCommand("IF APPLOCK_MODE('public', @P0, 'Session') = 'NoLock' EXEC sp_getapplock @Resource = @P0, @LockMode = 'Exclusive', @LockOwner = 'Session', @LockTimeout = 30000", GSQLConnection)
                     C.Parameters.AddWithValue("@P0", "POS_" & DataName)
                     C.ExecuteNonQuery()
                 End Using
@@ -372,7 +372,8 @@ Module MdlConnection
                 If AccessConnection.State <> ConnectionState.Open Then AccessConnection.Open()
             ElseIf DatabaseType = 2 Then
                 If MySQLConnection.State <> ConnectionState.Open Then MySQLConnection.Open()
-                Using C As New MySql.Data.MySqlClient.MySqlCommand("SELECT GET_LOCK(@P0, 30)", MySQLConnection)
+                ' Taken once per connection, so that a single Close_Net frees it.
+                Using C As New MySql.Data.MySqlClient.MySqlCommand("SELECT IF(IS_USED_LOCK(@P0) = CONNECTION_ID(), 1, GET_LOCK(@P0, 30))", MySQLConnection)
                     C.Parameters.AddWithValue("@P0", "POS_" & DataName)
                     C.ExecuteScalar()
                 End Using
