@@ -628,7 +628,7 @@ Module MdlConnection
                     C.ExecuteNonQuery()
                 End Using
             Case 1
-                Using C As New OleDbCommand(Regex.Replace(SQL, "@P\d+", "?"), AccessConnection)
+                Using C As New OleDbCommand(Jet_Marks(SQL, Values.Length), AccessConnection)
                     For i As Integer = 0 To Values.Length - 1
                         C.Parameters.AddWithValue("@P" & i, Values(i))
                     Next
@@ -665,6 +665,12 @@ Module MdlConnection
         End Select
     End Sub
 
+    ' Jet binds values by position to ? marks.
+    Private Function Jet_Marks(ByVal SQL As String, ByVal Count As Integer) As String
+        If Count = 0 Then Return SQL
+        Return Regex.Replace(SQL, "@P\d+", "?")
+    End Function
+
     ''' <summary>
     ''' The rows of SQL from the company database, with values bound as in Run_SQL.
     ''' </summary>
@@ -679,7 +685,7 @@ Module MdlConnection
                     A.Fill(T)
                 End Using
             Case 1
-                Using A As New OleDbDataAdapter(Regex.Replace(SQL, "@P\d+", "?"), AccessConnection)
+                Using A As New OleDbDataAdapter(Jet_Marks(SQL, Values.Length), AccessConnection)
                     For i As Integer = 0 To Values.Length - 1
                         A.SelectCommand.Parameters.AddWithValue("@P" & i, Values(i))
                     Next
