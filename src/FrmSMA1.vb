@@ -98,7 +98,7 @@ Public Class FrmSMA1
             DT.Clear()
         End If
     End Sub
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As EventArgs)
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As EventArgs)
 
         T_NumRec = sender.TabIndex
         Me.DialogResult = DialogResult.OK

@@ -160,7 +160,7 @@ Public Class FrmSMA3
         DT.Clear()
 
     End Sub
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As System.EventArgs)
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ' FoFo is set before the checks, so it changes even when the form stays open.
         FoFo = sender.TabIndex

@@ -99,7 +99,7 @@ Public Class FrmSME1
         DT.Clear()
     End Sub
 
-    Public Sub ButtonHandler(ByVal sender As System.Windows.Forms.Button, ByVal e As System.EventArgs)
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         T_NumRec = sender.TabIndex
         DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()

@@ -97,7 +97,7 @@ Public Class FrmSME2
         Next
         DT.Clear()
     End Sub
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As System.EventArgs)
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         T_NumRec = sender.TabIndex
         DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()

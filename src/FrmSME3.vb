@@ -150,7 +150,7 @@ Public Class FrmSME3
     ''' FoFo always gets the table number. With xMain, T_NumRec gets the draft number or 0.
     ''' New_Edit(18) is True for a new order, or Users_CheckL(102) for an existing one.
     ''' </summary>
-    Public Sub ButtonHandler(ByVal sender As Button, ByVal e As System.EventArgs)
+    Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         FoFo = sender.TabIndex
         If xMain Then
             T_NumRec = sender.Tag
