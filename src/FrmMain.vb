@@ -1011,7 +1011,7 @@ Partial Public Class FrmMain
         ' The background is reloaded from back.jpg on every resize. Image.FromFile throws if the
         ' file is missing.
         Me.BackgroundImage = System.Drawing.Image.FromFile _
-        (Application.StartupPath & "\back.jpg")
+        (IO.Path.Combine(Application.StartupPath, "back.jpg"))
     End Sub
 
     ''' <summary>
