@@ -1,0 +1,90 @@
+Imports System.Reflection
+
+''' <summary>
+''' Drives the program's modal dialogs and message boxes the way a user would: steps queued here
+''' run from a timer on the test thread while a ShowDialog or MsgBox of the code under test waits.
+''' </summary>
+Public Class Ui
+    Private Shared ReadOnly Steps As New Queue(Of Func(Of Boolean))
+    Public Shared ReadOnly Messages As New List(Of String)
+    Private Shared ReadOnly Failures As New List(Of Exception)
+
+    ''' <summary>Waits for a visible form of type T, then runs act on it.</summary>
+    Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
+        Steps.Enqueue(Function()
+                          Dim F = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(x) x.Visible)
+                          If F Is Nothing Then Return False
+                          ' Posted, so that a dialog the action opens does not stop this timer.
+                          F.BeginInvoke(New Action(Sub()
+                                                       Try
+                                                           act(F)
+                                                       Catch ex As Exception
+                                                           Failures.Add(ex)
+                                                       End Try
+                                                   End Sub))
+                          Return True
+                      End Function)
+    End Sub
+
+    ''' <summary>Waits for a message box, keeps its text in Messages and answers it.</summary>
+    Public Shared Sub OnMessage(Optional ByVal answer As DialogResult = DialogResult.OK)
+        Steps.Enqueue(Function()
+                          Dim F = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm")
+                          If F Is Nothing Then Return False
+                          Messages.Add(MessageText(F))
+                          F.DialogResult = answer
+                          Return True
+                      End Function)
+    End Sub
+
+    Private Shared Function MessageText(ByVal F As Form) As String
+        For Each Fi In F.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic)
+            If Fi.FieldType Is GetType(String) AndAlso Fi.Name.ToLower().Contains("text") Then Return CStr(Fi.GetValue(F))
+        Next
+        Return F.Text
+    End Function
+
+    ''' <summary>
+    ''' Runs act, which may open modal dialogs, with the queued steps answering them. Fails when a
+    ''' step is left over or the dialogs do not close within the time.
+    ''' </summary>
+    Public Shared Sub Run(ByVal act As Action, Optional ByVal seconds As Integer = 60)
+        Dim Started = DateTime.Now
+        Dim Tick As New Timer With {.Interval = 50}
+        AddHandler Tick.Tick, Sub()
+                                  If Steps.Count > 0 Then
+                                      Try
+                                          If Steps.Peek()() Then Steps.Dequeue()
+                                      Catch ex As Exception
+                                          Steps.Clear()
+                                          Throw
+                                      End Try
+                                  ElseIf (DateTime.Now - Started).TotalSeconds > seconds Then
+                                      ' Nothing left to answer: close what still waits, so the test fails instead of hanging.
+                                      For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                          F.DialogResult = DialogResult.Cancel
+                                      Next
+                                  End If
+                              End Sub
+        Failures.Clear()
+        Tick.Start()
+        Try
+            act()
+            Pump()
+            Dim Left = Steps.Count
+            Steps.Clear()
+            If Failures.Count > 0 Then Throw New Exception("A dialog step failed", Failures(0))
+            Assert.True(Left = 0, Left & " dialog step(s) never ran")
+        Finally
+            Tick.Stop()
+            Tick.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>Lets queued window messages run, for forms shown without a modal loop.</summary>
+    Public Shared Sub Pump(Optional ByVal times As Integer = 5)
+        For I = 1 To times
+            Application.DoEvents()
+        Next
+    End Sub
+End Class
