@@ -62,6 +62,8 @@ Public Class FrmFilterE
         Dim F As String = DT.Rows(SField.SelectedIndex)("Field_Name").ToString
         Dim T As String = DT.Rows(SField.SelectedIndex)("Field_Type").ToString
         Dim V As String
+        ' A calculated field "expression AS Alias" is compared by its expression.
+        If InStrRev(F, " AS ", -1, CompareMethod.Text) > 0 Then F = Mid(F, 1, InStrRev(F, " AS ", -1, CompareMethod.Text) - 1)
         ' A plain column name is quoted for the engine; an expression goes in as it is.
         If Not F Like "*[!A-Za-z0-9_]*" Then
             If My_Sql Then F = "`" & F & "`" Else F = "[" & F & "]"

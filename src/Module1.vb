@@ -13,10 +13,20 @@ Module Module1
         Dim DS As New DataSet
         Read_To_DataSet("SELECT * FROM [List] WHERE [Table_Number] = " & Table_Number & " ORDER BY [Serial_Number]", "List", DS)
         STable = ""
+        Dim SField As String
+        Dim I As Integer
         For Each R As DataRow In DS.Tables("List").Rows
+            SField = R("Field_Name").ToString
+            I = InStrRev(SField, " AS ", -1, CompareMethod.Text)
             If STable <> "" Then STable &= ", "
-            STable &= "[" & R("Field_Name").ToString & "]"
-            Field_List.Items.Add(R("Field_Name").ToString)
+            If I > 0 Then
+                ' A calculated field "expression AS Alias" goes into the SELECT as written; its column is the alias.
+                STable &= SField
+                Field_List.Items.Add(Trim(Mid(SField, I + 4)))
+            Else
+                STable &= "[" & SField & "]"
+                Field_List.Items.Add(SField)
+            End If
             Caption1_List.Items.Add(R("Field_Caption1").ToString)
             Caption2_List.Items.Add(R("Field_Caption2").ToString)
             Width_List.Items.Add(Val(R("Field_Width").ToString).ToString)
