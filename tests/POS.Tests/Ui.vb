@@ -8,12 +8,14 @@ Public Class Ui
     Private Shared ReadOnly Steps As New Queue(Of Func(Of Boolean))
     Public Shared ReadOnly Messages As New List(Of String)
     Private Shared ReadOnly Failures As New List(Of Exception)
+    Private Shared ReadOnly Touched As New List(Of Form)
 
     ''' <summary>Waits for a visible form of type T, then runs act on it.</summary>
     Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
         Steps.Enqueue(Function()
                           Dim F = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(x) x.Visible)
                           If F Is Nothing Then Return False
+                          If Not Touched.Contains(F) Then Touched.Add(F)
                           ' Posted, so that a dialog the action opens does not stop this timer.
                           F.BeginInvoke(New Action(Sub()
                                                        Try
@@ -78,6 +80,12 @@ Public Class Ui
         Finally
             Tick.Stop()
             Tick.Dispose()
+            ' Closed dialogs are disposed here, newest first: left to Mono's finalizers at the end
+            ' of the run, an owned form lays out its owner after the owner's fonts are freed.
+            For I = Touched.Count - 1 To 0 Step -1
+                If Not Touched(I).Visible Then Touched(I).Dispose()
+            Next
+            Touched.Clear()
         End Try
     End Sub
 
