@@ -856,6 +856,8 @@ Module Module7
     ''' the totals and the names must be set before printing.
     ''' </summary>
     Private Sub PrintPageHandler_A1(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' A failing draw is skipped, so the rest of the receipt still prints.
         On Error Resume Next
         Dim SF5 As New Font("Tahoma", 8)
@@ -922,6 +924,8 @@ Module Module7
     ''' and t_Mensure from left to right, the reverse of the Arabic layout.
     ''' </summary>
     Private Sub PrintPageHandler_E1(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim SF5 As New Font("Tahoma", 8)
         Dim Font2 As New Font("Tahoma", 8, FontStyle.Bold)
@@ -975,6 +979,8 @@ Module Module7
     ''' height to it. The layout is 265 units wide, starting at x = 5.
     ''' </summary>
     Private Sub PrintPageHandler_A2(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
 
         ' A failing statement, such as a missing DataSet table, a database error or an unreadable
         ' logo file, is skipped and drawing carries on. The receipt can then come out with
@@ -1610,6 +1616,8 @@ Module Module7
     End Sub
 
     Private Sub PrintPageHandler_E2(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement, such as a missing DataSet table, a bad field value or a query
         ' error, is skipped silently and drawing carries on. A fault therefore shows up as a blank
         ' or partial section on the receipt, not as an exception.
@@ -2212,6 +2220,8 @@ Module Module7
     ''' refilled.
     ''' </summary>
     Private Sub PrintPageHandler_A3(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement is skipped and drawing resumes at the next one, so a failed query
         ' or missing column leaves gaps on the ticket instead of stopping the print.
         On Error Resume Next
@@ -2400,6 +2410,8 @@ Module Module7
     ''' printing starts. On Error Resume Next skips any failing statement and drawing carries on.
     ''' </summary>
     Private Sub PrintPageHandler_E3(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim hFont As Font
         Dim hFont_1 As Font
@@ -2704,6 +2716,8 @@ Module Module7
     ''' column runs from 5 to 55 and the item column from 55 to 270.
     ''' </summary>
     Private Sub PrintPageHandler_A4(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim SFont, SFont1, SFontB, SFontB1 As Font
         Dim My_Qty As Double = 0
@@ -2817,6 +2831,8 @@ Module Module7
     ''' to 270. With no right-to-left flag, Near means the left edge.
     ''' </summary>
     Private Sub PrintPageHandler_E4(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim SFont, SFont1, SFontB, SFontB1 As Font
         Dim My_Qty As Double = 0
@@ -2913,6 +2929,8 @@ Module Module7
     End Sub
 
     Private Sub PrintPageHandler_A5(ByVal sender As System.Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement, such as a missing header entry, a missing column or a null DS, is
         ' skipped and drawing carries on with the next line, so a bad value leaves a gap rather
         ' than stopping the print.
@@ -3096,6 +3114,8 @@ Module Module7
     End Sub
 
     Private Sub PrintPageHandler_E5(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any exception moves on to the next statement, so a failed draw, a missing "Stock_M"
         ' table or an unreadable logo leaves a gap in the slip instead of stopping the print job.
         On Error Resume Next
@@ -3291,6 +3311,8 @@ Module Module7
     End Sub
 
     Private Sub PrintPageHandler_A6(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim ionlhiln As System.Drawing.Font = New System.Drawing.Font("Tahoma", 8)
@@ -3330,6 +3352,8 @@ Module Module7
     End Sub
 
     Private Sub PrintPageHandler_E6(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim ionlhiln As System.Drawing.Font = New System.Drawing.Font("Tahoma", 8)
@@ -3365,6 +3389,8 @@ Module Module7
     ''' as printed in the database.
     ''' </summary>
     Private Sub PrintPageHandler_A7(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any statement that fails, such as a query or a missing column, is skipped and drawing
         ' continues with the next one.
         On Error Resume Next
@@ -3683,6 +3709,8 @@ Module Module7
     ''' shows only rows added since.
     ''' </summary>
     Private Sub PrintPageHandler_E7(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim TotalQty As Double = 0
         Dim RowHeight As Integer = 0
