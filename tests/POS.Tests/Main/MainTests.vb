@@ -35,6 +35,39 @@ Public Class MainTests
     End Sub
 
     <Theory, InlineData(0), InlineData(1)>
+    Public Sub StartShowsTheMainWindowOpensTheDefaultDatabaseAndAsksForSignIn(ByVal lang As Integer)
+        Using C As New Company(lang, False)
+            Dim Files = ""
+            Dim Program As Process = Nothing
+            SettingsExecute("Update [Files] Set [Type] = True Where [FileName] = '" & C.File & "'")
+            Try
+                ' The program as the start command runs it, on this display, in a process of its own.
+                Dim Info As New ProcessStartInfo("mono", "POS.exe") With {.WorkingDirectory = Application.StartupPath, .UseShellExecute = False}
+                Info.EnvironmentVariables("MONO_IOMAP") = "all"
+                Program = Process.Start(Info)
+                Dim Until = DateTime.Now.AddSeconds(60)
+                Do
+                    Threading.Thread.Sleep(500)
+                    Files = Windows()
+                Loop Until Files.Contains(If(lang = 0, "كلمة المرور ...", "Password ...")) Or DateTime.Now > Until Or Program.HasExited
+                Assert.Contains(If(lang = 0, "مجموعة البرامج المطورة - برنامج نقاط البيع", "The Developed Software Group ( Point Of Sale Program )"), Files)
+                Assert.Contains(If(lang = 0, "كلمة المرور ...", "Password ..."), Files)
+            Finally
+                If Program IsNot Nothing AndAlso Not Program.HasExited Then Program.Kill() : Program.WaitForExit()
+                SettingsExecute("Update [Files] Set [Type] = False Where [FileName] = '" & C.File & "'")
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The names of the windows on this display (xwininfo of x11-utils).</summary>
+    Private Shared Function Windows() As String
+        Dim P = Process.Start(New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        Dim S = P.StandardOutput.ReadToEnd()
+        P.WaitForExit()
+        Return S
+    End Function
+
+    <Theory, InlineData(0), InlineData(1)>
     Public Sub SignInSetsMenusAndToolbarByTheUsersRightsAndShowsUserAndDatabase(ByVal lang As Integer)
         Using C As New Company(lang)
             Assert.Equal(LMessage(0) & " < " & Company.User & " > - " & C.Name, M.Text)
