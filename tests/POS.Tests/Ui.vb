@@ -8,6 +8,7 @@ Public Class Ui
     Private Shared ReadOnly Steps As New Queue(Of Func(Of Boolean))
     Public Shared ReadOnly Messages As New List(Of String)
     Private Shared ReadOnly Failures As New List(Of Exception)
+    Private Shared ReadOnly Answered As New List(Of Form)
 
     ''' <summary>Waits for a visible form of type T, then runs act on it.</summary>
     Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
@@ -33,6 +34,7 @@ Public Class Ui
                           If F Is Nothing Then Return False
                           Messages.Add(MessageText(F))
                           F.DialogResult = answer
+                          Answered.Add(F)
                           Return True
                       End Function)
     End Sub
@@ -78,6 +80,12 @@ Public Class Ui
         Finally
             Tick.Stop()
             Tick.Dispose()
+            ' Mono leaves a message box undisposed and owned by the form it came from; finalized
+            ' at unload, that owner lays out its TextBoxes after GDI+ is gone and the run dies.
+            For Each F In Answered
+                F.Dispose()
+            Next
+            Answered.Clear()
         End Try
     End Sub
 
