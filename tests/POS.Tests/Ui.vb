@@ -61,8 +61,11 @@ Public Class Ui
                                           Steps.Clear()
                                           Throw
                                       End Try
-                                  ElseIf (DateTime.Now - Started).TotalSeconds > seconds Then
-                                      ' Nothing left to answer: close what still waits, so the test fails instead of hanging.
+                                  End If
+                                  If (DateTime.Now - Started).TotalSeconds > seconds Then
+                                      ' Out of time, whether a step still waits for a dialog that never comes or
+                                      ' nothing is left to answer: close what still waits, so the test fails
+                                      ' instead of hanging.
                                       For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                           F.DialogResult = DialogResult.Cancel
                                       Next

@@ -79,6 +79,18 @@ Friend Module CompanyUi
         CLose_DataBaseAccess(Cn)
     End Sub
 
+    ''' <summary>Puts a field of DataBase.Mdb's settings row back after a test changed it.</summary>
+    Public Sub SetSetting(ByVal field As String, ByVal value As Object)
+        Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
+        Cmd.Connection = Cn
+        Cmd.CommandText = "UPDATE ConnectionToServer SET [" & field & "] = ?"
+        Cmd.Parameters.Clear()
+        Cmd.Parameters.AddWithValue("@" & field, value)
+        Cmd.ExecuteNonQuery()
+        Cmd.Parameters.Clear()
+        CLose_DataBaseAccess(Cn)
+    End Sub
+
     ''' <summary>Asks FrmMain to open its default database again, as its first timer tick does.</summary>
     Public Sub SetDefOpen()
         GetType(FrmMain).GetField("Def_Open", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Company.Main, True)
