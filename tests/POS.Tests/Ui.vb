@@ -35,6 +35,7 @@ Public Class Ui
                           If F Is Nothing Then Return False
                           Messages.Add(MessageText(F))
                           F.DialogResult = answer
+                          Touched.Add(F)
                           Return True
                       End Function)
     End Sub
@@ -61,8 +62,11 @@ Public Class Ui
                                           Steps.Clear()
                                           Throw
                                       End Try
-                                  ElseIf (DateTime.Now - Started).TotalSeconds > seconds Then
-                                      ' Nothing left to answer: close what still waits, so the test fails instead of hanging.
+                                  End If
+                                  If (DateTime.Now - Started).TotalSeconds > seconds Then
+                                      ' Out of time, whether a step still waits for a dialog that never comes or
+                                      ' nothing is left to answer: close what still waits, so the test fails
+                                      ' instead of hanging.
                                       For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                           F.DialogResult = DialogResult.Cancel
                                       Next
@@ -80,8 +84,9 @@ Public Class Ui
         Finally
             Tick.Stop()
             Tick.Dispose()
-            ' Closed dialogs are disposed here, newest first: left to Mono's finalizers at the end
-            ' of the run, an owned form lays out its owner after the owner's fonts are freed.
+            ' Closed dialogs and answered message boxes are disposed here, newest first: left to
+            ' Mono's finalizers at the end of the run, an owned form lays out its owner after the
+            ' owner's fonts are freed.
             For I = Touched.Count - 1 To 0 Step -1
                 If Not Touched(I).Visible Then Touched(I).Dispose()
             Next
