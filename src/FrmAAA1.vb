@@ -269,7 +269,8 @@ Public Class FrmAAA1
                     If PassGo = True Then
                         Data_Delete("ACC_A", " Where [Number] = " & DG.Item(0, myrow.Index).Value)
                         Data_Delete("Stock_D", " Where [CodeA] = '" & Sql_Text(DG.Item(1, myrow.Index).Value & "") & "'")
-                        DG.Rows.RemoveAt(myrow.Index)
+                        ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                        CType(myrow.DataBoundItem, DataRowView).Delete()
                     Else
                         MsgBox("لا تستطيع حذف الحساب لوجود حسابات تابعة له", MsgBoxStyle.Exclamation, STitle)
                     End If

@@ -175,7 +175,8 @@ Public Class FrmAAE1
                     If PassGo Then
                         Data_Delete("ACC_A", " Where [Number] = " & DG.Item(0, Row.Index).Value)
                         Data_Delete("Stock_D", " Where [CodeA] = '" & Replace(DG.Item(1, Row.Index).Value & "", "'", "''") & "'")
-                        DG.Rows.RemoveAt(Row.Index)
+                        ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                        CType(Row.DataBoundItem, DataRowView).Delete()
                     Else
                         MsgBox("You can't delete the account for the existence of the accounts of subsidiary", MsgBoxStyle.Exclamation, STitle)
                     End If
