@@ -2437,6 +2437,8 @@ Partial Public Class FrmQUABELIX2
     End Sub
 
     Private Sub PrintPageHandler1(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim Fnt As New System.Drawing.Font("Tahoma", 8)
@@ -2487,6 +2489,8 @@ Partial Public Class FrmQUABELIX2
 
     Private Sub PrintPageHandler2(ByVal sender As Object, _
                              ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any statement that throws is skipped and drawing goes on with the next one, so a bad
         ' cell or a missing setting leaves a gap on the receipt instead of stopping the print.
         On Error Resume Next
@@ -2814,6 +2818,8 @@ Partial Public Class FrmQUABELIX2
 
 
     Private Sub PrintPageHandler3(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement is skipped and drawing continues with the next one.
         On Error Resume Next
         Dim font1, font2, font3 As Font
@@ -3028,6 +3034,8 @@ Partial Public Class FrmQUABELIX2
 
 #Region "PrintHandler"
     Private Sub PrintPageHandler4(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement, such as a lookup that returns no row, is skipped and drawing
         ' carries on, so the page is never aborted part way.
         On Error Resume Next
@@ -3262,6 +3270,8 @@ Partial Public Class FrmQUABELIX2
     ''' in pixels. On Error Resume Next skips any failing draw or lookup and keeps going.
     ''' </summary>
     Private Sub PrintPageHandler5(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim MyHeight As Integer = 0
         Dim fontN = New Drawing.Font("Tahoma", 8)
@@ -3438,6 +3448,8 @@ Partial Public Class FrmQUABELIX2
         e.HasMorePages = False
     End Sub
     Private Sub PrintPageHandler6(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim fontN = New Drawing.Font("Tahoma", 8)
         Dim fontBold = New Drawing.Font("Tahoma", 8, FontStyle.Bold)

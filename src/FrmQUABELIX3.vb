@@ -2356,6 +2356,8 @@ peachEnd:
     End Sub
 
     Private Sub PrintPageHandler1(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim Fnt As New System.Drawing.Font("Tahoma", 8)
@@ -2410,6 +2412,8 @@ peachEnd:
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As Object, _
     ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' From here on, any statement that fails is skipped and drawing carries on. A bad cell
         ' value or a failed database call leaves that item out instead of stopping the page.
         On Error Resume Next
@@ -2786,6 +2790,8 @@ COC1:
 
     Private Sub PrintPageHandler3(ByVal sender As Object, _
             ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
 
         ' Any statement that throws is skipped and the next one runs, so each later step must
         ' still make sense if an earlier one did nothing.
@@ -3035,6 +3041,8 @@ COC1:
     End Sub
 
     Private Sub PrintPageHandler4(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement is skipped and the next one runs, so a lookup that finds no row
         ' leaves that step undone while the ticket still prints.
         On Error Resume Next
@@ -3295,6 +3303,8 @@ COC1:
 
 
     Private Sub PrintPageHandler5(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' On Error Resume Next skips any statement that throws and carries on with the next one. A
         ' failed query or a bad grid cell leaves a gap on the slip rather than stopping the print.
         On Error Resume Next
@@ -3639,6 +3649,8 @@ COC1:
 
 
     Private Sub PrintPageHandler6(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing draw call is skipped and the rest of the slip still prints.
         On Error Resume Next
         Dim Front As New Font("Tahoma", 8)

@@ -2408,6 +2408,8 @@ Partial Public Class FrmSNE2
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub PrintPageHandler1(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim infoFont As Font = New Font("Tahoma", 8)
         Dim TitleFont As Font = New Font("Tahoma", 8, FontStyle.Bold)
@@ -2455,6 +2457,8 @@ Partial Public Class FrmSNE2
     ''' carried onto another page, because HasMorePages is always set to False.
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' An error on any line skips only that statement, and printing goes on with the next one.
         On Error Resume Next
         Dim SubH, Ser2, Ser3 As Double
@@ -2815,6 +2819,8 @@ Partial Public Class FrmSNE2
 
 #Region " Print "
     Private Sub PrintPageHandler3(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
 
         ' Any failing statement is skipped and drawing goes on, so one bad row does not stop the
         ' ticket.
@@ -3083,6 +3089,8 @@ Partial Public Class FrmSNE2
 
 
     Private Sub PrintPageHandler4(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement is skipped and the next one runs, so the page still prints when a
         ' lookup finds no row or a cell holds an unexpected value.
         On Error Resume Next
@@ -3324,6 +3332,8 @@ Partial Public Class FrmSNE2
 
 
     Private Sub PrintPageHandler5(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
 
         ' Any failing draw or stock lookup is skipped and the ticket keeps printing, so one bad
         ' row never stops the rest.
@@ -3500,6 +3510,8 @@ Partial Public Class FrmSNE2
 
     End Sub
     Private Sub PrintPageHandler6(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
 
         On Error Resume Next
         Dim a8, a7, a9 As Font

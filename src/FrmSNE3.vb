@@ -2271,6 +2271,8 @@ Partial Public Class FrmSNE3
 
 
     Private Sub PrintPageHandler1(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim myFont As New Font("Tahoma", 8)
         Dim Font2 As New Font("Tahoma", 8, FontStyle.Bold)
@@ -2320,6 +2322,8 @@ Partial Public Class FrmSNE3
 
 
     Private Sub PrintPageHandler2(sender As Object, e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing draw, file read or database call is passed over and the rest of the receipt
         ' still prints.
         On Error Resume Next
@@ -2773,6 +2777,8 @@ Partial Public Class FrmSNE3
 
     ''Print
     Private Sub PrintPageHandler3(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement is skipped and drawing goes on, so the page is still printed.
         On Error Resume Next
         Dim aFont As Font
@@ -2992,6 +2998,8 @@ Partial Public Class FrmSNE3
 
 
     Private Sub PrintPageHandler4(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any statement that throws is skipped and drawing goes on, so a failed lookup or cast
         ' below leaves a partial ticket rather than ending the print.
         On Error Resume Next
@@ -3217,6 +3225,8 @@ Partial Public Class FrmSNE3
         ''' page units, from the top.
         ''' </summary>
         Private Sub PrintPageHandler5(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+            ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+            e.Graphics.PageUnit = GraphicsUnit.Point
 
             ' A statement that throws is skipped and drawing goes on, so a failed read or an odd
             ' grid value leaves a gap instead of stopping the print.
@@ -3532,6 +3542,8 @@ NextRec:
         End Sub
 
     Private Sub PrintPageHandler6(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim DefaultFont As New Font("Tahoma", 8)
         Dim BoldFont As New Font("Tahoma", 8, FontStyle.Bold)
