@@ -15,7 +15,8 @@ Module Module1
         STable = ""
         For Each R As DataRow In DS.Tables("List").Rows
             If STable <> "" Then STable &= ", "
-            STable &= "[" & R("Field_Name").ToString & "]"
+            ' A computed column (e.g. "Sum(QtyIn) AS SQtyIn") goes in as written, a plain name bracketed.
+            If R("Field_Name").ToString Like "*[( ]*" Then STable &= R("Field_Name").ToString Else STable &= "[" & R("Field_Name").ToString & "]"
             Field_List.Items.Add(R("Field_Name").ToString)
             Caption1_List.Items.Add(R("Field_Caption1").ToString)
             Caption2_List.Items.Add(R("Field_Caption2").ToString)
