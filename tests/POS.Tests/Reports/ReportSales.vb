@@ -13,6 +13,7 @@ Public Class ReportSales
 
     ''' <summary>Two products: P1 Burger (Food, price 10, cost 4) and P2 Cola (Drinks, price 2, cost 0.5).</summary>
     Public Shared Sub AddProducts(ByVal C As Company)
+        C.Query("INSERT INTO Stock_W (Code, Name) VALUES ('1', 'Food'), ('2', 'Drinks')")
         C.Query("INSERT INTO Stock_A (Code, NameA, NameE, NoPec, NoPecE, Gather, SGroup, Type1, NumType, DefType, Sale01, Pur01, Money, RMoney, SP) VALUES " &
                 "('P1', 'Burger', 'Burger', 'مخزنية', 'Stock', 0, 'Food', 'Piece', 1, 0, 10, 4, 'Dollar', '$', 0), " &
                 "('P2', 'Cola', 'Cola', 'مخزنية', 'Stock', 0, 'Drinks', 'Piece', 1, 0, 2, 0.5, 'Dollar', '$', 0)")
