@@ -6,6 +6,8 @@ Public Class PosTableTests
     Public Shared Function ReportsCompany(ByVal lang As Integer, Optional ByVal sales As Boolean = True) As Company
         Dim C As New Company(lang)
         C.Query("UPDATE Constants SET Check15 = 1")
+        ' Printer 1 (receipts) is the CUPS PDF printer.
+        C.Query("UPDATE Others SET Text01 = 'PDF'")
         C.Open()
         Assert.True(Company.Main.ReportsMenu.Visible Or Users_Check(15))
         If sales Then ReportSales.DaySales(C, Today)
