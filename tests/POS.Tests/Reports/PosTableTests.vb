@@ -47,4 +47,140 @@ Public Class PosTableTests
             Assert.Equal({"9|9|120|72|30|18", "3|40", "1|6"}, Seen.ToArray())
         End Using
     End Sub
+    ''' <summary>Runs act with the flag SAMER22 (Edit, Delete, Collect, Renumber of the POS table), which nothing in the program sets.</summary>
+    Private Shared Sub With_SAMER22(ByVal act As Action)
+        SAMER22 = True
+        Try
+            act()
+        Finally
+            SAMER22 = False
+        End Try
+    End Sub
+
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub FindInvoiceByDateAndDailyNumberOpensItInItsPosScreen(ByVal lang As Integer)
+        ' Without option C15 the toolbar's POS button opens the search by daily number.
+        Using C As New Company(lang)
+            ReportSales.DaySales(C, Today)
+            Dim Seen As New List(Of String)
+            ' Daily number 4 is the day's first takeaway invoice (2 Burgers, 2 Colas: 24).
+            Rpt.OnForm(Of FrmIAA23, FrmIAE23)(lang, Sub(F)
+                                                        Rpt.G(F, "NumInv").Text = "4"
+                                                        Rpt.G(F, "CmdOk").PerformClick()
+                                                    End Sub)
+            Rpt.OnForm(Of FrmQUABELIX2, FrmSNE2)(lang, Sub(F)
+                                                           Seen.Add(F.GetType().Name & "|" & Val(Rpt.G(F, "Total").Text))
+                                                           F.Close()
+                                                       End Sub)
+            Ui.Run(Sub() Company.Main.ToolS1.PerformClick())
+            ' OK closes the search (its DialogResult); an unknown number is told.
+            Rpt.OnForm(Of FrmIAA23, FrmIAE23)(lang, Sub(F)
+                                                        Rpt.G(F, "NumInv").Text = "99"
+                                                        Rpt.G(F, "CmdOk").PerformClick()
+                                                    End Sub)
+            Ui.OnMessage()
+            Ui.Messages.Clear()
+            Ui.Run(Sub() Company.Main.ToolS1.PerformClick())
+            Assert.Equal({If(lang = 0, "FrmQUABELIX2", "FrmSNE2") & "|24"}, Seen.ToArray())
+            Assert.Equal(1, Ui.Messages.Count)
+        End Using
+    End Sub
+
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub PosTableOpensAnInvoiceInItsPosScreen(ByVal lang As Integer)
+        Using C = ReportsCompany(lang)
+            Dim Seen As New List(Of String)
+            ' Delivery only: its first invoice is the cash one of 26.
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F)
+                                                      Dim DG As DataGridView = Rpt.G(F, "DG")
+                                                      DG.CurrentCell = DG.Rows(0).Cells(1)
+                                                      Rpt.G(F, "P04").PerformClick()
+                                                  End Sub)
+            Rpt.OnForm(Of FrmQUABELIX3, FrmSNE3)(lang, Sub(F)
+                                                           Seen.Add(F.GetType().Name & "|" & Val(Rpt.G(F, "Total").Text))
+                                                           F.Close()
+                                                       End Sub)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) F.Close())
+            With_SAMER22(Sub() Ui.Run(Sub() Company.Main.MenuS13.PerformClick()))
+            Assert.Equal({If(lang = 0, "FrmQUABELIX3", "FrmSNE3") & "|26"}, Seen.ToArray())
+        End Using
+    End Sub
+
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub PosTableDeletesTheSelectedInvoice(ByVal lang As Integer)
+        Using C = ReportsCompany(lang)
+            Dim Seen As New List(Of String)
+            Dim Gone As Long = 0
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F)
+                                                      Dim DG As DataGridView = Rpt.G(F, "DG")
+                                                      DG.ClearSelection()
+                                                      DG.Rows(0).Selected = True
+                                                      Gone = CLng(DG.Rows(0).Cells(0).Value)
+                                                      Rpt.G(F, "P03").PerformClick()
+                                                      Seen.Add(Rpt.Snap(F, "TQty", "STotal"))
+                                                      F.Close()
+                                                  End Sub)
+            With_SAMER22(Sub() Ui.Run(Sub() Company.Main.MenuS14.PerformClick()))
+            ' The first invoice (eat-in cash, 22) is gone with its lines and price rows.
+            Assert.Equal({"8|8|98"}, Seen.ToArray())
+            Assert.Equal(8L, CLng(C.Scalar("SELECT Count(*) FROM Stock_F")))
+            Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_G WHERE Number = " & Gone)))
+            Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_D WHERE NumInv = " & Gone)))
+        End Using
+    End Sub
+
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub CollectMergesTheDaysLikeInvoices(ByVal lang As Integer)
+        Using C = ReportsCompany(lang)
+            ' A second takeaway cash invoice (1 Burger: 10) joins the first (24) when collected.
+            ReportSales.Sell(9, Today, "Cash", {ReportSales.Burger, 1, 10})
+            Dim Seen As New List(Of String)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F)
+                                                      Seen.Add(Rpt.Snap(F, "TQty", "STotal", "TCash"))
+                                                      Rpt.G(F, "P10").PerformClick()
+                                                  End Sub)
+            Rpt.OnForm(Of FrmCollA, FrmCollE)(lang, Sub(F) Rpt.G(F, "CmdOk").PerformClick())
+            Ui.OnMessage(DialogResult.Yes)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F)
+                                                      Seen.Add(Rpt.Snap(F, "TQty", "STotal", "TCash"))
+                                                      F.Close()
+                                                  End Sub)
+            With_SAMER22(Sub() Ui.Run(Sub() Company.Main.MenuS12.PerformClick()))
+            Assert.Equal({"4|4|50|34", "3|3|50|34"}, Seen.ToArray())
+            Assert.Equal(34.0, CDbl(C.Scalar("SELECT SolNet FROM Stock_F WHERE CodeInv = 9 And PayE = 'Cash' And Send = 1")))
+            ' The Burger lines join into one of 3; the 2 Colas stay.
+            Assert.Equal("3|2", String.Join("|", C.Query("SELECT G.Qty FROM Stock_G G JOIN Stock_F F ON F.Number = G.Number WHERE F.CodeInv = 9 And F.PayE = 'Cash' And F.Send = 1 ORDER BY G.Code").Rows.Cast(Of DataRow).Select(Function(R) CStr(R(0)))))
+        End Using
+    End Sub
+
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub RenumberGivesThePosInvoicesConsecutiveNumbers(ByVal lang As Integer)
+        Using C = ReportsCompany(lang)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) Rpt.G(F, "P11").PerformClick())
+            Ui.OnMessage(DialogResult.Yes)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) F.Close())
+            ' Paid and held orders are numbered apart when saved, so numbers repeat.
+            Assert.NotEqual(9L, CLng(C.Scalar("SELECT Count(DISTINCT NumB) FROM Stock_F")))
+            With_SAMER22(Sub() Ui.Run(Sub() Company.Main.MenuS14.PerformClick()))
+            Dim T = C.Query("SELECT NumB FROM Stock_F ORDER BY Number")
+            Assert.Equal("1,2,3,4,5,6,7,8,9", String.Join(",", T.Rows.Cast(Of DataRow).Select(Function(R) CStr(R(0)))))
+        End Using
+    End Sub
+
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub PosTableReportShowsTheListedInvoices(ByVal lang As Integer)
+        Using C = ReportsCompany(lang)
+            Dim Seen As New List(Of String)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) Rpt.G(F, "P05").PerformClick())
+            Ui.OnForm(Of FrmReport)(Sub(F)
+                                        Dim T = Rpt.Viewer_Table(F)
+                                        Seen.Add(T.Rows.Count & "|" & T.Rows.Cast(Of DataRow).Sum(Function(R) CDbl(R("SolNet"))))
+                                        F.Close()
+                                    End Sub)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) F.Close())
+            Ui.Run(Sub() Company.Main.MenuS11.PerformClick())
+            ' Eat in only: 22 + 10 + 6.
+            Assert.Equal({"3|38"}, Seen.ToArray())
+        End Using
+    End Sub
 End Class

@@ -70,6 +70,15 @@ Public Class ReportSales
         Next
     End Sub
 
+    ''' <summary>
+    ''' Logs a line deleted from saved invoice NumRec the way the POS screens' CmdDel does
+    ''' (FrmSNE2.vb CmdDel_Click): a Stock_M row with who deleted it and when.
+    ''' </summary>
+    Public Shared Sub Cancel_Line(ByVal NumRec As Long, ByVal Name As String, ByVal Qty As Double, ByVal UPrice As Double)
+        Dim Who As String = " - " & Format(Today, "dd/MM/yyyy") & "-" & Now.Hour & ":" & Now.Minute
+        Data_Insert("Stock_M", "[Number], [Num], [Name], [Qty], [UPrice], [Total], [Note]", NumRec & ", 0, '" & Name & "', " & Qty & ", " & UPrice & ", " & Qty * UPrice & ", '" & Who & "'")
+    End Sub
+
     Private Shared Function Company_Row(ByVal SQL As String) As DataRow
         Dim DS As New DataSet
         Read_To_DataSet(SQL, "T", DS)
