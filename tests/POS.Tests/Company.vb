@@ -99,6 +99,7 @@ Public Class Company
         For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) Not TypeOf x Is FrmMain).ToList()
             F.Close()
         Next
+        Ui.Dispose_Shown()
         GSQLConnection.Close()
         AccessConnection.Close()
         MySQLConnection.Close()
@@ -109,6 +110,9 @@ Public Class Company
                 C.ExecuteNonQuery()
             End Using
         End Using
+        ' Each company's connection string has its own pool: free the idle connections, so that a
+        ' long run does not reach the server's connection limit.
+        MySqlConnection.ClearAllPools()
         Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
         Cmd.Connection = Cn
         Cmd.CommandText = "Delete From [Files] Where [FileName] = ?"

@@ -8,12 +8,26 @@ Public Class Ui
     Private Shared ReadOnly Steps As New Queue(Of Func(Of Boolean))
     Public Shared ReadOnly Messages As New List(Of String)
     Private Shared ReadOnly Failures As New List(Of Exception)
+    Private Shared ReadOnly Shown As New List(Of Form)
+
+    ''' <summary>
+    ''' Disposes the screens the steps acted on, latest first, once closed. A screen shown with
+    ''' ShowDialog is closed but not disposed; left to the finalizer, it lays out its owner after
+    ''' that owner is gone, which throws under Mono and ends the run.
+    ''' </summary>
+    Public Shared Sub Dispose_Shown()
+        For I = Shown.Count - 1 To 0 Step -1
+            If Not Shown(I).Visible And Not Shown(I).IsDisposed Then Shown(I).Dispose()
+        Next
+        Shown.Clear()
+    End Sub
 
     ''' <summary>Waits for a visible form of type T, then runs act on it.</summary>
     Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
         Steps.Enqueue(Function()
                           Dim F = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(x) x.Visible)
                           If F Is Nothing Then Return False
+                          If Not Shown.Contains(F) Then Shown.Add(F)
                           ' Posted, so that a dialog the action opens does not stop this timer.
                           F.BeginInvoke(New Action(Sub()
                                                        Try
