@@ -141,10 +141,12 @@ Public Class PosTableTests
                                                   End Sub)
             Rpt.OnForm(Of FrmCollA, FrmCollE)(lang, Sub(F) Rpt.G(F, "CmdOk").PerformClick())
             Ui.OnMessage(DialogResult.Yes)
-            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F)
-                                                      Seen.Add(Rpt.Snap(F, "TQty", "STotal", "TCash"))
-                                                      F.Close()
-                                                  End Sub)
+            ' The table is read again once the collecting dialog has closed.
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) Rpt.When_(Function() Not Application.OpenForms.OfType(Of FrmCollA).Any() And Not Application.OpenForms.OfType(Of FrmCollE).Any(),
+                                                                   Sub()
+                                                                       Seen.Add(Rpt.Snap(F, "TQty", "STotal", "TCash"))
+                                                                       F.Close()
+                                                                   End Sub))
             With_SAMER22(Sub() Ui.Run(Sub() Company.Main.MenuS12.PerformClick()))
             Assert.Equal({"4|4|50|34", "3|3|50|34"}, Seen.ToArray())
             Assert.Equal(34.0, CDbl(C.Scalar("SELECT SolNet FROM Stock_F WHERE CodeInv = 9 And PayE = 'Cash' And Send = 1")))

@@ -48,6 +48,18 @@ Public Class Rpt
         Return Nothing
     End Function
 
+    ''' <summary>Runs act once cond holds, polling on the UI thread (for a step that must wait for a dialog to finish).</summary>
+    Public Shared Sub When_(ByVal cond As Func(Of Boolean), ByVal act As Action)
+        Dim T As New Timer With {.Interval = 100}
+        AddHandler T.Tick, Sub()
+                               If Not cond() Then Return
+                               T.Stop()
+                               T.Dispose()
+                               act()
+                           End Sub
+        T.Start()
+    End Sub
+
     ''' <summary>Sets a past date range with no invoices on a report screen and refreshes it.</summary>
     Public Shared Sub Empty_Range(ByVal F As Object)
         G(F, "FDate").Value = Today.AddDays(-30)
