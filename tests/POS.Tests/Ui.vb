@@ -10,6 +10,20 @@ Public Class Ui
     Private Shared ReadOnly Failures As New List(Of Exception)
     Private Shared ReadOnly Touched As New List(Of Form)
 
+    ''' <summary>
+    ''' Disposes the screens the steps acted on, latest first, once closed. A screen shown with
+    ''' ShowDialog is closed but not disposed; left to the finalizer, it lays out its owner after
+    ''' that owner is gone, which throws under Mono and ends the run.
+    ''' </summary>
+    Public Shared Sub Dispose_Shown()
+        For I = Touched.Count - 1 To 0 Step -1
+            If Not Touched(I).Visible Then
+                If Not Touched(I).IsDisposed Then Touched(I).Dispose()
+                Touched.RemoveAt(I)
+            End If
+        Next
+    End Sub
+
     ''' <summary>Waits for a visible form of type T, then runs act on it.</summary>
     Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
         Steps.Enqueue(Function()
@@ -84,13 +98,7 @@ Public Class Ui
         Finally
             Tick.Stop()
             Tick.Dispose()
-            ' Closed dialogs and answered message boxes are disposed here, newest first: left to
-            ' Mono's finalizers at the end of the run, an owned form lays out its owner after the
-            ' owner's fonts are freed.
-            For I = Touched.Count - 1 To 0 Step -1
-                If Not Touched(I).Visible Then Touched(I).Dispose()
-            Next
-            Touched.Clear()
+            Dispose_Shown()
         End Try
     End Sub
 

@@ -51,7 +51,8 @@ Public Class ReportSales
         If PayE = "Cash" Then SolD = Total : SolPay = Total
         If PayE = "Credit" Then SolPay = Total
         Dim SSend As String = If(Send, "مرحل", "غير مرحل")
-        Data_UpDate("Stock_F", "[NumB] = " & NumB & ", [CodeInv] = " & CodeInv & ", [Date] = '" & Format(Day, S_Date) & "', [NumInv] = '" & NumInv & "', [NumOrder] = '12:0', [NoInv] = 'نقاط البيع', [NoInvE] = 'POS Cash', [Total] = " & Total & ", [SolNet] = " & Total & ", [SolH] = 0, [SolD] = " & SolD & ", [SolPay] = " & SolPay & ", [SolRet] = " & SolGG & ", [MVAT] = 0, [Discount] = 0, [Payment] = 0, [SolOther] = 0, [Money] = 'Dollar', [RMoney] = '$', [SolM] = 1, [NumCode] = 0, [Code] = '', [Name] = '', [NCustomer] = 0, [CCode] = '', [Customer] = '', [TSale] = 'مبيع سفري', [TSaleE] = 'Takeaway Price', [PayTime] = " & Val(PayTime) & ", [TPayE] = 'Shift 1', [Pay] = '0', [TPay] = 'وردية 1', [Note] = '', [SalesMan] = '', [Audit] = " & Change_To_String(False) & ", [Send] = " & Change_To_String(Send) & ", [SSend] = '" & SSend & "', [PayE] = '" & If(Send, PayE, "Cash") & "', [SSendE] = '" & To_English(SSend) & "', [SP] = " & Change_To_String(False) & ", [UserName] = '" & Users_UserName & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+        Dim TSaleE As String = {"Eat in Price", "Takeaway Price", "Delivery Price"}(CodeInv - 8)
+        Data_UpDate("Stock_F", "[NumB] = " & NumB & ", [CodeInv] = " & CodeInv & ", [Date] = '" & Format(Day, S_Date) & "', [NumInv] = '" & NumInv & "', [NumOrder] = '12:0', [NoInv] = 'نقاط البيع', [NoInvE] = 'POS Cash', [Total] = " & Total & ", [SolNet] = " & Total & ", [SolH] = 0, [SolD] = " & SolD & ", [SolPay] = " & SolPay & ", [SolRet] = " & SolGG & ", [MVAT] = 0, [Discount] = 0, [Payment] = 0, [SolOther] = 0, [Money] = 'Dollar', [RMoney] = '$', [SolM] = 1, [NumCode] = 0, [Code] = '', [Name] = '', [NCustomer] = 0, [CCode] = '', [Customer] = '', [TSale] = '" & To_Arabic(TSaleE) & "', [TSaleE] = '" & TSaleE & "', [PayTime] = " & Val(PayTime) & ", [TPayE] = 'Shift 1', [Pay] = '0', [TPay] = 'وردية 1', [Note] = '', [SalesMan] = '', [Audit] = " & Change_To_String(False) & ", [Send] = " & Change_To_String(Send) & ", [SSend] = '" & SSend & "', [PayE] = '" & If(Send, PayE, "Cash") & "', [SSendE] = '" & To_English(SSend) & "', [SP] = " & Change_To_String(False) & ", [UserName] = '" & Users_UserName & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
         Return NumRec
     End Function
 
@@ -67,6 +68,15 @@ Public Class ReportSales
             Sell(CodeInv, Day, "Credit", {Burger, 1, 10})
             Sell(CodeInv, Day, "", {Cola, 3, 2})
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Logs a line deleted from saved invoice NumRec the way the POS screens' CmdDel does
+    ''' (FrmSNE2.vb CmdDel_Click): a Stock_M row with who deleted it and when.
+    ''' </summary>
+    Public Shared Sub Cancel_Line(ByVal NumRec As Long, ByVal Name As String, ByVal Qty As Double, ByVal UPrice As Double)
+        Dim Who As String = " - " & Format(Today, "dd/MM/yyyy") & "-" & Now.Hour & ":" & Now.Minute
+        Data_Insert("Stock_M", "[Number], [Num], [Name], [Qty], [UPrice], [Total], [Note]", NumRec & ", 0, '" & Name & "', " & Qty & ", " & UPrice & ", " & Qty * UPrice & ", '" & Who & "'")
     End Sub
 
     Private Shared Function Company_Row(ByVal SQL As String) As DataRow
