@@ -269,7 +269,8 @@ Public Class FrmAAA5
 
                     If PassGo Then
                         Data_Delete("ACC_B", " Where [Number] = " & DG(0, Xrow.Index).Value)
-                        DG.Rows.RemoveAt(Xrow.Index)
+                        ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                        CType(Xrow.DataBoundItem, DataRowView).Delete()
                     Else
                         MsgBox("لا تستطيع حذف الزبون لوجود زبائن تابعة له", MsgBoxStyle.Exclamation, STitle)
                     End If

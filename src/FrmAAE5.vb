@@ -293,7 +293,8 @@ Public Partial Class FrmAAE5
                     End If
                     If PassGo = True Then
                         Call Data_Delete("ACC_B", " Where [Number] = " & DG.Item(0, WRows.Index).Value)
-                        DG.Rows.RemoveAt(WRows.Index)
+                        ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                        CType(WRows.DataBoundItem, DataRowView).Delete()
                     Else
                         MsgBox("You can't delete the customer for the existence of the customers of subsidiary", MsgBoxStyle.Exclamation, STitle)
                     End If

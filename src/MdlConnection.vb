@@ -566,6 +566,7 @@ Module MdlConnection
     Public Function Add_Rec_Empty(ByVal Kind As Integer, ByVal STable As String) As Long
         Dim Flags As New List(Of String)
         Dim Texts As New List(Of String)
+        Dim Zeros As New List(Of String)
         Select Case Kind
             Case 1 : Flags.AddRange({"Gather", "DefType", "SP"})
             Case 2
@@ -581,7 +582,10 @@ Module MdlConnection
             Case 15
                 For g As Integer = 1 To 100 : Flags.Add("U" & g) : Next
             Case 17 : Texts.Add("Code")
-            Case 19 : Flags.AddRange({"NoName", "SP"})
+            Case 19
+                Flags.AddRange({"NoName", "SP"})
+                ' The customers lists and lookups show only rows with Allow = 0, which the card never sets.
+                Zeros.Add("Allow")
             Case Else : Texts.Add("UserName")
         End Select
         Dim Fields As New List(Of String)
@@ -591,6 +595,9 @@ Module MdlConnection
         Next
         For Each F As String In Texts
             Fields.Add("[" & F & "]") : SValues.Add("''")
+        Next
+        For Each F As String In Zeros
+            Fields.Add("[" & F & "]") : SValues.Add("0")
         Next
         Dim SQL As String = "INSERT INTO [" & STable & "] (" & String.Join(", ", Fields) & ") VALUES (" & String.Join(", ", SValues) & ")"
         Select Case DatabaseType

@@ -65,7 +65,7 @@ Public Class Cards
                 Return
             End If
         Next
-        Throw New Exception(text & " is not in the list of " & F.Name)
+        Throw New Exception(text & " is not in the list of " & F.Name & ": " & String.Join(", ", Column(F, col)))
     End Sub
 
     ''' <summary>
