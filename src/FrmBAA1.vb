@@ -315,7 +315,8 @@ Public Class FrmBAA1
                     Data_Delete("Stock_D", " Where [CodeB] = '" & SqlText(DG.Item(1, Row.Index).Value) & "'")
                     ' Only the grid row is removed; no requery follows, so the count is recomputed
                     ' below.
-                    DG.Rows.RemoveAt(Row.Index)
+                    ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                    CType(Row.DataBoundItem, DataRowView).Delete()
                 Else
                     MsgBox("لا تستطيع حذف مادة مرتبط بعمليات حسابية", vbExclamation, STitle)
                 End If

@@ -290,7 +290,8 @@ Public Class FrmBAE1
                     Data_Delete("Stock_C", " Where [Number] = " & DG.Item(0, row.Index).Value)
                     Data_Delete("Stock_C", " Where [NumCode] = " & DG.Item(0, row.Index).Value)
                     Data_Delete("Stock_D", " Where [CodeB] = '" & Sql_Text(DG.Item(1, row.Index).Value & "") & "'")
-                    DG.Rows.RemoveAt(row.Index)
+                    ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                    CType(row.DataBoundItem, DataRowView).Delete()
                 Else
                     MsgBox("You can't delete a product related with journal entry", MsgBoxStyle.Exclamation, STitle)
                 End If
