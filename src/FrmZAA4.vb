@@ -216,7 +216,8 @@ Public Class FrmZAA4
                 ' Each selected row is deleted by its Number in column 0 while the connection
                 ' opened by Open_Net is in use.
                 Data_Delete("Phones", " Where [Number] = " & DG.Item(0, SR.Index).Value)
-                DG.Rows.RemoveAt(SR.Index)
+                ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                CType(SR.DataBoundItem, DataRowView).Delete()
                 Application.DoEvents()
             Next
             Cursor = Cursors.Default

@@ -173,7 +173,8 @@ Public Class FrmZAE4
             Call Open_Net()
             For Each Row As DataGridViewRow In DG.SelectedRows
                 Call Data_Delete("Phones", " Where [Number] = " & DG.Item(0, Row.Index).Value)
-                DG.Rows.RemoveAt(Row.Index)
+                ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                CType(Row.DataBoundItem, DataRowView).Delete()
                 System.Windows.Forms.Application.DoEvents()
             Next
             Me.Cursor = Cursors.Default
