@@ -40,6 +40,12 @@ Public Class Cards
         DirectCast(Item(F, name), Control).Text = value
     End Sub
 
+    ''' <summary>Raises KeyDown on the named control of F, as a key pressed in it does.</summary>
+    Public Shared Sub Key(ByVal F As Form, ByVal name As String, ByVal k As Keys)
+        Dim C = DirectCast(Item(F, name), Control)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(C, {New KeyEventArgs(k)})
+    End Sub
+
     Public Shared Function Grid(ByVal F As Form) As DataGridView
         Return DirectCast(Item(F, "DG"), DataGridView)
     End Function
