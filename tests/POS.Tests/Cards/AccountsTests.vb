@@ -73,4 +73,46 @@ Public Class AccountsTests
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM ACC_A WHERE Name = ''")))
         End Using
     End Sub
+    ''' <summary>
+    ''' A code that another account has is refused and replaced by a free one; renaming an account
+    ''' carries its new code and name to the invoices and price history that name it.
+    ''' </summary>
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub DuplicateCodeIsRefusedAndARenameReachesTheInvoices(ByVal lang As Integer)
+        Using C As New Company(lang)
+            Cards.Exec(C, "INSERT INTO ACC_A (Code, Name, CodeR, NoName, Gift, SP, Tools) VALUES ('1', 'Cash', '', 0, 0, 0, 0), ('2', 'Bank', '', 0, 0, 0, 0)")
+            Dim Cash = CLng(C.Scalar("SELECT Number FROM ACC_A WHERE Code = '1'"))
+            Cards.Exec(C, "INSERT INTO Stock_F (Number, CodeInv, NumCode, Code, Name, Audit, Send, SP) VALUES (1, 9, " & Cash & ", '1', 'Cash', 0, 1, 0)")
+            Cards.Exec(C, "INSERT INTO Stock_D (NumInv, CodeA, CodeB, UPrice) VALUES (1, '1', 'P1', 5)")
+            Dim Proposed As String = Nothing
+            Ui.Messages.Clear()
+            Cards.OnForm(Of FrmAAA1, FrmAAE1)(lang, Sub(F)
+                                                        Cards.SelectRow(F, 2, "Cash")
+                                                        Cards.Click(F, "P04")
+                                                    End Sub)
+            Cards.OnForm(Of FrmANA1, FrmANE1)(lang, Sub(F)
+                                                        Cards.SetText(F, "SCode", "2")
+                                                        Cards.Click(F, "CmdSave")
+                                                    End Sub)
+            Ui.OnMessage()
+            Cards.OnForm(Of FrmANA1, FrmANE1)(lang, Sub(F)
+                                                        Proposed = Cards.Item(F, "SCode").Text
+                                                        Cards.SetText(F, "SCode", "7")
+                                                        Cards.SetText(F, "SName", "Cash Box")
+                                                        Cards.Click(F, "CmdSave")
+                                                        Cards.Click(F, "CmdExit")
+                                                    End Sub)
+            Cards.OnForm(Of FrmAAA1, FrmAAE1)(lang, Sub(F) Cards.Click(F, "P01"))
+            Cards.Run(Sub() Company.Main.MenuA1.PerformClick())
+
+            Assert.Equal(1, Ui.Messages.Count)
+            Assert.NotEqual("2", Proposed)
+            Assert.Equal("Bank", CStr(C.Scalar("SELECT Name FROM ACC_A WHERE Code = '2'")))
+            Assert.Equal("Cash Box", CStr(C.Scalar("SELECT Name FROM ACC_A WHERE Number = " & Cash)))
+            Assert.Equal("7|Cash Box", CStr(C.Scalar("SELECT concat(Code, '|', Name) FROM Stock_F")))
+            Assert.Equal("7", CStr(C.Scalar("SELECT CodeA FROM Stock_D")))
+        End Using
+    End Sub
 End Class
