@@ -15,7 +15,7 @@ Public Class AccountsTests
                                                         Before = Cards.Column(F, 2)
                                                         Cards.Click(F, "P05")
                                                     End Sub)
-            ' Saving without a name is refused with a message.
+            ' Saving without a name is refused with a message; the first account is saved with an empty code.
             Cards.OnForm(Of FrmANA1, FrmANE1)(lang, Sub(F)
                                                         Cards.SetText(F, "SName", "")
                                                         Cards.Click(F, "CmdSave")
@@ -23,6 +23,7 @@ Public Class AccountsTests
             Ui.OnMessage()
             Cards.OnForm(Of FrmANA1, FrmANE1)(lang, Sub(F)
                                                         Cards.SetText(F, "SName", "Account One")
+                                                        Cards.SetText(F, "SCode", "")
                                                         Cards.Click(F, "CmdSave")
                                                         Cards.Click(F, "CmdNew")
                                                         Cards.SetText(F, "SName", "Account Two")
@@ -71,6 +72,8 @@ Public Class AccountsTests
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM ACC_A WHERE Name LIKE 'Account One%'")))
             Assert.Equal(1L, CLng(C.Scalar("SELECT Count(*) FROM ACC_A WHERE Name = 'Account Two'")))
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM ACC_A WHERE Name = ''")))
+            ' The one saved with an empty code got a code of its own.
+            Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM ACC_A WHERE Code = '' OR Code IS NULL")))
         End Using
     End Sub
     ''' <summary>

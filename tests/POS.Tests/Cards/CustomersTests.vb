@@ -15,7 +15,7 @@ Public Class CustomersTests
                                                         Before = Cards.Column(F, 2)
                                                         Cards.Click(F, "P05")
                                                     End Sub)
-            ' Saving without a name is refused with a message.
+            ' Saving without a name is refused with a message; the first one is saved with an empty code.
             Cards.OnForm(Of FrmANA5, FrmANE5)(lang, Sub(F)
                                                         Cards.SetText(F, "SName", "")
                                                         Cards.Click(F, "CmdSave")
@@ -23,6 +23,7 @@ Public Class CustomersTests
             Ui.OnMessage()
             Cards.OnForm(Of FrmANA5, FrmANE5)(lang, Sub(F)
                                                         Cards.SetText(F, "SName", "Customer One")
+                                                        Cards.SetText(F, "SCode", "")
                                                         Cards.Click(F, "CmdSave")
                                                         Cards.Click(F, "CmdNew")
                                                         Cards.SetText(F, "SName", "Customer Two")
@@ -70,6 +71,8 @@ Public Class CustomersTests
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM ACC_B WHERE Name LIKE 'Customer One%'")))
             Assert.Equal(1L, CLng(C.Scalar("SELECT Count(*) FROM ACC_B WHERE Name = 'Customer Two'")))
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM ACC_B WHERE Name = ''")))
+            ' The one saved with an empty code got a code of its own.
+            Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM ACC_B WHERE Code = '' OR Code IS NULL")))
         End Using
     End Sub
 End Class

@@ -24,8 +24,13 @@ Public Class PhoneBookTests
                                                         Cards.Click(F, "CmdNew")
                                                         Cards.SetText(F, "FirstName", "Person Two")
                                                         Cards.Click(F, "CmdSave")
-                                                        Cards.Click(F, "CmdExit")
+                                                        Cards.Click(F, "CmdNew")
+                                                        Cards.SetText(F, "FirstName", "Person Two")
+                                                        Cards.Click(F, "CmdSave")
                                                     End Sub)
+            ' The same person a second time is refused.
+            Ui.OnMessage()
+            Cards.OnForm(Of FrmZNA4, FrmZNE4)(lang, Sub(F) Cards.Click(F, "CmdExit"))
             Cards.OnForm(Of FrmZAA4, FrmZAE4)(lang, Sub(F)
                                                         Saved = Cards.Column(F, 1)
                                                         Cards.SelectRow(F, 1, "Person One")
@@ -46,7 +51,7 @@ Public Class PhoneBookTests
                                                     End Sub)
             Cards.Run(Sub() Company.Main.MenuZ4.PerformClick())
 
-            Assert.Equal(1, Ui.Messages.Count)
+            Assert.Equal(2, Ui.Messages.Count)
             Assert.Equal(New List(Of String) From {"Person One", "Person Two"}, Saved)
             Assert.Equal("0991", Loaded)
             Assert.Equal(New List(Of String) From {"Person One Edited", "Person Two"}, Edited)

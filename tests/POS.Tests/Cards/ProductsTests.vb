@@ -15,7 +15,7 @@ Public Class ProductsTests
                                                         Before = Cards.Column(F, 2)
                                                         Cards.Click(F, "P05")
                                                     End Sub)
-            ' Saving without a name is refused with a message.
+            ' Saving without a name is refused with a message; the first one is saved with an empty code.
             Cards.OnForm(Of FrmBNA1, FrmBNE1)(lang, Sub(F)
                                                         Cards.SetText(F, "NameA", "")
                                                         Cards.Click(F, "CmdSave")
@@ -23,6 +23,7 @@ Public Class ProductsTests
             Ui.OnMessage()
             Cards.OnForm(Of FrmBNA1, FrmBNE1)(lang, Sub(F)
                                                         Cards.SetText(F, "NameA", "Product One")
+                                                        Cards.SetText(F, "SCode", "")
                                                         Cards.Click(F, "CmdSave")
                                                         Cards.Click(F, "CmdNew")
                                                         Cards.SetText(F, "NameA", "Product Two")
@@ -70,6 +71,8 @@ Public Class ProductsTests
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_A WHERE NameA LIKE 'Product One%'")))
             Assert.Equal(1L, CLng(C.Scalar("SELECT Count(*) FROM Stock_A WHERE NameA = 'Product Two'")))
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_A WHERE NameA = ''")))
+            ' The one saved with an empty code got a code of its own.
+            Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_A WHERE Code = '' OR Code IS NULL")))
         End Using
     End Sub
     ''' <summary>Three teas and a coffee, with eat-in prices (Sale01) and takeaway prices (Sale02).</summary>
