@@ -8,12 +8,28 @@ Public Class Ui
     Private Shared ReadOnly Steps As New Queue(Of Func(Of Boolean))
     Public Shared ReadOnly Messages As New List(Of String)
     Private Shared ReadOnly Failures As New List(Of Exception)
+    Private Shared ReadOnly Touched As New List(Of Form)
+
+    ''' <summary>
+    ''' Disposes the screens the steps acted on, latest first, once closed. A screen shown with
+    ''' ShowDialog is closed but not disposed; left to the finalizer, it lays out its owner after
+    ''' that owner is gone, which throws under Mono and ends the run.
+    ''' </summary>
+    Public Shared Sub Dispose_Shown()
+        For I = Touched.Count - 1 To 0 Step -1
+            If Not Touched(I).Visible Then
+                If Not Touched(I).IsDisposed Then Touched(I).Dispose()
+                Touched.RemoveAt(I)
+            End If
+        Next
+    End Sub
 
     ''' <summary>Waits for a visible form of type T, then runs act on it.</summary>
     Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
         Steps.Enqueue(Function()
                           Dim F = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(x) x.Visible)
                           If F Is Nothing Then Return False
+                          If Not Touched.Contains(F) Then Touched.Add(F)
                           ' Posted, so that a dialog the action opens does not stop this timer.
                           F.BeginInvoke(New Action(Sub()
                                                        Try
@@ -33,6 +49,7 @@ Public Class Ui
                           If F Is Nothing Then Return False
                           Messages.Add(MessageText(F))
                           F.DialogResult = answer
+                          Touched.Add(F)
                           Return True
                       End Function)
     End Sub
@@ -59,8 +76,11 @@ Public Class Ui
                                           Steps.Clear()
                                           Throw
                                       End Try
-                                  ElseIf (DateTime.Now - Started).TotalSeconds > seconds Then
-                                      ' Nothing left to answer: close what still waits, so the test fails instead of hanging.
+                                  End If
+                                  If (DateTime.Now - Started).TotalSeconds > seconds Then
+                                      ' Out of time, whether a step still waits for a dialog that never comes or
+                                      ' nothing is left to answer: close what still waits, so the test fails
+                                      ' instead of hanging.
                                       For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                           F.DialogResult = DialogResult.Cancel
                                       Next
@@ -78,6 +98,7 @@ Public Class Ui
         Finally
             Tick.Stop()
             Tick.Dispose()
+            Dispose_Shown()
         End Try
     End Sub
 
