@@ -102,20 +102,16 @@ Public Class Cards
 
     Private Shared ReadOnly Failures As New List(Of Exception)
 
-    ''' <summary>
-    ''' Ui.Run, failing also when a step queued by OnForm above threw; after the time it closes
-    ''' whatever still waits, so a step that never finds its form fails the test instead of hanging it.
-    ''' </summary>
-    Public Shared Sub Run(ByVal act As Action, Optional ByVal seconds As Integer = 90)
+    ''' <summary>Ui.Run, failing also when a step queued by OnForm above threw.</summary>
+    Public Shared Sub Run(ByVal act As Action, Optional ByVal seconds As Integer = 60)
         Failures.Clear()
-        Dim Started = DateTime.Now
-        Dim Watch As New Timer With {.Interval = 500}
-        AddHandler Watch.Tick, Sub()
-                                   If (DateTime.Now - Started).TotalSeconds < seconds Then Return
-                                   For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                       F.DialogResult = DialogResult.Cancel
-                                   Next
-                               End Sub
+        Try
+            Ui.Run(act, seconds)
+        Catch ex As Exception When Failures.Count > 0
+            Throw New Exception("A card step failed", Failures(0))
+        End Try
+        If Failures.Count > 0 Then Throw New Exception("A card step failed", Failures(0))
+    End Sub
         Watch.Start()
         Try
             Ui.Run(act, seconds)
