@@ -112,17 +112,6 @@ Public Class Cards
         End Try
         If Failures.Count > 0 Then Throw New Exception("A card step failed", Failures(0))
     End Sub
-        Watch.Start()
-        Try
-            Ui.Run(act, seconds)
-        Catch ex As Exception When Failures.Count > 0
-            Throw New Exception("A card step failed", Failures(0))
-        Finally
-            Watch.Stop()
-            Watch.Dispose()
-        End Try
-        If Failures.Count > 0 Then Throw New Exception("A card step failed", Failures(0))
-    End Sub
 
     ''' <summary>Runs SQL that changes rows of the company's database, on a connection of the test's own.</summary>
     Public Shared Sub Exec(ByVal C As Company, ByVal sql As String)
