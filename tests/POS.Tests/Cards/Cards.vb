@@ -40,6 +40,12 @@ Public Class Cards
         DirectCast(Item(F, name), Control).Text = value
     End Sub
 
+    ''' <summary>Raises KeyDown on the named control of F, as a key pressed in it does.</summary>
+    Public Shared Sub Key(ByVal F As Form, ByVal name As String, ByVal k As Keys)
+        Dim C = DirectCast(Item(F, name), Control)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(C, {New KeyEventArgs(k)})
+    End Sub
+
     Public Shared Function Grid(ByVal F As Form) As DataGridView
         Return DirectCast(Item(F, "DG"), DataGridView)
     End Function
@@ -65,7 +71,7 @@ Public Class Cards
                 Return
             End If
         Next
-        Throw New Exception(text & " is not in the list of " & F.Name)
+        Throw New Exception(text & " is not in the list of " & F.Name & ": " & String.Join(", ", Column(F, col)))
     End Sub
 
     ''' <summary>
@@ -96,28 +102,13 @@ Public Class Cards
 
     Private Shared ReadOnly Failures As New List(Of Exception)
 
-    ''' <summary>
-    ''' Ui.Run, failing also when a step queued by OnForm above threw; after the time it closes
-    ''' whatever still waits, so a step that never finds its form fails the test instead of hanging it.
-    ''' </summary>
-    Public Shared Sub Run(ByVal act As Action, Optional ByVal seconds As Integer = 90)
+    ''' <summary>Ui.Run, failing also when a step queued by OnForm above threw.</summary>
+    Public Shared Sub Run(ByVal act As Action, Optional ByVal seconds As Integer = 60)
         Failures.Clear()
-        Dim Started = DateTime.Now
-        Dim Watch As New Timer With {.Interval = 500}
-        AddHandler Watch.Tick, Sub()
-                                   If (DateTime.Now - Started).TotalSeconds < seconds Then Return
-                                   For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                       F.DialogResult = DialogResult.Cancel
-                                   Next
-                               End Sub
-        Watch.Start()
         Try
             Ui.Run(act, seconds)
         Catch ex As Exception When Failures.Count > 0
             Throw New Exception("A card step failed", Failures(0))
-        Finally
-            Watch.Stop()
-            Watch.Dispose()
         End Try
         If Failures.Count > 0 Then Throw New Exception("A card step failed", Failures(0))
     End Sub
