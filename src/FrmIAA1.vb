@@ -355,7 +355,8 @@ Public Class FrmIAA1
       Call Data_Delete("Stock_G", " Where [Number] = " & T_NumRec)
 
       System.Windows.Forms.Application.DoEvents()
-      DG.Rows.RemoveAt(Drow.Index)
+      ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+      CType(Drow.DataBoundItem, DataRowView).Delete()
     Next
     Cursor = Cursors.Default
 

@@ -309,7 +309,8 @@ Public Class FrmIAE1
                 Call Data_Delete("Stock_F", " Where [Number] = " & T_NumRec)
                 Call Data_Delete("Stock_G", " Where [Number] = " & T_NumRec)
                 Application.DoEvents()
-                DG.Rows.RemoveAt(S.Index)
+                ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
+                CType(S.DataBoundItem, DataRowView).Delete()
             Next
             Me.Cursor = Cursors.Default
             Call S_Enabled()
