@@ -15,6 +15,7 @@ Public Class FrmCAA3
         '================================================
         On Error Resume Next
         '================================================
+        Ni = Val(DG.Item(0, DG.CurrentRow.Index).Value)
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM [Stock_W] Where [Number] = " & Ni
             GDR = GSQLCmd.ExecuteReader
@@ -240,7 +241,7 @@ Public Class FrmCAA3
                 ' Deletes by Number, which is hidden column 0. The grid row is removed only after
                 ' the database delete.
                 Call Data_Delete("Stock_W", " Where [Number] = " & DG.Item(0, SelRow.Index).Value)
-                DG.Rows.RemoveAt(SelRow.Index)
+                CType(SelRow.DataBoundItem, DataRowView).Delete()
             Else
                 ' Shown once for each selected row that is blocked. The other rows are still
                 ' processed.

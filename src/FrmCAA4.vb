@@ -101,7 +101,7 @@ Public Class FrmCAA4
                 ' currency) and anything lower stays in place.
                 If DG(0, row.Index).Value > 1 Then
                     Call Data_Delete("ACC_Y", " Where [Number] = " & DG(0, row.Index).Value)
-                    DG.Rows.RemoveAt(row.Index)
+                    CType(row.DataBoundItem, DataRowView).Delete()
                 Else
                     MsgBox("لا تستطيع حذف هذه العملة !", 48, STitle)
                 End If

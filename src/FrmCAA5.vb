@@ -92,7 +92,7 @@ Public Class FrmCAA5
             Open_Net()
             For Each MyRows As DataGridViewRow In DG.SelectedRows()
                 Data_Delete("ACC_X", " Where [Number] = " & DG.Item(0, MyRows.Index).Value)
-                DG.Rows.RemoveAt(MyRows.Index)
+                CType(MyRows.DataBoundItem, DataRowView).Delete()
             Next
             Me.Cursor = Cursors.Default()
             S_Enabled()

@@ -164,7 +164,7 @@ Public Class FrmCAA7
                     ' The row is deleted by Number from hidden column 0, although the stock check
                     ' used the name.
                     Call Data_Delete("ACC_Z", " Where [Number] = " & DG.Item(0, V.Index).Value)
-                    DG.Rows.RemoveAt(V.Index)
+                    CType(V.DataBoundItem, DataRowView).Delete()
                 Else
                     MsgBox("لا تستطيع حذف القسم لوجود مواد مرتبطة به", MsgBoxStyle.Exclamation, STitle)
                 End If

@@ -215,7 +215,7 @@ Public Class FrmCAE3
                 End If
                 If PassGo = True Then
                     Call Data_Delete("Stock_W", " Where [Number] = " & DG.Item(0, T1.Index).Value)
-                    DG.Rows.RemoveAt(T1.Index)
+                    CType(T1.DataBoundItem, DataRowView).Delete()
                 Else
                     ' This message appears once for each selected row that is still in use.
                     MsgBox("You can't delete category of related substances", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, STitle)

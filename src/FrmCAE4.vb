@@ -121,7 +121,7 @@ Public Class FrmCAE4
                 ' stays as the base currency.
                 If DG(0, Row.Index).Value > 1 Then
                     Call Data_Delete("ACC_Y", " Where [Number] = " & DG(0, Row.Index).Value)
-                    DG.Rows.RemoveAt(Row.Index)
+                    CType(Row.DataBoundItem, DataRowView).Delete()
                 Else
                     MsgBox("You can't delete this currency !", MsgBoxStyle.Exclamation, STitle)
                 End If

@@ -93,7 +93,7 @@ Public Class FrmCAE5
                 ' Each selected row is deleted by the Number held in hidden column 0, then removed
                 ' from the grid without reloading the list.
                 Data_Delete("ACC_X", " Where [Number] = " & DG.Item(0, DGR.Index).Value)
-                DG.Rows.RemoveAt(DGR.Index)
+                CType(DGR.DataBoundItem, DataRowView).Delete()
             Next
             Me.Cursor = Cursors.Default
             S_Enabled()

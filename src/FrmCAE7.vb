@@ -149,7 +149,7 @@ Public Class FrmCAE7
                 If PassGo Then
                     ' Number (hidden column 0) identifies the row to delete. Val gives 0 for an
                     ' empty or non-numeric cell.
-                    Data_Delete("ACC_Z", " Where [Number] = " & Val(DG.Rows(item.Index).Cells(0).Value)) : DG.Rows.RemoveAt(item.Index)
+                    Data_Delete("ACC_Z", " Where [Number] = " & Val(DG.Rows(item.Index).Cells(0).Value)) : CType(item.DataBoundItem, DataRowView).Delete()
                 Else
                     MsgBox("You can't delete section of related substances", vbExclamation, STitle)
                 End If
