@@ -19,6 +19,13 @@ Public Class Screen
         End Get
     End Property
 
+    ' Ui's queue of steps.
+    Private Shared ReadOnly Property Steps As Queue(Of Func(Of Boolean))
+        Get
+            Return CType(GetType(Ui).GetField("Steps", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Queue(Of Func(Of Boolean)))
+        End Get
+    End Property
+
     ''' <summary>Ui.OnForm for the form type named A (lang 0) or E (lang 1).</summary>
     Public Shared Sub OnForm(ByVal lang As Integer, ByVal A As String, ByVal E As String, ByVal act As Action(Of Screen))
         Dim T = GetType(POS.FrmMain).Assembly.GetType("POS." & If(lang = 0, A, E), True)
@@ -29,10 +36,21 @@ Public Class Screen
                 Catch
                     ' The steps after a failed one would wait for screens that never come: drop
                     ' them, so that Ui.Run closes what is open and reports the failure.
-                    CType(GetType(Ui).GetField("Steps", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Queue(Of Func(Of Boolean))).Clear()
+                    Steps.Clear()
                     Throw
                 End Try
             End Sub)})
+    End Sub
+
+    ''' <summary>Waits for a Visual Basic InputBox (a plain Form with a TextBox), types answer and presses OK.</summary>
+    Public Shared Sub OnInput(ByVal answer As String)
+        Steps.Enqueue(Function()
+                          Dim F = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.GetType() Is GetType(Form))
+                          If F Is Nothing Then Return False
+                          F.Controls.OfType(Of TextBox)().First().Text = answer
+                          F.DialogResult = DialogResult.OK
+                          Return True
+                      End Function)
     End Sub
 
     ''' <summary>The rows of a grid as the values of column Col.</summary>
