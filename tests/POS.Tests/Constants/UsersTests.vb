@@ -83,4 +83,33 @@ Public Class UsersTests
             Assert.False(CanAdd)
         End Using
     End Sub
+
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub ThePasswordChangesOnlyWithTheOldOneAndOwnRightsApplyWhenTheManagerCloses(ByVal lang As Integer)
+        Using C As New Company(lang)
+            Dim AfterWrongOld As String = ""
+            Screen.OnForm(lang, "FrmDORLEZO2", "FrmCNE2",
+                          Sub(U)
+                              U("OldPass").Text = "x" : U("NewPass").Text = "9"
+                              U("CmdSave").PerformClick()
+                              AfterWrongOld = C.Scalar("SELECT PassWord FROM Users WHERE Number = 1")
+                              U("List1").SelectedIndex = 4
+                              U("Check1").Checked = False
+                              U("OldPass").Text = Company.Password : U("NewPass").Text = "7"
+                              U("CmdSave").PerformClick()
+                              U("CmdExit").PerformClick()
+                          End Sub)
+            Ui.Run(Sub() Company.Main.MenuC2.PerformClick())
+
+            Assert.Equal(Company.Password, AfterWrongOld)
+            Assert.Equal("7", C.Scalar("SELECT PassWord FROM Users WHERE Number = 1"))
+            Assert.False(Company.Main.MenuC4.Enabled)
+            Assert.True(Company.Main.MenuC3.Enabled)
+            C.Open("7")
+            Assert.False(Users_CheckL(139))
+            Assert.False(Company.Main.MenuC4.Enabled)
+        End Using
+    End Sub
 End Class
