@@ -222,6 +222,8 @@ Public Class FrmBNA1
         Dim Cmd As Object
         Dim DT As DataTable
         Dim Place As String = ""
+        Dim GNum As Long = 0
+        Dim GCode As String = ""
         Dim RMoney As String = ""
         Open_Net()
 
@@ -234,10 +236,15 @@ Public Class FrmBNA1
         Else
             Is_Older()
             If Ok = True Then
-                ' Place holds the category's main group (the category card keeps it so), RMoney the
+                ' Place holds the category's main group (the category card keeps it so), GNum and GCode
+                ' the category's Number and Code (the Categories list refuses to delete one in use), RMoney the
                 ' currency's symbol.
-                DT = Read_Table("SELECT [UserName] FROM [Stock_W] Where [Name] = @Name", "@Name", SGroup.Text)
-                If DT.Rows.Count > 0 Then Place = DT.Rows(0).Item("UserName").ToString
+                DT = Read_Table("SELECT [Number], [Code], [UserName] FROM [Stock_W] Where [Name] = @Name", "@Name", SGroup.Text)
+                If DT.Rows.Count > 0 Then
+                    Place = DT.Rows(0).Item("UserName").ToString
+                    GNum = DT.Rows(0).Item("Number")
+                    GCode = DT.Rows(0).Item("Code").ToString
+                End If
                 DT = Read_Table("SELECT [RMoney] FROM [ACC_Y] Where [Money] = @Money", "@Money", Money.Text)
                 If DT.Rows.Count > 0 Then RMoney = DT.Rows(0).Item("RMoney").ToString
                 If NoPec.SelectedIndex >= 0 Then
@@ -249,7 +256,7 @@ Public Class FrmBNA1
                 ' below then fills that row by Number.
                 If NumRec = 0 Then NumRec = Add_Rec_Empty(1, "Stock_A")
                 Cmd = Get_Cmd("UPDATE [Stock_A] SET [Code] = @Code, [NameA] = @NameA, [NameE] = @NameE, [NoPec] = @NoPec, [NoPecE] = @NoPecE, " & _
-                              "[FileName] = @FileName, [SGroup] = @SGroup, [Quality] = @Quality, [Mensure] = @Mensure, [Source] = @Source, " & _
+                              "[FileName] = @FileName, [GNum] = @GNum, [GCode] = @GCode, [SGroup] = @SGroup, [Quality] = @Quality, [Mensure] = @Mensure, [Source] = @Source, " & _
                               "[Place] = @Place, [Origin] = @Origin, [Style] = @Style, [Type1] = @Type1, [Type2] = @Type2, " & _
                               "[Serial1] = @Serial1, [Serial2] = @Serial2, [NumType] = @NumType, [DefType] = @DefType, [NumLow] = @NumLow, " & _
                               "[NH] = @NH, [VAT] = @VAT, [Money] = @Money, [RMoney] = @RMoney, [Pur06] = @Pur06, [Pur16] = @Pur16, " & _
@@ -262,6 +269,8 @@ Public Class FrmBNA1
                 Cmd.Parameters.AddWithValue("@NoPec", LNoPec)
                 Cmd.Parameters.AddWithValue("@NoPecE", LNoPecE)
                 Cmd.Parameters.AddWithValue("@FileName", FileName)
+                Cmd.Parameters.AddWithValue("@GNum", GNum)
+                Cmd.Parameters.AddWithValue("@GCode", GCode)
                 Cmd.Parameters.AddWithValue("@SGroup", SGroup.Text)
                 Cmd.Parameters.AddWithValue("@Quality", Quality.Text)
                 Cmd.Parameters.AddWithValue("@Mensure", Mensure.Text)
