@@ -17,7 +17,8 @@ Public Class PosKit
     Public Shared Function NewCompany(ByVal lang As Integer) As Company
         Dim C As New Company(lang, False)
         Dim Kitchen = "Kitchen" & C.File, Bar = "Bar" & C.File
-        C.Query("INSERT INTO ACC_A (Code, Name, Money, RMoney, NoName, Gift, SP, Tools) VALUES ('101', 'Cash', 'Dollar', '$', 0, 0, 0, 0)")
+        C.Query("INSERT INTO ACC_A (Code, Name, CodeR, Money, RMoney, NoName, Gift, SP, Tools) VALUES ('101', 'Cash', '', 'Dollar', '$', 0, 0, 0, 0)")
+        C.Query("INSERT INTO ACC_A (Code, Name, CodeR, Money, RMoney, NoName, Gift, SP, Tools) VALUES ('102', 'Sara account', '', 'Dollar', '$', 0, 0, 0, 0)")
         Dim Acc = C.Scalar("SELECT Number FROM ACC_A WHERE Code = '101'")
         C.Query("INSERT INTO Stock_V (Code, Name) VALUES ('1', 'Main')")
         C.Query("UPDATE Constants SET Code3 = '101', Name3 = 'Cash', NumCode3 = " & Acc & ", Stock = 'Main'")
@@ -80,6 +81,29 @@ Public Class PosKit
                            End Sub)
     End Sub
 
+    ''' <summary>Queues a pick in a list dialog: the grid row whose column col reads value, then P03.</summary>
+    Public Shared Sub Pick(ByVal L As Form, ByVal col As Integer, ByVal value As String)
+        Dim DG = Ctl(Of DataGridView)(L, "DG")
+        For R = 0 To DG.RowCount - 1
+            If CStr(DG.Item(col, R).Value) = value Then
+                DG.CurrentCell = DG.Item(col, R)
+                For Each S In L.Controls.Find("ToolStrip1", True).Concat(L.Controls.OfType(Of ToolStrip)()).OfType(Of ToolStrip)()
+                    For Each B In S.Items.OfType(Of ToolStripItem)().Where(Function(x) x.Name = "P03")
+                        B.PerformClick()
+                        Return
+                    Next
+                Next
+                Throw New Exception(L.Name & " has no P03")
+            End If
+        Next
+        Throw New Exception(value & " is not in the list of " & L.Name)
+    End Sub
+
+    ''' <summary>The buttons of an order list (FrmSME1/2, FrmSMA1/2), one per order.</summary>
+    Public Shared Function Orders(ByVal L As Form) As List(Of Button)
+        Return Ctl(Of Panel)(L, "Panel1").Controls.OfType(Of Button)().ToList()
+    End Function
+
     ''' <summary>Queues a last step that closes the screen.</summary>
     Public Shared Sub Leave(ByVal delivery As Boolean)
         OnScreen(delivery, Sub(F) Press(F, "CmdExit"))
@@ -87,7 +111,9 @@ Public Class PosKit
 
     ''' <summary>The control called name on form F.</summary>
     Public Shared Function Ctl(Of T As Control)(ByVal F As Form, ByVal name As String) As T
-        Return CType(F.Controls.Find(name, True).First(), T)
+        Dim Found = F.Controls.Find(name, True)
+        If Found.Length = 0 Then Throw New Exception(F.Name & " has no control " & name)
+        Return CType(Found(0), T)
     End Function
 
     ''' <summary>Presses a key on control X (its KeyDown handlers run).</summary>

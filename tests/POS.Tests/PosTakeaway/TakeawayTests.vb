@@ -82,4 +82,161 @@ Public Class TakeawayTests
             Assert.Equal(2L, CLng(C.Scalar("SELECT Count(*) FROM Stock_G WHERE Serial = 'P'")))
         End Using
     End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub HeldOrderReopensFromTheOpenOrdersList(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Cleared As List(Of String) = Nothing, Listed As Integer, Lines As List(Of String) = Nothing, Disc As String = ""
+            PosKit.TwoItems(delivery)
+            PosKit.Discount(delivery, "2")
+            PosKit.OnScreen(delivery, Sub(F)
+                                          PosKit.Press(F, "CmdDraftSave")
+                                          PosKit.Press(F, "CmdNew")
+                                          Cleared = PosKit.Lines(F)
+                                          PosKit.Press(F, "CmdDraftList")
+                                      End Sub)
+            PosKit.OnDialog(Of FrmSMA1, FrmSME1)(Sub(L)
+                                                    Listed = PosKit.Orders(L).Count
+                                                    PosKit.Orders(L)(0).PerformClick()
+                                                End Sub)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          Lines = PosKit.Lines(F)
+                                          Disc = PosKit.Text(F, "SolH")
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Assert.Empty(Cleared)
+            Assert.Equal(1, Listed)
+            Assert.Equal(2, Lines.Count)
+            Assert.Equal(2.0, Val(Disc))
+            Assert.Equal("Draft", C.Scalar("SELECT SSendE FROM Stock_F"))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub PaysInCashWithChange(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Start = DateTime.Now, Change As String = "", After As List(Of String) = Nothing
+            PosKit.TwoItems(delivery)
+            PosKit.Discount(delivery, "2")
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdCash"))
+            PosKit.OnDialog(Of FrmSEA2, FrmSEE2)(Sub(P)
+                                                    PosKit.Ctl(Of TextBox)(P, "SolD").Text = "20"
+                                                    Change = PosKit.Text(P, "Balance")
+                                                    PosKit.Press(P, "CmdPrint")
+                                                End Sub)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          After = PosKit.Lines(F)
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Assert.Equal(20 - Net(delivery), Val(Change))
+            Assert.Empty(After)
+            Dim H = C.Query("SELECT * FROM Stock_F").Rows(0)
+            Assert.Equal({"Posted", "Cash", If(delivery, "10", "9")}, {H("SSendE"), H("PayE"), CStr(H("CodeInv"))})
+            Assert.Equal({Net(delivery) + 2 - Fee(delivery), 2, Fee(delivery), Net(delivery), Net(delivery), Net(delivery)},
+                         {CDbl(H("Total")), CDbl(H("SolH")), CDbl(H("SolOther")), CDbl(H("SolNet")), CDbl(H("SolD")), CDbl(H("SolPay"))})
+            Assert.Equal(Net(delivery) + 2 - Fee(delivery), CDbl(C.Scalar("SELECT Sum(Total) FROM Stock_G")))
+            Assert.Equal(2L, CLng(C.Scalar("SELECT Count(*) FROM Stock_G")))
+            ' One of each product went out of the stock of 50.
+            Assert.Equal(4L, CLng(C.Scalar("SELECT (SELECT Count(*) FROM Stock_A WHERE NumNow1 = 49 And NumOut1 = 1) + (SELECT Count(*) FROM Stock_B WHERE NumNow1 = 49 And NumOut1 = 1)")))
+            Dim Bill = Pdfs.Since(Start, C.File)
+            Assert.Single(Bill)
+            Assert.Contains(PosKit.Burger, Bill(0))
+            Assert.Contains(PosKit.Cola, Bill(0))
+            Assert.Contains(CStr(20 - Net(delivery)), Bill(0))
+        End Using
+    End Sub
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub PaysByCard(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Start = DateTime.Now
+            PosKit.TwoItems(delivery)
+            PosKit.Discount(delivery, "2")
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdCredit"))
+            PosKit.OnDialog(Of FrmSEA1, FrmSEE1)(Sub(P) PosKit.Press(P, "CmdPrint"))
+            PosKit.Leave(delivery)
+            PosKit.Open(delivery)
+            Dim H = C.Query("SELECT * FROM Stock_F").Rows(0)
+            Assert.Equal({"Posted", "Credit"}, {H("SSendE"), H("PayE")})
+            Assert.Equal({0, Net(delivery), Net(delivery)}, {CDbl(H("SolD")), CDbl(H("SolPay")), CDbl(H("SolNet"))})
+            Assert.Single(Pdfs.Since(Start, C.File))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub PaysSplitInCashByCardAndOnAccount(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Start = DateTime.Now, Due As String = ""
+            PosKit.TwoItems(delivery)
+            PosKit.Discount(delivery, "2")
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdAccount"))
+            PosKit.OnDialog(Of FrmSEA3, FrmSEE3)(Sub(P)
+                                                    PosKit.Ctl(Of TextBox)(P, "Cash").Text = "5"
+                                                    PosKit.Ctl(Of TextBox)(P, "Credit").Text = "3"
+                                                    Due = PosKit.Text(P, "Debit")
+                                                    PosKit.Press(P, "CmdAccount")
+                                                End Sub)
+            PosKit.OnDialog(Of FrmALA1, FrmALE1)(Sub(L) PosKit.Pick(L, 1, "102"))
+            PosKit.OnDialog(Of FrmSEA3, FrmSEE3)(Sub(P)
+                                                    ' This dialog starts at no copies of the bill.
+                                                    PosKit.Ctl(Of TextBox)(P, "CPrint").Text = "1"
+                                                    PosKit.Press(P, "CmdPrint")
+                                                End Sub)
+            PosKit.Leave(delivery)
+            PosKit.Open(delivery)
+            Assert.Equal(Net(delivery) - 8, Val(Due))
+            Dim H = C.Query("SELECT * FROM Stock_F").Rows(0)
+            Assert.Equal({"Posted", "Debit", "102"}, {H("SSendE"), H("PayE"), H("Code")})
+            ' Paid: 5 in cash, 8 in cash and card; the rest stays on the account.
+            Assert.Equal({5, 8, Net(delivery)}, {CDbl(H("SolD")), CDbl(H("SolPay")), CDbl(H("SolNet"))})
+            Assert.Single(Pdfs.Since(Start, C.File))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub PaidOrderAppearsInTheInvoicesList(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Listed As New List(Of String), Lines As List(Of String) = Nothing, CanHold As Boolean = True
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdCash"))
+            PosKit.OnDialog(Of FrmSEA2, FrmSEE2)(Sub(P) PosKit.Press(P, "CmdPrint"))
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdInvList"))
+            PosKit.OnDialog(Of FrmSMA2, FrmSME2)(Sub(L)
+                                                    ' Orders before 06:00 belong to the day before.
+                                                    PosKit.Ctl(Of DateTimePicker)(L, "FDate").Value = Now.Date.AddDays(-1)
+                                                    Listed.AddRange(PosKit.Orders(L).Select(Function(b) b.Text))
+                                                    PosKit.Orders(L)(0).PerformClick()
+                                                End Sub)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          Lines = PosKit.Lines(F)
+                                          CanHold = PosKit.Ctl(Of Button)(F, "CmdDraftSave").Enabled
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Assert.Single(Listed)
+            Assert.Equal(2, Lines.Count)
+            Assert.False(CanHold)
+        End Using
+    End Sub
 End Class
