@@ -13,8 +13,8 @@ Public Class PosKit
     Public Const BurgerBarcode As String = "6001"
     Public Const Fee As Double = 4
 
-    ''' <summary>A company in language lang with the till's data, signed in.</summary>
-    Public Shared Function NewCompany(ByVal lang As Integer) As Company
+    ''' <summary>A company in language lang with the till's data, signed in; checks lists user options (Constants.CheckN) to switch on.</summary>
+    Public Shared Function NewCompany(ByVal lang As Integer, ByVal ParamArray checks() As Integer) As Company
         Dim C As New Company(lang, False)
         Dim Kitchen = "Kitchen" & C.File, Bar = "Bar" & C.File
         C.Query("INSERT INTO ACC_A (Code, Name, CodeR, Money, RMoney, NoName, Gift, SP, Tools) VALUES ('101', 'Cash', '', 'Dollar', '$', 0, 0, 0, 0)")
@@ -22,6 +22,9 @@ Public Class PosKit
         Dim Acc = C.Scalar("SELECT Number FROM ACC_A WHERE Code = '101'")
         C.Query("INSERT INTO Stock_V (Code, Name) VALUES ('1', 'Main')")
         C.Query("UPDATE Constants SET Code3 = '101', Name3 = 'Cash', NumCode3 = " & Acc & ", Stock = 'Main'")
+        For Each N In checks
+            C.Query("UPDATE Constants SET Check" & N & " = 1")
+        Next
         C.Query("INSERT INTO Stock_W (Code, Name, Note, UserName) VALUES ('1', 'Food', '', 'Menu'), ('2', 'Drinks', '', 'Menu')")
         C.Query("INSERT INTO ACC_Z (Ras, UserName) VALUES ('" & Kitchen & "', 'PDF'), ('" & Bar & "', 'PDF')")
         Dim Cols = "Code, NameA, NameE, NoPec, NoPecE, Gather, FileName, GNum, SGroup, Mensure, Source, Maker, Color, Origin, Style, Type1, Type2, Serial1, Serial2, NumType, DefType, NH, VAT, Money, RMoney, Sale01, Sale02, Sale03, SP, UNumIn1, UNumNow1, NumIn1, NumNow1"
@@ -29,7 +32,7 @@ Public Class PosKit
                 "('11', '" & Burger & "', '" & Burger & "', 'مخزنية', 'Stock', 0, '', 1, 'Food', '" & Kitchen & "', '', '', '', '', '', 'Piece', '', '" & BurgerBarcode & "', '', 1, 1, 0, 0, 'Dollar', '$', 9, 10, 11, 0, 50, 50, 50, 50), " &
                 "('21', '" & Cola & "', '" & Cola & "', 'مخزنية', 'Stock', 0, '', 2, 'Drinks', '" & Bar & "', '', '', '', '', '', 'Piece', '', '7001', '', 1, 1, 0, 0, 'Dollar', '$', 2, 3, 3.5, 0, 50, 50, 50, 50)")
         C.Query("INSERT INTO Stock_B (Number, Code, Stock, Mensure, Color, UNumIn1, UNumNow1, NumIn1, NumNow1) SELECT Number, Code, 'Main', Mensure, '', 50, 50, 50, 50 FROM Stock_A")
-        C.Query("INSERT INTO ACC_B (Code, Name, KindR, Identity, NoName, SP) VALUES ('C1', 'Sara', '10', 'ID1', 0, 0)")
+        C.Query("INSERT INTO ACC_B (Code, Name, CodeR, KindR, Identity, NoName, SP) VALUES ('C1', 'Sara', '', '10', 'ID1', 0, 0)")
         C.Query("UPDATE ACC_T SET NumDoc = '" & Fee & "' WHERE Number = 6")
         ' The bill header: every bill and ticket of this company carries its file name.
         C.Query("UPDATE ACC_T SET Note = '" & C.File & "' WHERE Number = 7")
@@ -37,21 +40,39 @@ Public Class PosKit
         Return C
     End Function
 
-    ''' <summary>Opens Point Of Sale > Takeaway (or Delivery) and runs the queued steps.</summary>
+    ' The screens the steps worked on.
+    Private Shared ReadOnly Screens As New List(Of Form)
+
+    ''' <summary>
+    ''' Opens Point Of Sale > Takeaway (or Delivery) and runs the queued steps. The closed screen
+    ''' is then disposed, which frees the message boxes it owned: Mono's finalizer of an owned
+    ''' form lays out its owner, and fails once the owner's fonts are gone at the end of the run.
+    ''' </summary>
     Public Shared Sub Open(ByVal delivery As Boolean)
-        Ui.Run(Sub() If delivery Then Company.Main.MenuI3.PerformClick() Else Company.Main.MenuI2.PerformClick())
+        Try
+            Ui.Run(Sub() If delivery Then Company.Main.MenuI3.PerformClick() Else Company.Main.MenuI2.PerformClick())
+        Finally
+            For Each F In Screens
+                F.Dispose()
+            Next
+            Screens.Clear()
+        End Try
     End Sub
 
     ''' <summary>Queues act for the open takeaway or delivery screen of the current language.</summary>
     Public Shared Sub OnScreen(ByVal delivery As Boolean, ByVal act As Action(Of Form))
+        Dim Keep As Action(Of Form) = Sub(F)
+                                          If Not Screens.Contains(F) Then Screens.Add(F)
+                                          act(F)
+                                      End Sub
         If xLang = 0 And delivery Then
-            Ui.OnForm(Of FrmQUABELIX3)(Sub(F) act(F))
+            Ui.OnForm(Of FrmQUABELIX3)(Sub(F) Keep(F))
         ElseIf xLang = 0 Then
-            Ui.OnForm(Of FrmQUABELIX2)(Sub(F) act(F))
+            Ui.OnForm(Of FrmQUABELIX2)(Sub(F) Keep(F))
         ElseIf delivery Then
-            Ui.OnForm(Of FrmSNE3)(Sub(F) act(F))
+            Ui.OnForm(Of FrmSNE3)(Sub(F) Keep(F))
         Else
-            Ui.OnForm(Of FrmSNE2)(Sub(F) act(F))
+            Ui.OnForm(Of FrmSNE2)(Sub(F) Keep(F))
         End If
     End Sub
 
@@ -185,9 +206,11 @@ Public Class Pdfs
 
     Private Shared Function Read(ByVal file As String) As String
         Dim P As New Process
-        P.StartInfo = New ProcessStartInfo("pdftotext", "-layout """ & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        ' A page still being written makes pdftotext complain on stderr; it is read again later.
+        P.StartInfo = New ProcessStartInfo("pdftotext", "-layout """ & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         P.Start()
         Dim S = P.StandardOutput.ReadToEnd()
+        P.StandardError.ReadToEnd()
         P.WaitForExit()
         Return S.Replace(" ", "")
     End Function

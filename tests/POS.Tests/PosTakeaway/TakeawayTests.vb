@@ -239,4 +239,119 @@ Public Class TakeawayTests
             Assert.False(CanHold)
         End Using
     End Sub
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub ChoosesACustomerWithHerDiscount(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Name As String = "", Disc As String = ""
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdCustomer"))
+            PosKit.OnDialog(Of FrmALA5, FrmALE5)(Sub(L) PosKit.Pick(L, 1, "C1"))
+            PosKit.OnScreen(delivery, Sub(F)
+                                          Name = PosKit.Text(F, "Customer")
+                                          Disc = PosKit.Text(F, "SolH")
+                                          PosKit.Press(F, "CmdDraftSave")
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Dim Total = Net(delivery) + 2 - Fee(delivery)
+            Assert.Equal("Sara", Name)
+            Assert.Equal(Math.Round(Total * 0.1, 2), Val(Disc))
+            Dim H = C.Query("SELECT F.Customer, F.CCode, F.NCustomer = B.Number AS Same FROM Stock_F F, ACC_B B").Rows(0)
+            Assert.Equal({"Sara", "C1", "1"}, {H("Customer"), H("CCode"), CStr(H("Same"))})
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub PrintsTheAlternateBill(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Start = DateTime.Now
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdPrint4"))
+            PosKit.Leave(delivery)
+            PosKit.Open(delivery)
+            Dim Bill = Pdfs.Since(Start, C.File)
+            Assert.Single(Bill)
+            Assert.Contains(PosKit.Burger, Bill(0))
+            Assert.Contains(PosKit.Cola, Bill(0))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub CancelsAHeldOrderWithATicketPerSection(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Start = DateTime.MinValue, Lines As List(Of String) = Nothing
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          PosKit.Press(F, "CmdDraftSave")
+                                          Start = DateTime.Now
+                                          PosKit.Press(F, "CmdCancel")
+                                      End Sub)
+            Ui.OnMessage(DialogResult.Yes)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          Lines = PosKit.Lines(F)
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Assert.Empty(Lines)
+            Assert.Equal(0L, CLng(C.Scalar("SELECT (SELECT Count(*) FROM Stock_F) + (SELECT Count(*) FROM Stock_G) + (SELECT Count(*) FROM Stock_D)")))
+            Dim Tickets = Pdfs.Since(Start, C.File, 2)
+            Assert.Equal(2, Tickets.Count)
+            Assert.Single(Tickets, Function(t) t.Contains("*Kitchen" & C.File & "*"))
+            Assert.Single(Tickets, Function(t) t.Contains("*Bar" & C.File & "*"))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub NewOrderClearsTheScreen(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Lines As List(Of String) = Nothing, Extra As String = ""
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          PosKit.Press(F, "CmdNew")
+                                          Lines = PosKit.Lines(F)
+                                          Extra = PosKit.Text(F, "SolOther")
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Assert.Empty(Lines)
+            Assert.Equal(Fee(delivery), Val(Extra))
+            Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_F")))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub LeavingSavesTheHeldOrder(ByVal lang As Integer, ByVal delivery As Boolean)
+        ' Option 12: save on leaving without asking.
+        Using C = PosKit.NewCompany(lang, 12)
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          PosKit.Press(F, "CmdDraftSave")
+                                          PosKit.Scan(F, PosKit.BurgerBarcode)
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Assert.Equal(2.0, CDbl(C.Scalar("SELECT Qty FROM Stock_G WHERE Code = '11'")))
+            Assert.Equal(Net(delivery) + 2 + If(delivery, 11, 10), CDbl(C.Scalar("SELECT SolNet FROM Stock_F")))
+        End Using
+    End Sub
 End Class
