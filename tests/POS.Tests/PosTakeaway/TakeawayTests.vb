@@ -354,4 +354,68 @@ Public Class TakeawayTests
             Assert.Equal(Net(delivery) + 2 + If(delivery, 11, 10), CDbl(C.Scalar("SELECT SolNet FROM Stock_F")))
         End Using
     End Sub
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub EditsLinesWithTheKeypadANoteAndDelete(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Lines As List(Of String) = Nothing
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          Dim DG = PosKit.Ctl(Of DataGridView)(F, "DG1")
+                                          DG.CurrentCell = DG.Item(8, 1)
+                                          PosKit.Press(F, "CmdCalc")
+                                      End Sub)
+            Ui.OnForm(Of Calculator)(Sub(K)
+                                         K.Cmd3.PerformClick()
+                                         K.CmdOk.PerformClick()
+                                     End Sub)
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdAddNote"))
+            Ui.OnForm(Of FrmKey)(Sub(K)
+                                     K.Text1.Text = "no ice"
+                                     K.CmdOk.PerformClick()
+                                 End Sub)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          Dim DG = PosKit.Ctl(Of DataGridView)(F, "DG1")
+                                          DG.CurrentCell = DG.Item(3, 0)
+                                          PosKit.Press(F, "CmdDel")
+                                          Lines = PosKit.Lines(F)
+                                          PosKit.Press(F, "CmdDraftSave")
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Dim Price = If(delivery, 3.5, 3)
+            Assert.Equal({"21 x3 @" & Price & " =" & 3 * Price}, Lines)
+            Dim G = C.Query("SELECT Code, Qty, Total, Note FROM Stock_G").Rows
+            Assert.Equal(1, G.Count)
+            Assert.Equal({"21", "3", CStr(3 * Price), "no ice"}, {G(0)("Code"), CStr(G(0)("Qty")), CStr(G(0)("Total")), G(0)("Note")})
+        End Using
+    End Sub
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub RefusesToHoldAnEmptyOrderOrOneWithoutTheCashAccount(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Ui.Messages.Clear()
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdDraftSave"))
+            Ui.OnMessage()
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdExit"))
+            PosKit.Open(delivery)
+            ' Without the takeaway account of the user's constants.
+            C.Query("UPDATE Constants SET Code3 = ''")
+            C.Open()
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F) PosKit.Press(F, "CmdDraftSave"))
+            Ui.OnMessage()
+            PosKit.Leave(delivery)
+            PosKit.Open(delivery)
+            Assert.Equal(2, Ui.Messages.Count)
+            Assert.NotEqual(Ui.Messages(0), Ui.Messages(1))
+            Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_F")))
+        End Using
+    End Sub
 End Class
