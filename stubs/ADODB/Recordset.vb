@@ -77,18 +77,6 @@ Namespace Global.ADODB
             End Get
         End Property
 
-        Public ReadOnly Property BOF As Boolean
-            Get
-                Return _pos < 0 OrElse Rows.Count = 0
-            End Get
-        End Property
-
-        Public ReadOnly Property RecordCount As Integer
-            Get
-                Return Rows.Count
-            End Get
-        End Property
-
         Public ReadOnly Property Fields As Fields
             Get
                 Return New Fields(Me)
@@ -102,12 +90,6 @@ Namespace Global.ADODB
         End Property
 
         ' As in ADO, moving away from a record being added saves it first.
-        Public Sub MoveFirst()
-            Update()
-            If Rows.Count = 0 Then Throw New InvalidOperationException("Either BOF or EOF is True, or the current record has been deleted.")
-            _pos = 0
-        End Sub
-
         Public Sub MoveNext()
             Update()
             If EOF Then Throw New InvalidOperationException("Either BOF or EOF is True, or the current record has been deleted.")
@@ -200,16 +182,10 @@ Namespace Global.ADODB
             _rs = rs
         End Sub
 
-        ' A field by name or by position.
+        ' A field by name.
         Default Public ReadOnly Property Item(ByVal Index As Object) As Field
             Get
-                Dim c As DataColumn
-                If TypeOf Index Is String Then
-                    c = _rs.Columns(CStr(Index))
-                Else
-                    Dim i As Integer = CInt(Index)
-                    If i >= 0 AndAlso i < _rs.Columns.Count Then c = _rs.Columns(i) Else c = Nothing
-                End If
+                Dim c As DataColumn = _rs.Columns(CStr(Index))
                 If c Is Nothing Then Throw New ArgumentException("Item cannot be found in the collection corresponding to the requested name or ordinal.")
                 Return New Field(_rs, c)
             End Get
@@ -226,12 +202,6 @@ Namespace Global.ADODB
             _rs = rs
             _column = column
         End Sub
-
-        Public ReadOnly Property Name As String
-            Get
-                Return _column.ColumnName
-            End Get
-        End Property
 
         Public Property Value As Object
             Get
