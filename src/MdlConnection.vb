@@ -490,20 +490,9 @@ Module MdlConnection
     ''' Adds the rows of SQL to DS.Tables(STable) (rows are appended; callers clear).
     ''' </summary>
     Public Sub Read_To_DataSet(ByVal SQL As String, ByVal STable As String, ByVal DS As DataSet)
-        Select Case DatabaseType
-            Case 0
-                Using A As New SqlDataAdapter(SQL, GSQLConnection)
-                    A.Fill(DS, STable)
-                End Using
-            Case 1
-                Using A As New OleDbDataAdapter(SQL, AccessConnection)
-                    A.Fill(DS, STable)
-                End Using
-            Case 2
-                Using A As New MySql.Data.MySqlClient.MySqlDataAdapter(Replace_MySql(SQL), MySQLConnection)
-                    A.Fill(DS, STable)
-                End Using
-        End Select
+        Using A As Common.DbDataAdapter = Company_Adapter(SQL)
+            If A IsNot Nothing Then A.Fill(DS, STable)
+        End Using
     End Sub
 
     Public Sub tRead_To_DataSet(ByVal SQL As String, ByVal STable As String, ByVal DS As DataSet)
@@ -676,30 +665,30 @@ Module MdlConnection
     ''' </summary>
     Private Function Read_Table(ByVal SQL As String, ByVal ParamArray Values() As Object) As DataTable
         Dim T As New DataTable
-        Select Case DatabaseType
-            Case 0
-                Using A As New SqlDataAdapter(SQL, GSQLConnection)
-                    For i As Integer = 0 To Values.Length - 1
-                        A.SelectCommand.Parameters.AddWithValue("@P" & i, Values(i))
-                    Next
-                    A.Fill(T)
-                End Using
-            Case 1
-                Using A As New OleDbDataAdapter(Jet_Marks(SQL, Values.Length), AccessConnection)
-                    For i As Integer = 0 To Values.Length - 1
-                        A.SelectCommand.Parameters.AddWithValue("@P" & i, Values(i))
-                    Next
-                    A.Fill(T)
-                End Using
-            Case 2
-                Using A As New MySql.Data.MySqlClient.MySqlDataAdapter(Replace_MySql(SQL), MySQLConnection)
-                    For i As Integer = 0 To Values.Length - 1
-                        A.SelectCommand.Parameters.AddWithValue("@P" & i, Values(i))
-                    Next
-                    A.Fill(T)
-                End Using
-        End Select
+        Using A As Common.DbDataAdapter = Company_Adapter(SQL, Values)
+            If A IsNot Nothing Then A.Fill(T)
+        End Using
         Return T
+    End Function
+
+    ' The adapter that reads SQL from the company database, with values bound as in Run_SQL;
+    ' Nothing for an engine it does not know.
+    Private Function Company_Adapter(ByVal SQL As String, ByVal ParamArray Values() As Object) As Common.DbDataAdapter
+        Dim A As Common.DbDataAdapter
+        Select Case DatabaseType
+            Case 0 : A = New SqlDataAdapter(SQL, GSQLConnection)
+            Case 1 : A = New OleDbDataAdapter(Jet_Marks(SQL, Values.Length), AccessConnection)
+            Case 2 : A = New MySql.Data.MySqlClient.MySqlDataAdapter(Replace_MySql(SQL), MySQLConnection)
+            Case Else : Return Nothing
+        End Select
+        Dim K As IDbCommand = CType(A, IDbDataAdapter).SelectCommand
+        For i As Integer = 0 To Values.Length - 1
+            Dim P As IDbDataParameter = K.CreateParameter()
+            P.ParameterName = "@P" & i
+            P.Value = Values(i)
+            K.Parameters.Add(P)
+        Next
+        Return A
     End Function
 
     ' A numeric cell as Double: DBNull and "" read as 0.
@@ -844,8 +833,8 @@ Module MdlConnection
 
 #Region "Lists for combo boxes"
     ' Fills CB with the non-empty values of the first column of SQL, in order.
-    Private Sub Fill_Combo(ByVal CB As ComboBox, ByVal SQL As String, ByVal ParamArray Values() As Object)
-        Dim T As DataTable = Read_Table(SQL, Values)
+    Private Sub Fill_Combo(ByVal CB As ComboBox, ByVal SQL As String)
+        Dim T As DataTable = Read_Table(SQL)
         CB.Items.Clear()
         For Each R As DataRow In T.Rows
             Dim S As String = Txt(R(0))
