@@ -61,7 +61,10 @@ Public Class MainTests
 
     ''' <summary>The names of the windows on this display (xwininfo of x11-utils).</summary>
     Private Shared Function Windows() As String
-        Dim P = Process.Start(New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        Dim I = New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
+        ' A locale the system has, so that xwininfo prints the Arabic titles as UTF-8.
+        I.EnvironmentVariables("LC_ALL") = "C.UTF-8"
+        Dim P = Process.Start(I)
         Dim S = P.StandardOutput.ReadToEnd()
         P.WaitForExit()
         Return S
