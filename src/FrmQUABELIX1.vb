@@ -1159,6 +1159,20 @@ Partial Public Class FrmQUABELIX1
         ' Re-saving an existing invoice drops its item lines and price-history rows first, so the
         ' loop below can insert them again without duplicates.
         If NumRec > 0 Then
+            ' The lines saved before are taken back from the stock balances first, as the invoice
+            ' screens do when they delete lines, so that saving an order again books it once.
+            Read_To_DataSet("SELECT * FROM [Stock_F] Where [Number] = " & NumRec, "Stock_F", DS)
+            Read_To_DataSet("SELECT * FROM [Stock_G] Where [Number] = " & NumRec, "Stock_G", DS)
+            For Each G As DataRow In DS.Tables("Stock_G").Rows
+                With DS.Tables("Stock_F").Rows(0)
+                    If G("TypeE").ToString = "" Then
+                        Remove_Items_Balance(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Total").ToString, .Item("SolOther").ToString, .Item("SolH").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("SolRet").ToString, NumRec)
+                    Else
+                        Remove_Items_Gather(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("Gather").ToString, NumRec)
+                    End If
+                End With
+            Next
+            DS.Tables("Stock_G").Clear() : DS.Tables("Stock_F").Clear()
             Call Data_Delete("Stock_G", " Where [Number] = " & NumRec)
             Call Data_Delete("Stock_D", " Where [CodeB] <> '' And [NumInv] <> 0 And [NumInv] = " & NumRec)
         End If
@@ -1931,6 +1945,8 @@ Partial Public Class FrmQUABELIX1
         Cursor = Cursors.Default
     End Sub
     Private Sub PrintPageHandler1(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim myFont As New System.Drawing.Font("Tahoma", 8)
         Dim myFont1 As New System.Drawing.Font("Tahoma", 8, FontStyle.Bold)
@@ -1982,6 +1998,8 @@ Partial Public Class FrmQUABELIX1
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As Object, _
                         ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' With this in place, any statement that throws is skipped and drawing goes on with the
         ' next one, so a bad cell or missing image leaves a gap rather than stopping the print.
         On Error Resume Next
@@ -2291,6 +2309,8 @@ NotPay:
 
 
     Private Sub PrintPageHandler3(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim Total As Double = 0
@@ -2527,6 +2547,8 @@ NotPay:
     End Sub
 
     Private Sub PrintPageHandler4(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim font1 As New Font("Tahoma", 8)
@@ -2569,6 +2591,8 @@ NotPay:
     End Sub
 
     Private Sub PrintPageHandler5(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any failing statement, such as a lookup that returns no row, is skipped and the page
         ' still prints with whatever was drawn so far.
         On Error Resume Next
@@ -2785,6 +2809,8 @@ NotPay:
     ''' Prints a cancellation slip for the station named in Section.
     ''' </summary>
     Private Sub PrintPageHandler6(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim ft, fh, fh1, fh2, fh3 As Font
         Dim StrLeft, StrRight As StringFormat, Rec As RectangleF

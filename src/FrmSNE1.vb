@@ -1171,6 +1171,20 @@ Partial Class FrmSNE1
             SolD = 0 : SolPay = 0 : PCash = 0 : PCredit = 0 : PDebit = 0
         End If
         If NumRec > 0 Then
+            ' The lines saved before are taken back from the stock balances first, as the invoice
+            ' screens do when they delete lines, so that saving an order again books it once.
+            Read_To_DataSet("SELECT * FROM [Stock_F] Where [Number] = " & NumRec, "Stock_F", DS)
+            Read_To_DataSet("SELECT * FROM [Stock_G] Where [Number] = " & NumRec, "Stock_G", DS)
+            For Each G As DataRow In DS.Tables("Stock_G").Rows
+                With DS.Tables("Stock_F").Rows(0)
+                    If G("TypeE").ToString = "" Then
+                        Remove_Items_Balance(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Total").ToString, .Item("SolOther").ToString, .Item("SolH").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("SolRet").ToString, NumRec)
+                    Else
+                        Remove_Items_Gather(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("Gather").ToString, NumRec)
+                    End If
+                End With
+            Next
+            DS.Tables("Stock_G").Clear() : DS.Tables("Stock_F").Clear()
             Data_Delete("Stock_G", " Where [Number] = " & NumRec)
             Data_Delete("Stock_D", " Where [CodeB] <> '' And [NumInv] <> 0 And [NumInv] = " & NumRec)
         End If
@@ -2203,6 +2217,8 @@ Partial Class FrmSNE1
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub PrintPageHandler1(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' A failing drawing call is skipped and the rest of the slip still prints.
         On Error Resume Next
         Dim MyFont As New Font("Tahoma", 8)
@@ -2254,6 +2270,8 @@ Partial Class FrmSNE1
     ''' units, and each block moves it down by its own height.
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any statement that throws is skipped and drawing carries on, so a bad cell or missing
         ' value leaves a gap instead of stopping the print.
         On Error Resume Next
@@ -2686,6 +2704,8 @@ Partial Class FrmSNE1
     End Sub
 
     Private Sub PrintPageHandler3(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any statement that fails is skipped and drawing carries on, so the page still prints.
         On Error Resume Next
         Dim Qty As Double = 0
@@ -2888,6 +2908,8 @@ Partial Class FrmSNE1
         e.HasMorePages = False
     End Sub
     Private Sub PrintPageHandler4(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim printFont As New Font("Tahoma", 8)
         Dim printFontB As New Font("Tahoma", 8, FontStyle.Bold)
@@ -2926,6 +2948,8 @@ Partial Class FrmSNE1
 #Region "Events"
 
     Private Sub PrintPageHandler5(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' A failing statement is skipped and the next one runs. For example, a code with no
         ' Stock_A row makes Rows(0) throw, and printing continues with the values that are already
         ' there.
@@ -3180,6 +3204,8 @@ Partial Class FrmSNE1
     End Sub
 
     Private Sub PrintPageHandler6(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim font_N, font_H, font_C As Font
 
