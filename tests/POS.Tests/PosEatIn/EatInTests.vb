@@ -1,36 +1,50 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): FrmSNE1 / FrmQUABELIX1 and their dialogs.</summary>
+''' <summary>Point Of Sale > Eat in (issue 7): FrmQUABELIX1 / FrmSNE1 and their dialogs.</summary>
 Public Class EatInTests
+    ''' <summary>Opens Point Of Sale > Eat in on table n and runs the queued steps.</summary>
+    Private Shared Sub OnTable(ByVal C As Company, ByVal lang As Integer, ByVal n As Integer, ByVal ParamArray Steps() As Action)
+        EatIn.PickTable(lang, EatIn.Table(C, n))
+        For Each S In Steps
+            S()
+        Next
+        Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
+    End Sub
+
+    ''' <summary>Steps that ring Burger by its barcode and Cola from the touch menu.</summary>
+    Private Shared Sub RingUp(ByVal F As Form)
+        EatIn.Scan(F, EatIn.BurgerBarCode)
+        EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
+    End Sub
+
     ''' <summary>
     ''' P1: an order of a scanned and a touched item with a discount goes to the kitchen (a ticket
     ''' per section), is held, reopened from the open-orders list, paid in cash with change
     ''' (bill printed, stock moved) and shows in the paid-invoices list.
     ''' </summary>
     <Theory>
+    <InlineData(0)>
     <InlineData(1)>
     Public Sub OrderSentHeldReopenedPaidInCash(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
             Dim L As List(Of String()) = Nothing
             Dim P0 = EatIn.Printed(C), P1 = 0
-            Ui.OnForm(Of FrmSME3)(Sub(F) EatIn.Touch(F.Panel1, EatIn.Table(C, 1)))
-            Ui.OnForm(Of FrmSNE1)(Sub(F)
-                                      EatIn.Scan(F, EatIn.BurgerBarCode)
-                                      EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
-                                      EatIn.Click(F.Label20)
-                                  End Sub)
-            Ui.OnForm(Of FrmCalc)(Sub(F)
-                                      F.Text1.Text = "2"
-                                      F.CmdOk.PerformClick()
-                                  End Sub)
-            Ui.OnForm(Of FrmSNE1)(Sub(F)
-                                      L = EatIn.Lines(F)
-                                      F.CmdPrint2.PerformClick()
-                                      P1 = EatIn.Printed(C)
-                                      F.CmdDraftSave.PerformClick()
-                                      F.CmdExit.PerformClick()
-                                  End Sub)
-            Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
+            OnTable(C, lang, 1,
+                    Sub() EatIn.OnScreen(lang, Sub(F)
+                                                   RingUp(F)
+                                                   EatIn.Click(EatIn.Field(F, "Label20"))
+                                               End Sub),
+                    Sub() Ui.OnForm(Of FrmCalc)(Sub(F)
+                                                    F.Text1.Text = "2"
+                                                    F.CmdOk.PerformClick()
+                                                End Sub),
+                    Sub() EatIn.OnScreen(lang, Sub(F)
+                                                   L = EatIn.Lines(F)
+                                                   EatIn.Press(F, "CmdPrint2")
+                                                   P1 = EatIn.Printed(C)
+                                                   EatIn.Press(F, "CmdDraftSave")
+                                                   EatIn.Press(F, "CmdExit")
+                                               End Sub))
             Assert.Equal({"Burger|1|12.5|12.5", "Cola|1|3.25|3.25"}, L.Select(Function(x) String.Join("|", x)).ToArray())
             Dim F1 = C.Query("SELECT * FROM Stock_F")
             Assert.Equal(1, F1.Rows.Count)
@@ -43,20 +57,19 @@ Public Class EatInTests
             Assert.Equal(P0 + 2, P1)
 
             ' Reopened from the open-orders list on another table's screen, paid 20 in cash.
-            Dim Reopened As List(Of String()) = Nothing, Paid As String = "", Change = ""
-            Ui.OnForm(Of FrmSME3)(Sub(F) EatIn.Touch(F.Panel1, EatIn.Table(C, 2)))
-            Ui.OnForm(Of FrmSNE1)(Sub(F) F.CmdDraftList.PerformClick())
-            Ui.OnForm(Of FrmSME1)(Sub(F) F.Panel1.Controls.OfType(Of Button)().Single().PerformClick())
-            Ui.OnForm(Of FrmSNE1)(Sub(F)
-                                      Reopened = EatIn.Lines(F)
-                                      F.CmdCash.PerformClick()
-                                  End Sub)
-            Ui.OnForm(Of FrmSEE2)(Sub(F)
-                                      F.SolD.Text = "20"
-                                      Change = F.Balance.Text
-                                      F.CmdPrint.PerformClick()
-                                  End Sub)
-            Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
+            Dim Reopened As List(Of String()) = Nothing, Change = ""
+            OnTable(C, lang, 2,
+                    Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdDraftList")),
+                    Sub() EatIn.OnForm(Of FrmSMA1, FrmSME1)(lang, Sub(F) CType(EatIn.Field(F, "Panel1"), Panel).Controls.OfType(Of Button)().Single().PerformClick()),
+                    Sub() EatIn.OnScreen(lang, Sub(F)
+                                                   Reopened = EatIn.Lines(F)
+                                                   EatIn.Press(F, "CmdCash")
+                                               End Sub),
+                    Sub() EatIn.OnForm(Of FrmSEA2, FrmSEE2)(lang, Sub(F)
+                                                                      EatIn.Field(F, "SolD").Text = "20"
+                                                                      Change = EatIn.Field(F, "Balance").Text
+                                                                      EatIn.Press(F, "CmdPrint")
+                                                                  End Sub))
             Assert.Equal(2, Reopened.Count)
             Assert.Equal("6.25", Change)
             Dim P2 = EatIn.Printed(C)
@@ -74,16 +87,15 @@ Public Class EatInTests
 
             ' The paid invoice is in the paid-invoices list.
             Dim PaidList As String() = Nothing
-            Ui.OnForm(Of FrmSME3)(Sub(F) EatIn.Touch(F.Panel1, EatIn.Table(C, 3)))
-            Ui.OnForm(Of FrmSNE1)(Sub(F) F.CmdInvList.PerformClick())
-            Ui.OnForm(Of FrmSME2)(Sub(F)
-                                      ' Before 06:00 a sale belongs to the day before.
-                                      F.FDate.Value = Today.AddDays(-1)
-                                      PaidList = F.Panel1.Controls.OfType(Of Button)().Select(Function(x) x.Text).ToArray()
-                                      F.Close()
-                                  End Sub)
-            Ui.OnForm(Of FrmSNE1)(Sub(F) F.CmdExit.PerformClick())
-            Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
+            OnTable(C, lang, 3,
+                    Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdInvList")),
+                    Sub() EatIn.OnForm(Of FrmSMA2, FrmSME2)(lang, Sub(F)
+                                                                      ' Before 06:00 a sale belongs to the day before.
+                                                                      CType(EatIn.Field(F, "FDate"), DateTimePicker).Value = Today.AddDays(-1)
+                                                                      PaidList = CType(EatIn.Field(F, "Panel1"), Panel).Controls.OfType(Of Button)().Select(Function(x) x.Text).ToArray()
+                                                                      F.Close()
+                                                                  End Sub),
+                    Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdExit")))
             Assert.Equal(1, PaidList.Length)
             Assert.Contains("13.75", PaidList(0))
         End Using
