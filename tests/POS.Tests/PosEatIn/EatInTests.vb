@@ -100,4 +100,35 @@ Public Class EatInTests
             Assert.Contains("13.75", PaidList(0))
         End Using
     End Sub
+
+    ''' <summary>I26: the Open Drawer key (shown with option 9) sends "o" to the drawer's serial port (ACC_T row 1).</summary>
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub OpenDrawerSendsItsCode(ByVal lang As Integer)
+        Using Drawer As New Pty("/tmp/pe-drawer"), C = EatIn.Open(lang, "UPDATE Constants SET Check9 = 1; UPDATE ACC_T SET NumDoc = '/tmp/pe-drawer' WHERE Number = 1")
+            OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
+                                                               EatIn.Press(F, "CmdCashDrawer")
+                                                               EatIn.Press(F, "CmdExit")
+                                                           End Sub))
+            Assert.Equal("o", Drawer.Text)
+        End Using
+    End Sub
+
+    ''' <summary>I27: the pole display (ACC_T rows 22-25) greets, then shows each line's price and the total.</summary>
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub PoleDisplayShowsLineAndTotal(ByVal lang As Integer)
+        Using Pole As New Pty("/tmp/pe-pole"), C = EatIn.Open(lang, "UPDATE ACC_T SET Num = 1, Note = 'Welcome', NumDoc = '/tmp/pe-pole' WHERE Number = 22; UPDATE ACC_T SET Note = 'Total' WHERE Number = 24")
+            OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
+                                                               RingUp(F)
+                                                               EatIn.Press(F, "CmdExit")
+                                                           End Sub))
+            Dim T = Pole.Text
+            Assert.StartsWith("       Welcome      " & Space(20), T)
+            Assert.Contains("         $   12.50     Total $   12.50", T)
+            Assert.Contains("         $    3.25     Total $   15.75", T)
+        End Using
+    End Sub
 End Class
