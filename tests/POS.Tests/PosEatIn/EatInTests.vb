@@ -131,4 +131,23 @@ Public Class EatInTests
             Assert.Contains("         $    3.25     Total $   15.75", T)
         End Using
     End Sub
+
+    ''' <summary>I1: a code no product has adds no line, and the next scan still adds its product.</summary>
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub UnknownBarCodeAddsNothing(ByVal lang As Integer)
+        Using C = EatIn.Open(lang)
+            Dim L0 As Integer = -1, L1 As Integer = -1
+            OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
+                                                               EatIn.Scan(F, "999999")
+                                                               L0 = EatIn.Lines(F).Count
+                                                               EatIn.Scan(F, EatIn.BurgerBarCode)
+                                                               L1 = EatIn.Lines(F).Count
+                                                               EatIn.Press(F, "CmdExit")
+                                                           End Sub))
+            Assert.Equal(0, L0)
+            Assert.Equal(1, L1)
+        End Using
+    End Sub
 End Class
