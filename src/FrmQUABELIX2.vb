@@ -1193,6 +1193,9 @@ Partial Public Class FrmQUABELIX2
         ' Re-saving an existing invoice first removes its item lines and its payment rows, so the
         ' inserts below do not duplicate them.
         If NumRec > 0 Then 'تسجيل فاتورة مشتريات ٍجديدة او تعديل فاتورة
+            ' The lines saved before are taken back from the stock balances first, so that saving an
+            ' order again books it once.
+            Remove_Invoice_Items(NumRec)
             Data_Delete("Stock_G", " Where [Number] = " & NumRec) 'مسح المواد
             'مسح تنفيذ الدفع
             Data_Delete("Stock_D", " Where [CodeB] <> '' And [NumInv] <> 0 And [NumInv] = " & NumRec)

@@ -1091,6 +1091,9 @@ Partial Public Class FrmQUABELIX3
         ' On a resave, the invoice's old lines and price rows are deleted first, so rewriting them
         ' adds no duplicates.
         If NumRec > 0 Then
+            ' The lines saved before are taken back from the stock balances first, so that saving an
+            ' order again books it once.
+            Remove_Invoice_Items(NumRec)
             Data_Delete("Stock_G", " Where [Number] = " & NumRec)
             Data_Delete("Stock_D", " Where [CodeB] <> '' And [NumInv] <> 0 And [NumInv] = " & NumRec)
         End If

@@ -1171,20 +1171,9 @@ Partial Class FrmSNE1
             SolD = 0 : SolPay = 0 : PCash = 0 : PCredit = 0 : PDebit = 0
         End If
         If NumRec > 0 Then
-            ' The lines saved before are taken back from the stock balances first, as the invoice
-            ' screens do when they delete lines, so that saving an order again books it once.
-            Read_To_DataSet("SELECT * FROM [Stock_F] Where [Number] = " & NumRec, "Stock_F", DS)
-            Read_To_DataSet("SELECT * FROM [Stock_G] Where [Number] = " & NumRec, "Stock_G", DS)
-            For Each G As DataRow In DS.Tables("Stock_G").Rows
-                With DS.Tables("Stock_F").Rows(0)
-                    If G("TypeE").ToString = "" Then
-                        Remove_Items_Balance(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Total").ToString, .Item("SolOther").ToString, .Item("SolH").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("SolRet").ToString, NumRec)
-                    Else
-                        Remove_Items_Gather(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("Gather").ToString, NumRec)
-                    End If
-                End With
-            Next
-            DS.Tables("Stock_G").Clear() : DS.Tables("Stock_F").Clear()
+            ' The lines saved before are taken back from the stock balances first, so that saving an
+            ' order again books it once.
+            Remove_Invoice_Items(NumRec)
             Data_Delete("Stock_G", " Where [Number] = " & NumRec)
             Data_Delete("Stock_D", " Where [CodeB] <> '' And [NumInv] <> 0 And [NumInv] = " & NumRec)
         End If

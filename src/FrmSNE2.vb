@@ -1142,6 +1142,9 @@ Partial Public Class FrmSNE2
         ' When an existing invoice is saved again, its lines and price rows are deleted first, so
         ' the re-inserts below do not duplicate them.
         If NumRec > 0 Then
+            ' The lines saved before are taken back from the stock balances first, so that saving an
+            ' order again books it once.
+            Remove_Invoice_Items(NumRec)
             Data_Delete("Stock_G", " Where [Number] = " & NumRec)
             ' This filter matches exactly the Stock_D rows written below: CodeB holds a non-empty
             ' item code and NumInv holds NumRec.

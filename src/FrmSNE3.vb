@@ -1123,6 +1123,9 @@ Partial Public Class FrmSNE3
         ' Re-saving an existing invoice removes its old line rows and price rows first, so the
         ' inserts below do not duplicate them.
         If NumRec > 0 Then
+            ' The lines saved before are taken back from the stock balances first, so that saving an
+            ' order again books it once.
+            Remove_Invoice_Items(NumRec)
             Call Data_Delete("Stock_G", " Where [Number] = " & NumRec)
             Call Data_Delete("Stock_D", " Where [CodeB] <> '' And [NumInv] <> 0 And [NumInv] = " & NumRec)
         End If

@@ -1353,6 +1353,25 @@ Module MdlConnection
     End Sub
 
     ''' <summary>
+    ''' Takes the saved lines of invoice Number back from the stock balances, each line the way it
+    ''' was booked (Remove_Items_Balance, or Remove_Items_Gather for the lines of a bundle).
+    ''' </summary>
+    Public Sub Remove_Invoice_Items(ByVal Number As Long)
+        Dim DS As New DataSet
+        Read_To_DataSet("SELECT * FROM [Stock_F] Where [Number] = " & Number, "Stock_F", DS)
+        Read_To_DataSet("SELECT * FROM [Stock_G] Where [Number] = " & Number, "Stock_G", DS)
+        For Each G As DataRow In DS.Tables("Stock_G").Rows
+            With DS.Tables("Stock_F").Rows(0)
+                If G("TypeE").ToString = "" Then
+                    Remove_Items_Balance(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Total").ToString, .Item("SolOther").ToString, .Item("SolH").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("SolRet").ToString, Number)
+                Else
+                    Remove_Items_Gather(.Item("NoInv").ToString, .Item("Money").ToString, .Item("SolM").ToString, .Item("Send").ToString, G("Code").ToString, G("Stock").ToString, G("Mensure").ToString, G("Color").ToString, G("Type").ToString, G("Qty").ToString, G("Total").ToString, G("Gather").ToString, Number)
+                End If
+            End With
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Takes back the balance of a bundle line (TypeE 'X') being deleted: a component goes back
     ''' into stock, a bundle comes out again, at the line Total.
     ''' </summary>
