@@ -1031,6 +1031,7 @@ Public Class FrmImpA2
             tGSQLConnection.Close()
             tAccessConnection.Close()
             tMySQLConnection.Close()
+            tSQLiteConnection.Close()
             Me.Cursor = Cursors.Default
 
             If Exporter = True Then

@@ -953,7 +953,7 @@ Public Class FrmImpE2
             End If
 
             If Ext = False Then System.IO.File.Delete(RndNumber)
-            tGSQLConnection.Close() : tAccessConnection.Close() : tMySQLConnection.Close()
+            tGSQLConnection.Close() : tAccessConnection.Close() : tMySQLConnection.Close() : tSQLiteConnection.Close()
             Cursor = Cursors.Default
 
             If Exporter = True Then Call POS_Export_Database_Access(True, False, False, True)
