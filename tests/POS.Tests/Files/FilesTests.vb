@@ -240,7 +240,7 @@ Public Class FilesTests
     ''' Opens Import (FrmImpA2/FrmImpE2), picks the source with pick, checks every group, syncs over
     ''' the days from three days ago to today and answers the confirmation and the closing message.
     ''' </summary>
-    Private Shared Sub Import(ByVal pick As Action(Of Form))
+    Private Shared Sub Import(ByVal pick As Action(Of Form), Optional ByVal dialogs As Action = Nothing)
         Folder("Export")
         Dim Act As Action(Of Form) = Sub(F)
                                          pick(F)
@@ -252,6 +252,7 @@ Public Class FilesTests
                                          Ctl(Of Button)(F, "CmdOk").PerformClick()
                                      End Sub
         If xLang = 0 Then Ui.OnForm(Of FrmImpA2)(Act) Else Ui.OnForm(Of FrmImpE2)(Act)
+        If dialogs IsNot Nothing Then dialogs()
         Ui.OnMessage(DialogResult.Yes)
         Ui.OnMessage()
         Ui.Run(Sub() Company.Main.MenuF7.PerformClick())
@@ -300,8 +301,7 @@ Public Class FilesTests
             Seed(A)
             Using B As New Company(lang)
                 B.Query("INSERT INTO Stock_A (Code, NameA, NameE, SP, LastDate) VALUES ('P1', 'Old tea', 'Old tea', 0, CURDATE())")
-                Ui.OnForm(Of FrmCServer)(Sub(F) ServerSettings(F, A.File))
-                Import(Sub(F) Ctl(Of Button)(F, "CmdServer").PerformClick())
+                Import(Sub(F) Ctl(Of Button)(F, "CmdServer").PerformClick(), Sub() Ui.OnForm(Of FrmCServer)(Sub(F) ServerSettings(F, A.File)))
                 AssertMerged(B)
                 ' The server's rows are marked as taken.
                 Assert.Equal(0L, CLng(A.Scalar("SELECT COUNT(*) FROM Stock_F WHERE SP = 0")))
