@@ -335,7 +335,9 @@ Public Class FilesTests
                 Assert.Equal(0L, CLng(C.Scalar("SELECT COUNT(*) FROM ACC_A WHERE Tools = 0")))
                 Assert.Equal(C.File, MySQLConnection.Database, ignoreCase:=True)
 
-                ' Save the chosen groups, POS sales too, to an Access file.
+                ' Save the chosen groups, POS sales too, to an Access file: only what has not gone
+                ' out yet, so of the accounts only the one added since.
+                C.Query("INSERT INTO ACC_A (Code, Name, Mos, NoName, Sol, Money, Date, Discount, Gift, PayPer, SP, Tools, UserName, LastDate) VALUES ('1301', 'Bank', 0, 0, 0, 'USD', CURDATE(), 0, 0, 0, 0, 0, 'admin', CURDATE())")
                 Dim Path = TempFile(".MDB")
                 Dim Save As Action(Of Form) = Sub(F)
                                                   Ctl(Of CheckBox)(F, "CheckBox1").Checked = True
@@ -348,11 +350,12 @@ Public Class FilesTests
                 Ui.OnMessage()
                 Ui.Run(Sub() Company.Main.MenuF9.PerformClick())
                 Assert.Equal(0, FileDialogs.Left())
-                Assert.Equal(2L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [ACC_A]")))
-                Assert.Equal(1L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [ACC_B]")))
+                Assert.Equal("Bank", FileScalar(Path, "SELECT group_concat([Name]) FROM [ACC_A]"))
+                Assert.Equal(0L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [ACC_B]")))
                 Assert.Equal(0L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [Stock_A]")))
                 Assert.Equal(3L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [Stock_F]")))
                 Assert.Equal(3L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [Stock_G]")))
+                Assert.Equal(0L, CLng(C.Scalar("SELECT COUNT(*) FROM Stock_F WHERE SP = 0")))
                 IO.File.Delete(Path)
             End Using
         End Using
