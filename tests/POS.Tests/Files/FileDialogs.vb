@@ -15,6 +15,9 @@ Public Class FileDialogs
     ''' dialog's file type filterIndex (1-based, as FileDialog.FilterIndex) when it is given.
     ''' </summary>
     Public Shared Sub Answer(ByVal path As String, Optional ByVal filterIndex As Integer = 0)
+        ' Mono's dialogs open in the folder the last one closed in; after a cancelled dialog that can
+        ' be the virtual Desktop, where a typed path is not saved. Start them in a real folder.
+        Type.GetType("System.Windows.Forms.MWFConfig, System.Windows.Forms").GetMethod("SetValue", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {"FileDialog", "LastFolder", Application.StartupPath})
         Answers.Enqueue(New KeyValuePair(Of String, Integer)(path, filterIndex))
         If Tick Is Nothing Then Tick = New Timer With {.Interval = 50}
         Tick.Start()
