@@ -44,7 +44,8 @@ Public Class EatInJobsTests
                                                    EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
                                                    EatIn.Press(F, "CmdPrint2")
                                                    Dim DG As DataGridView = EatIn.Field(F, "DG1")
-                                                   DG.CurrentCell = DG.Item(3, 0)
+                                                   ' Sending reloads the order, so the Burger line is found by its name.
+                                                   DG.CurrentCell = DG.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(3).Value) = EatIn.Burger).Cells(3)
                                                    EatIn.Press(F, "CmdDel")
                                                End Sub),
                     Sub() If lang = 0 Then Ui.OnForm(Of FrmPassA)(Sub(F) Company_SignIn(F.UserName, F.PassWord, F.CmdOk)) Else Ui.OnForm(Of FrmPassE)(Sub(F) Company_SignIn(F.UserName, F.PassWord, F.CmdOk)),
