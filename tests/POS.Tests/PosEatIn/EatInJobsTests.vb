@@ -30,7 +30,7 @@ Public Class EatInJobsTests
 
     ''' <summary>
     ''' I6: a line sent to the kitchen is deleted only once a supervisor (a user with option C20)
-    ''' signs in FrmPassE/A for a user without C20; the saved invoice logs it in Stock_M.
+    ''' signs in FrmPassE/A for a user without C20, who is refused there; the saved invoice logs it in Stock_M.
     ''' </summary>
     <Theory>
     <InlineData(0)>
@@ -48,12 +48,16 @@ Public Class EatInJobsTests
                                                    DG.CurrentCell = DG.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(3).Value) = EatIn.Burger).Cells(3)
                                                    EatIn.Press(F, "CmdDel")
                                                End Sub),
-                    Sub() If lang = 0 Then Ui.OnForm(Of FrmPassA)(Sub(F) Company_SignIn(F.UserName, F.PassWord, F.CmdOk)) Else Ui.OnForm(Of FrmPassE)(Sub(F) Company_SignIn(F.UserName, F.PassWord, F.CmdOk)),
+                    Sub() Supervisor(lang, Company.User, Company.Password),
+                    Sub() Ui.OnMessage(),
+                    Sub() Supervisor(lang, "boss", "9"),
                     Sub() EatIn.OnScreen(lang, Sub(F)
                                                    L = EatIn.Lines(F)
                                                    EatIn.Press(F, "CmdDraftSave")
                                                    EatIn.Press(F, "CmdExit")
                                                End Sub))
+            ' The signed-in user, without C20, is refused first.
+            Assert.Equal(LMessage(35), Ui.Messages.Last())
             Assert.Equal({"Cola|1|3.25|3.25"}, L.Select(Function(x) String.Join("|", x)).ToArray())
             Assert.Equal("Cola 1", Saved(C, 1))
             Dim M = C.Query("SELECT * FROM Stock_M")
@@ -64,10 +68,14 @@ Public Class EatInJobsTests
         End Using
     End Sub
 
-    Private Shared Sub Company_SignIn(ByVal UserName As Control, ByVal PassWord As TextBox, ByVal Ok As Button)
-        UserName.Text = "boss"
-        PassWord.Text = "9"
-        Ok.PerformClick()
+    ''' <summary>Queues a sign-in of that user in the supervisor check FrmPassA / FrmPassE.</summary>
+    Private Shared Sub Supervisor(ByVal lang As Integer, ByVal Name As String, ByVal Pass As String)
+        Dim Act = Sub(UserName As Control, PassWord As TextBox, Ok As Button)
+                      UserName.Text = Name
+                      PassWord.Text = Pass
+                      Ok.PerformClick()
+                  End Sub
+        If lang = 0 Then Ui.OnForm(Of FrmPassA)(Sub(F) Act(F.UserName, F.PassWord, F.CmdOk)) Else Ui.OnForm(Of FrmPassE)(Sub(F) Act(F.UserName, F.PassWord, F.CmdOk))
     End Sub
 
     ''' <summary>I23: a unit moved in FrmTransferE/A goes to the order of the table picked (a new one on a free table).</summary>
