@@ -240,9 +240,12 @@ Public Class MainTests
         End Using
     End Sub
 
-    ''' <summary>The text of a PDF printed since started that shows text, or Nothing after a minute.</summary>
+    ''' <summary>
+    ''' The text of a PDF printed since started that shows text, or Nothing after three minutes (the
+    ''' printer works through the pages the earlier tests sent first).
+    ''' </summary>
     Private Shared Function NewPdfShowing(ByVal text As String, ByVal started As DateTime) As String
-        Dim Until = DateTime.Now.AddSeconds(60)
+        Dim Until = DateTime.Now.AddSeconds(180)
         Do
             For Each Pdf In New DirectoryInfo("/root/PDF").GetFiles("*.pdf").Where(Function(x) x.LastWriteTime >= started.AddSeconds(-1))
                 Dim P = Process.Start(New ProcessStartInfo("pdftotext", """" & Pdf.FullName & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
