@@ -33,6 +33,19 @@ Public Class EatInTableTests
         Return CType(EatIn.Field(F, "Panel1"), Panel).Controls.OfType(Of Button)().Single(Function(x) x.Text = EatIn.Table(C, n)).BackColor
     End Function
 
+    ''' <summary>
+    ''' This company's printed pages once there are Expected of them, or after three minutes (the
+    ''' shared PDF printer may still be working through other tests' pages).
+    ''' </summary>
+    Private Shared Function Pages(ByVal C As Company, ByVal Expected As Integer) As Integer
+        Dim Until = DateTime.Now.AddSeconds(180)
+        Dim N = EatIn.Printed(C)
+        While N < Expected And DateTime.Now < Until
+            N = EatIn.Printed(C)
+        End While
+        Return N
+    End Function
+
     ''' <summary>I12: the bill goes to Printer 1, counts one copy in Stock_F.CPay, and the table turns pink on the map.</summary>
     <Theory>
     <InlineData(0)>
@@ -50,7 +63,7 @@ Public Class EatInTableTests
                                      EatIn.Press(F, "CmdExit")
                                  End Sub)
             Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-            Assert.Equal(P0 + 1, EatIn.Printed(C))
+            Assert.Equal(P0 + 1, Pages(C, P0 + 1))
             Assert.Equal(1, CInt(C.Scalar("SELECT CPay FROM Stock_F")))
             EatIn.OnForm(Of FrmSMA3, FrmSME3)(lang, Sub(F)
                                                         After = Colour(C, F, 1)
@@ -116,7 +129,7 @@ Public Class EatInTableTests
             Assert.Equal("", Saved(C, 1))
             Assert.Equal("Burger 1|Cola 1", Saved(C, 2))
             Assert.Equal(1L, C.Scalar("SELECT COUNT(*) FROM Stock_F F JOIN ACC_X X ON X.Number = F.NCustomer WHERE F.Customer = X.UserName AND X.UserName = '" & EatIn.Table(C, 2) & "'"))
-            Assert.Equal(P0 + 2, EatIn.Printed(C))
+            Assert.Equal(P0 + 2, Pages(C, P0 + 2))
         End Using
     End Sub
 End Class
