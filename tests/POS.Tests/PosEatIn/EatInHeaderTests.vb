@@ -76,9 +76,10 @@ Public Class EatInHeaderTests
     End Sub
 
     ''' <summary>
-    ''' I9: with one eat-in VAT rate (C26, ACC_T row 1 Amount 10%) and prices holding VAT (M95) the
-    ''' VAT is shown but kept in the price until "Add VAT" (U106) adds it; the other charge (FrmCalc) adds to the net; the VAT
-    ''' label takes a percent in FrmCalc (M90); Stock_F keeps what the screen shows.
+    ''' I9: with one eat-in VAT rate (C26, ACC_T row 1 Amount 10%) and prices holding VAT (M95),
+    ''' the VAT is shown but kept in the price until "Add VAT" (U106) adds it to the net; the other
+    ''' charge (FrmCalc, M90) adds to the net; the VAT label opens FrmCalc (M90), though the totals
+    ''' then work the VAT out again from the rate; Stock_F keeps what the screen shows.
     ''' </summary>
     <Theory>
     <InlineData(0)>
