@@ -37,7 +37,7 @@ Public Class EatInTableTests
     ''' This company's printed pages once there are Expected of them, or after three minutes (the
     ''' shared PDF printer may still be working through other tests' pages).
     ''' </summary>
-    Private Shared Function Pages(ByVal C As Company, ByVal Expected As Integer) As Integer
+    Public Shared Function Pages(ByVal C As Company, ByVal Expected As Integer) As Integer
         Dim Until = DateTime.Now.AddSeconds(180)
         Dim N = EatIn.Printed(C)
         While N < Expected And DateTime.Now < Until
