@@ -19,9 +19,9 @@ Public Class EatInEditTests
     End Sub
 
     ''' <summary>
-    ''' I4: the up arrow goes from the Cola line back to the Burger line; F4 on its name opens the product lookup
-    ''' filtered by that line's category and name; the product picked there takes the line, at its
-    ''' price, keeping the quantity.
+    ''' I4: the up arrow goes from the Cola line back to the Burger line; F4 on its name opens the
+    ''' product lookup filtered by that line's category and name; the product picked there takes
+    ''' the line, at its price, keeping the quantity.
     ''' </summary>
     <Theory>
     <InlineData(0)>
