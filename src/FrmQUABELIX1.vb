@@ -1530,16 +1530,14 @@ Partial Public Class FrmQUABELIX1
     Private Sub CmdRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRef.Click
         On Error Resume Next
 
-        ' Sorting by column 3 brings rows with no name to the top. The loop then drops them until
-        ' it reaches the first named row.
+        ' Sorting by column 3 brings rows with no name together: .NET sorts them to the top, Mono
+        ' to the bottom. The loop drops them wherever they are.
         DG1.Sort(DG1.Columns(3), System.ComponentModel.ListSortDirection.Ascending)
         Dim n As Integer
 
-        For n = 0 To DG1.RowCount - 1
-            If DG1.Item(3, 0).Value = "" Or DG1.Item(3, 0).Value Is Nothing Then
-                DG1.Rows.RemoveAt(0)
-            Else
-                Exit For
+        For n = DG1.RowCount - 1 To 0 Step -1
+            If DG1.Item(3, n).Value = "" Or DG1.Item(3, n).Value Is Nothing Then
+                DG1.Rows.RemoveAt(n)
             End If
         Next n
         ' 50 empty rows are added back for new entries.

@@ -1862,13 +1862,11 @@ Partial Class FrmSNE1
     Private Sub CmdRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRef.Click
         On Error Resume Next
         DG1.Sort(DG1.Columns(3), System.ComponentModel.ListSortDirection.Ascending)
-        For i As Integer = 0 To DG1.RowCount - 1
-            ' This relies on the ascending sort putting rows with no name at the top. It removes
-            ' row 0 until the first named row.
-            If DG1.Item(3, 0).Value = "" Or DG1.Item(3, 0).Value Is Nothing Then
-                DG1.Rows.RemoveAt(0)
-            Else
-                Exit For
+        For i As Integer = DG1.RowCount - 1 To 0 Step -1
+            ' Rows with no name are removed wherever the sort put them: .NET sorts them to the
+            ' top, Mono to the bottom.
+            If DG1.Item(3, i).Value = "" Or DG1.Item(3, i).Value Is Nothing Then
+                DG1.Rows.RemoveAt(i)
             End If
         Next
         ' 50 blank rows are appended after the cleanup for new entries.
