@@ -1999,14 +1999,12 @@ Partial Public Class FrmQUABELIX2
     '=============================================
     Private Sub CmdRef_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdRef.Click
         On Error Resume Next
-        ' The loop below relies on rows with a blank name sorting to the top. It stops at the
-        ' first named row.
+        ' Rows with a blank name sort together (.NET to the top, Mono to the bottom); the loop
+        ' below removes them wherever they are.
         DG1.Sort(DG1.Columns(3), System.ComponentModel.ListSortDirection.Ascending)
-        For i As Integer = 0 To DG1.RowCount - 1
-            If DG1.Item(3, 0).Value = "" Or DG1.Item(3, 0).Value Is Nothing Then
-                DG1.Rows.RemoveAt(0)
-            Else
-                Exit For
+        For i As Integer = DG1.RowCount - 1 To 0 Step -1
+            If DG1.Item(3, i).Value = "" Or DG1.Item(3, i).Value Is Nothing Then
+                DG1.Rows.RemoveAt(i)
             End If
         Next
         ' Adds 50 empty rows for further entry after the blanks are trimmed.

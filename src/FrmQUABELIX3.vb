@@ -1914,14 +1914,12 @@ peachEnd:
     Private Sub CmdRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRef.Click
 
         On Error Resume Next
-        ' Ascending sort puts rows with an empty column 3 first, so the loop below removes them
-        ' from the top. It stops at the first filled row.
+        ' Ascending sort puts rows with an empty column 3 together (.NET first, Mono last), so
+        ' the loop below removes them wherever they are.
         DG1.Sort(DG1.Columns(3), System.ComponentModel.ListSortDirection.Ascending)
-        For i As Integer = 0 To DG1.RowCount - 1
-            If DG1(3, 0).Value = "" Or DG1(3, 0).Value Is Nothing Then
-                DG1.Rows.RemoveAt(0)
-            Else
-                Exit For
+        For i As Integer = DG1.RowCount - 1 To 0 Step -1
+            If DG1(3, i).Value = "" Or DG1(3, i).Value Is Nothing Then
+                DG1.Rows.RemoveAt(i)
             End If
         Next
         ' 50 blank rows are added back for new entries after empty ones are removed.

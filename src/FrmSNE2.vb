@@ -2011,11 +2011,10 @@ Partial Public Class FrmSNE2
     Private Sub CmdRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRef.Click
         On Error Resume Next
         DG1.Sort(DG1.Columns(3), System.ComponentModel.ListSortDirection.Ascending)
-        For i As Integer = 0 To DG1.RowCount - 1
-            ' This relies on blank names sorting to the top. It removes rows from the top until a
-            ' named row is reached.
-            If DG1.Item(3, 0).Value = "" Or DG1.Item(3, 0).Value Is Nothing Then DG1.Rows.RemoveAt(0) : Continue For
-            Exit For
+        For i As Integer = DG1.RowCount - 1 To 0 Step -1
+            ' Rows with no name are removed wherever the sort put them: .NET sorts them to the
+            ' top, Mono to the bottom.
+            If DG1.Item(3, i).Value = "" Or DG1.Item(3, i).Value Is Nothing Then DG1.Rows.RemoveAt(i)
         Next
 
         ' Adds 50 empty rows for new entries.

@@ -1888,14 +1888,12 @@ Partial Public Class FrmSNE3
     Private Sub CmdRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRef.Click
         On Error Resume Next
         Dim iR As Integer
-        ' Sorting by name brings blank rows to the top. The loop stops at the first named row, so
-        ' only that leading block is removed.
+        ' Sorting by name brings blank rows together (.NET to the top, Mono to the bottom); the
+        ' loop removes them wherever they are.
         DG1.Sort(DG1.Columns(3), System.ComponentModel.ListSortDirection.Ascending)
-        For iR = 0 To DG1.RowCount - 1
-            If DG1.Item(3, 0).Value = "" Or DG1.Item(3, 0).Value Is Nothing Then
-                DG1.Rows.RemoveAt(0)
-            Else
-                Exit For
+        For iR = DG1.RowCount - 1 To 0 Step -1
+            If DG1.Item(3, iR).Value = "" Or DG1.Item(3, iR).Value Is Nothing Then
+                DG1.Rows.RemoveAt(iR)
             End If
         Next
         ' Appends 50 empty rows for entry. Setting RowCount needs an unbound grid.

@@ -418,4 +418,26 @@ Public Class TakeawayTests
             Assert.Equal(0L, CLng(C.Scalar("SELECT Count(*) FROM Stock_F")))
         End Using
     End Sub
+
+    ''' <summary>I7: the Sort key orders the lines by name and leaves them with the 50 empty rows for new entries.</summary>
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub SortKeepsTheLinesAndFiftyEmptyRows(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Rows = 0, Lines As List(Of String) = Nothing
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          PosKit.Press(F, "CmdRef")
+                                          Rows = PosKit.Ctl(Of DataGridView)(F, "DG1").RowCount
+                                          Lines = PosKit.Lines(F)
+                                          PosKit.Press(F, "CmdExit")
+                                      End Sub)
+            PosKit.Open(delivery)
+            Assert.Equal(2, Lines.Count)
+            Assert.Equal(52, Rows)
+        End Using
+    End Sub
 End Class
