@@ -4,8 +4,16 @@ Imports POS
 Public Class DailySalesTests
     Public Const PdfFolder As String = "/root/PDF"
 
-    ''' <summary>Runs print and waits for CUPS-PDF to write a new file; returns how many came.</summary>
+    ''' <summary>
+    ''' Runs print and waits for CUPS-PDF to write a new file; returns how many came. Earlier tests'
+    ''' pages still in the printer's queue are let through first.
+    ''' </summary>
     Public Shared Function Printed(ByVal print As Action) As Integer
+        Dim Queue = DateTime.Now.AddMinutes(3)
+        Do While EatIn.Run("lpstat", "-o PDF").Trim <> "" And DateTime.Now < Queue
+            Threading.Thread.Sleep(300)
+        Loop
+        Threading.Thread.Sleep(700)
         Dim Before = IO.Directory.GetFiles(PdfFolder).ToList()
         print()
         Dim Until = DateTime.Now.AddSeconds(30)
