@@ -11,6 +11,14 @@ Public Class Second_Screen
     End Sub
 
     ''' <summary>
+    ''' Mono's ShowDialog disables every other open form, and a disabled form draws its labels
+    ''' greyed; the customer display stays enabled, so it stays readable while a POS screen is open.
+    ''' </summary>
+    Private Sub Second_Screen_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
+        If Not Enabled Then Enabled = True
+    End Sub
+
+    ''' <summary>
     ''' The form covers the whole monitor its Location lies on.
     ''' </summary>
     Private Sub Fit_Screen()
@@ -36,7 +44,8 @@ Public Class Second_Screen
 
     ''' <summary>
     ''' Line1 and Line2 are the two top lines (item and price, or welcome text and title); Grid is
-    ''' the POS grid, whose visible columns and rows are copied; Total is the net total.
+    ''' the POS grid, whose visible columns and filled lines (those with a product code in cell 2,
+    ''' as the POS screens count them) are copied; Total is the net total.
     ''' </summary>
     Public Sub Set_Item(ByVal Line1 As Object, ByVal Line2 As Object, ByVal Grid As DataGridView, ByVal Total As Object)
         LblItem.Text = "" & Line1
@@ -56,7 +65,7 @@ Public Class Second_Screen
             DG.Columns(DG.Columns.Count - 1).FillWeight = Col.Width
         Next
         For Each Row As DataGridViewRow In Grid.Rows
-            If Not Row.IsNewRow Then
+            If Not Row.IsNewRow AndAlso "" & Row.Cells(2).Value <> "" Then
                 Dim Values(Cols.Count - 1) As Object
                 For i As Integer = 0 To Cols.Count - 1
                     Values(i) = Row.Cells(Cols(i).Index).FormattedValue
