@@ -96,7 +96,8 @@ Public Class Company
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) Not TypeOf x Is FrmMain).ToList()
+        ' FrmMain and the customer display it shows on a second monitor stay open for the whole run.
+        For Each F In Application.OpenForms.Cast(Of Form)().Where(Function(x) Not TypeOf x Is FrmMain AndAlso Not TypeOf x Is Second_Screen).ToList()
             F.Close()
         Next
         Ui.Dispose_Shown()
