@@ -350,6 +350,8 @@ Module MdlConnection
             GSQLConnection.Close()
             AccessConnection.Close()
             MySQLConnection.Close()
+            ' No database is open now: the main timer must not read the named one while the message shows.
+            DataName = ""
             If Msg Then MsgBox(LMessage(28) & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, STitle)
         End Try
     End Sub

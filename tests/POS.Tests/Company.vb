@@ -21,8 +21,9 @@ Public Class Company
             If Not F.Visible Then
                 F.Show()
                 ' The first tick of the main timer looks for a default database: let it pass.
-                Dim Until = DateTime.Now.AddSeconds(1.5)
-                Do While DateTime.Now < Until
+                Dim DefOpen = GetType(FrmMain).GetField("Def_Open", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                Dim Until = DateTime.Now.AddSeconds(30)
+                Do While CBool(DefOpen.GetValue(F)) And DateTime.Now < Until
                     Ui.Pump()
                     Threading.Thread.Sleep(20)
                 Loop

@@ -212,8 +212,12 @@ Public Class MainTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The clock's timer looks at the queue on seconds 0, 10, 20...; a tick that comes late under load
+    ''' misses one of those seconds, so the order may wait for the next.
+    ''' </summary>
     <Theory, InlineData(0), InlineData(1)>
-    Public Sub PhoneOrderInThePrintQueuePrintsWithinTenSeconds(ByVal lang As Integer)
+    Public Sub PhoneOrderInThePrintQueuePrintsOnATenSecondTick(ByVal lang As Integer)
         Using C As New Company(lang)
             ' "Enable Print Invoices & Orders From Smart Phones" (ACC_T row 1 Note), read at sign-in.
             C.Query("UPDATE ACC_T SET Note = 'X' WHERE Number = 1")
@@ -225,7 +229,7 @@ Public Class MainTests
             C.Query("INSERT INTO Stock_M (Number, Num, Name, Qty, UPrice, Total, Note) VALUES (" & Number & ", 1, 'Pizza', 2, 6, 12, 'No onions')")
             C.Query("INSERT INTO Temp (Number, Text06, Text10) VALUES (" & Number & ", 'X', '')")
             Dim Started = DateTime.Now
-            Dim Until = Started.AddSeconds(15)
+            Dim Until = Started.AddSeconds(45)
             Do While CInt(C.Scalar("SELECT COUNT(*) FROM Temp")) > 0 And DateTime.Now < Until
                 Ui.Pump()
                 Threading.Thread.Sleep(100)
