@@ -222,9 +222,12 @@ Public Class MainTests
             ' "Enable Print Invoices & Orders From Smart Phones" (ACC_T row 1 Note), read at sign-in.
             C.Query("UPDATE ACC_T SET Note = 'X' WHERE Number = 1")
             C.Open()
-            ' A phone order as a phone leaves it: its header, its lines and a queue entry.
+            ' A phone order as a phone leaves it: its header, its lines and a queue entry. The
+            ' customer is named by the letters of the company's name alone: the Arabic page's font
+            ' writes some digits in a way pdftotext does not read back.
+            Dim Guest = "Guest " & New String(C.File.Where(AddressOf Char.IsLetter).ToArray())
             C.Query("INSERT INTO Stock_L (Date, NumInv, Customer, Note, SalesMan, UserName, LastDate, Total, SolNet, SolH, SolD, Audit, SP, Send) " &
-                    "VALUES (CURDATE(), '17', 'Guest " & C.File & "', '', '', 'phone', CURDATE(), 12, 12, 0, 0, 0, 0, 0)")
+                    "VALUES (CURDATE(), '17', '" & Guest & "', '', '', 'phone', CURDATE(), 12, 12, 0, 0, 0, 0, 0)")
             Dim Number = C.Scalar("SELECT MAX(Number) FROM Stock_L")
             C.Query("INSERT INTO Stock_M (Number, Num, Name, Qty, UPrice, Total, Note) VALUES (" & Number & ", 1, 'Pizza', 2, 6, 12, 'No onions')")
             C.Query("INSERT INTO Temp (Number, Text06, Text10) VALUES (" & Number & ", 'X', '')")
@@ -237,7 +240,7 @@ Public Class MainTests
             Assert.Equal(0, CInt(C.Scalar("SELECT COUNT(*) FROM Temp")))
             Assert.Equal(0, CInt(C.Scalar("SELECT COUNT(*) FROM Stock_L")))
             Assert.Equal(0, CInt(C.Scalar("SELECT COUNT(*) FROM Stock_M")))
-            Dim Page = NewPdfShowing("Guest " & C.File, Started)
+            Dim Page = NewPdfShowing(Guest, Started)
             Assert.True(Page IsNot Nothing, "No new PDF in /root/PDF shows the order")
             Assert.Contains("Pizza", Page)
             Assert.Contains("No onion", Page)
