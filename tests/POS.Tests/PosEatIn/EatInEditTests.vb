@@ -2,15 +2,6 @@ Imports POS
 
 ''' <summary>Point Of Sale > Eat in (issue 7): editing the order's lines, and the second kitchen button.</summary>
 Public Class EatInEditTests
-    ''' <summary>Opens Point Of Sale > Eat in on table 1 and runs the queued steps.</summary>
-    Private Shared Sub OnTable1(ByVal C As Company, ByVal lang As Integer, ByVal ParamArray Steps() As Action)
-        EatIn.PickTable(lang, EatIn.Table(C, 1))
-        For Each S In Steps
-            S()
-        Next
-        Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-    End Sub
-
     ''' <summary>Presses a key in the order grid, on column Col of the current line.</summary>
     Private Shared Sub Key(ByVal F As Form, ByVal Col As Integer, ByVal K As Keys)
         Dim DG As DataGridView = EatIn.Field(F, "DG1")
@@ -29,7 +20,7 @@ Public Class EatInEditTests
     Public Sub ProductLookupFillsTheLine(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
             Dim L As List(Of String()) = Nothing, Filter = ""
-            OnTable1(C, lang,
+            EatIn.OnTable(C, lang, 1,
                      Sub() EatIn.OnScreen(lang, Sub(F)
                                                     EatIn.Scan(F, EatIn.BurgerBarCode)
                                                     EatIn.Scan(F, EatIn.BurgerBarCode)
@@ -59,7 +50,7 @@ Public Class EatInEditTests
     Public Sub SavedNoteGoesOnTheLine(ByVal lang As Integer)
         Using C = EatIn.Open(lang, "UPDATE Constants SET Check36 = 1; INSERT INTO ACC_T (Number, Num, NumK, NumDoc, Amount, Note) VALUES (0, 0, 8, '', 0, 'No onions'), (0, 0, 8, '', 0, 'Well done')")
             Dim Offered As String() = Nothing
-            OnTable1(C, lang, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                              EatIn.Scan(F, EatIn.BurgerBarCode)
                                                              EatIn.Press(F, "CmdUp")
                                                              Key(F, 15, Keys.F4)
@@ -85,7 +76,7 @@ Public Class EatInEditTests
     Public Sub PrinterThreeSendsItsSectionsAndHolds(ByVal lang As Integer)
         Using C = EatIn.Open(lang, "UPDATE Others SET Text02 = 'Bar printer', Text03 = 'PDF'; UPDATE ACC_Z SET UserName = 'Bar printer' WHERE Ras = 'Bar'")
             Dim P0 = EatIn.Printed(C)
-            OnTable1(C, lang, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                              EatIn.Scan(F, EatIn.BurgerBarCode)
                                                              EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
                                                              EatIn.Press(F, "CmdPrint3")
@@ -94,7 +85,7 @@ Public Class EatInEditTests
             Assert.Equal("Draft", C.Scalar("SELECT SSendE FROM Stock_F"))
             Dim G = C.Query("SELECT Name, Serial FROM Stock_G ORDER BY Name")
             Assert.Equal("Burger P|Cola ", String.Join("|", G.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & " " & r("Serial"))))
-            Assert.Equal(P0 + 1, EatInTableTests.Pages(C, P0 + 1))
+            Assert.Equal(P0 + 1, EatIn.Pages(C, P0 + 1))
         End Using
     End Sub
 End Class

@@ -2,15 +2,6 @@ Imports POS
 
 ''' <summary>Point Of Sale > Eat in (issue 7): the order's header fields and its VAT and other charge.</summary>
 Public Class EatInHeaderTests
-    ''' <summary>Opens Point Of Sale > Eat in on table 1 and runs the queued steps.</summary>
-    Private Shared Sub OnTable1(ByVal C As Company, ByVal lang As Integer, ByVal ParamArray Steps() As Action)
-        EatIn.PickTable(lang, EatIn.Table(C, 1))
-        For Each S In Steps
-            S()
-        Next
-        Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-    End Sub
-
     ''' <summary>Queues the answer typed in FrmKey.</summary>
     Private Shared Function Key(ByVal Text As String) As Action
         Return Sub() Ui.OnForm(Of FrmKey)(Sub(F)
@@ -50,7 +41,7 @@ Public Class EatInHeaderTests
     <InlineData(1)>
     Public Sub HeaderFieldsAreSavedWithTheOrder(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
-            OnTable1(C, lang,
+            EatIn.OnTable(C, lang, 1,
                      Sub() EatIn.OnScreen(lang, Sub(F)
                                                     EatIn.Scan(F, EatIn.BurgerBarCode)
                                                     EatIn.Click(EatIn.Field(F, "Label18"))
@@ -67,7 +58,7 @@ Public Class EatInHeaderTests
             Dim H = C.Query("SELECT SalesMan, Note, CCode FROM Stock_F").Rows(0)
             Assert.Equal("Sam|no onions|4", String.Join("|", H.ItemArray))
             Dim Shown = ""
-            OnTable1(C, lang, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                              Shown = String.Join("|", {"SalesMan", "Note", "CCode"}.Select(Function(x) EatIn.Field(F, x).Text))
                                                              EatIn.Press(F, "CmdExit")
                                                          End Sub))
@@ -88,7 +79,7 @@ Public Class EatInHeaderTests
         Using C = EatIn.Open(lang, "UPDATE Constants SET Check26 = 1; UPDATE Emp_Users SET U95 = 1; UPDATE ACC_T SET Amount = 10 WHERE Number = 1")
             Dim Sums As New List(Of String)
             Dim Shot = Sub(F As Form) Sums.Add(String.Join(" ", {"Total", "MVAT", "SolOther", "SolNet"}.Select(Function(x) Val(EatIn.Field(F, x).Text))))
-            OnTable1(C, lang,
+            EatIn.OnTable(C, lang, 1,
                      Sub() EatIn.OnScreen(lang, Sub(F)
                                                     EatIn.Scan(F, EatIn.BurgerBarCode)
                                                     Shot(F)
@@ -122,7 +113,7 @@ Public Class EatInHeaderTests
     Public Sub ChargesNeedRightM90(ByVal lang As Integer)
         Using C = EatIn.Open(lang, "UPDATE Emp_Users SET U90 = 0")
             Dim Boxes = "", Opened = True
-            OnTable1(C, lang, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                              EatIn.Scan(F, EatIn.BurgerBarCode)
                                                              Opened = Shows(Of FrmCalc)(Sub()
                                                                                              For Each L In {"Label20", "Label1", "Label2"}

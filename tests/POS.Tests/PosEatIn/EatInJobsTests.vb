@@ -2,32 +2,6 @@ Imports POS
 
 ''' <summary>Point Of Sale > Eat in (issue 7): the screen's jobs on lines, tables and orders.</summary>
 Public Class EatInJobsTests
-    ''' <summary>Opens Point Of Sale > Eat in on table n and runs the queued steps.</summary>
-    Private Shared Sub OnTable(ByVal C As Company, ByVal lang As Integer, ByVal n As Integer, ByVal ParamArray Steps() As Action)
-        EatIn.PickTable(lang, EatIn.Table(C, n))
-        For Each S In Steps
-            S()
-        Next
-        Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-    End Sub
-
-    ''' <summary>Holds an order of the given items on table n.</summary>
-    Private Shared Sub Hold(ByVal C As Company, ByVal lang As Integer, ByVal n As Integer, ByVal ParamArray Items() As String)
-        OnTable(C, lang, n, Sub() EatIn.OnScreen(lang, Sub(F)
-                                                           For Each I In Items
-                                                               If I = EatIn.Burger Then EatIn.Scan(F, EatIn.BurgerBarCode) Else EatIn.TouchItem(F, "Food", "Drinks", I)
-                                                           Next
-                                                           EatIn.Press(F, "CmdDraftSave")
-                                                           EatIn.Press(F, "CmdExit")
-                                                       End Sub))
-    End Sub
-
-    ''' <summary>The saved lines of table n's order, as "name qty".</summary>
-    Private Shared Function Saved(ByVal C As Company, ByVal n As Integer) As String
-        Dim T = C.Query("SELECT G.Name, G.Qty FROM Stock_G G JOIN Stock_F F ON F.Number = G.Number WHERE F.Customer = '" & EatIn.Table(C, n) & "' ORDER BY G.Name")
-        Return String.Join("|", T.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & " " & CDbl(r("Qty"))))
-    End Function
-
     ''' <summary>
     ''' I6: a line sent to the kitchen is deleted only once a supervisor (a user with option C20)
     ''' signs in FrmPassE/A for a user without C20, who is refused there; the saved invoice logs it in Stock_M.
@@ -38,7 +12,7 @@ Public Class EatInJobsTests
     Public Sub DeletingAPrintedLineNeedsASupervisorAndIsLogged(ByVal lang As Integer)
         Using C = EatIn.Open(lang, "UPDATE Constants SET Check20 = 0; INSERT INTO Users (Number, UserName, PassWord) VALUES (2, 'boss', '9'); INSERT INTO Constants (Number, Check20) VALUES (2, 1)")
             Dim L As List(Of String()) = Nothing
-            OnTable(C, lang, 1,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F)
                                                    EatIn.Scan(F, EatIn.BurgerBarCode)
                                                    EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
@@ -59,7 +33,7 @@ Public Class EatInJobsTests
             ' The signed-in user, without C20, is refused first.
             Assert.Equal(LMessage(35), Ui.Messages.Last())
             Assert.Equal({"Cola|1|3.25|3.25"}, L.Select(Function(x) String.Join("|", x)).ToArray())
-            Assert.Equal("Cola 1", Saved(C, 1))
+            Assert.Equal("Cola 1", EatIn.Saved(C, 1))
             Dim M = C.Query("SELECT * FROM Stock_M")
             Assert.Equal(1, M.Rows.Count)
             Assert.Equal(EatIn.Burger, M.Rows(0)("Name"))
@@ -84,9 +58,9 @@ Public Class EatInJobsTests
     <InlineData(1)>
     Public Sub TransferMovesUnitsToAnotherTable(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
-            Hold(C, lang, 1, EatIn.Burger, EatIn.Cola)
+            EatIn.Hold(C, lang, 1, EatIn.Burger, EatIn.Cola)
             Dim Listed As String() = Nothing
-            OnTable(C, lang, 1,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdTransfer")),
                     Sub() EatIn.OnForm(Of FrmTransferA, FrmTransferE)(lang, Sub(F)
                                                                               Dim L1 As ListBox = EatIn.Field(F, "List1")
@@ -99,8 +73,8 @@ Public Class EatInJobsTests
                     Sub() Ui.OnMessage(DialogResult.Yes),
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdExit")))
             Assert.Equal({"Drinks - Cola", "Meals - Burger"}, Listed)
-            Assert.Equal("Burger 1", Saved(C, 1))
-            Assert.Equal("Cola 1", Saved(C, 2))
+            Assert.Equal("Burger 1", EatIn.Saved(C, 1))
+            Assert.Equal("Cola 1", EatIn.Saved(C, 2))
         End Using
     End Sub
 
@@ -110,11 +84,11 @@ Public Class EatInJobsTests
     <InlineData(1)>
     Public Sub CombineJoinsTheOtherTablesOrder(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
-            Hold(C, lang, 1, EatIn.Burger)
-            Hold(C, lang, 2, EatIn.Cola)
+            EatIn.Hold(C, lang, 1, EatIn.Burger)
+            EatIn.Hold(C, lang, 2, EatIn.Cola)
             Dim Other = C.Scalar("SELECT Number FROM Stock_F WHERE Customer = '" & EatIn.Table(C, 2) & "'")
             Dim L As List(Of String()) = Nothing
-            OnTable(C, lang, 1,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdCombine")),
                     Sub() EatIn.OnForm(Of FrmSMA1, FrmSME1)(lang, Sub(F)
                                                                       Dim Bs = CType(EatIn.Field(F, "Panel1"), Panel).Controls.OfType(Of Button)().ToList()
@@ -129,7 +103,7 @@ Public Class EatInJobsTests
                                                    EatIn.Press(F, "CmdExit")
                                                End Sub))
             Assert.Equal(2, L.Count)
-            Assert.Equal("Burger 1|Cola 1", Saved(C, 1))
+            Assert.Equal("Burger 1|Cola 1", EatIn.Saved(C, 1))
             Assert.Equal(1L, C.Scalar("SELECT COUNT(*) FROM Stock_F"))
             Assert.Equal(0L, C.Scalar("SELECT COUNT(*) FROM Stock_G WHERE Number = " & Other))
             Assert.Equal(0L, C.Scalar("SELECT COUNT(*) FROM Stock_D WHERE NumInv = " & Other))
@@ -142,9 +116,9 @@ Public Class EatInJobsTests
     <InlineData(1)>
     Public Sub CancelDeletesTheOrder(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
-            Hold(C, lang, 1, EatIn.Burger, EatIn.Cola)
+            EatIn.Hold(C, lang, 1, EatIn.Burger, EatIn.Cola)
             Assert.Equal(2L, C.Scalar("SELECT COUNT(*) FROM Stock_G"))
-            OnTable(C, lang, 1,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdCancel")),
                     Sub() Ui.OnMessage(DialogResult.Yes))
             Assert.Equal(0L, C.Scalar("SELECT COUNT(*) FROM Stock_F"))
@@ -160,7 +134,7 @@ Public Class EatInJobsTests
     Public Sub NewOrderStartsOnTheTablePicked(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
             Dim L As List(Of String()) = Nothing
-            OnTable(C, lang, 1,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F)
                                                    EatIn.Scan(F, EatIn.BurgerBarCode)
                                                    EatIn.Press(F, "CmdDraftSave")
@@ -174,8 +148,8 @@ Public Class EatInJobsTests
                                                    EatIn.Press(F, "CmdExit")
                                                End Sub))
             Assert.Empty(L)
-            Assert.Equal("Burger 1", Saved(C, 1))
-            Assert.Equal("Cola 1", Saved(C, 2))
+            Assert.Equal("Burger 1", EatIn.Saved(C, 1))
+            Assert.Equal("Cola 1", EatIn.Saved(C, 2))
         End Using
     End Sub
 End Class

@@ -3,47 +3,9 @@ Imports System.Drawing
 
 ''' <summary>Point Of Sale > Eat in (issue 7): the bill, order rounds and moving an order to another table.</summary>
 Public Class EatInTableTests
-    ''' <summary>Opens Point Of Sale > Eat in on table n and runs the queued steps.</summary>
-    Private Shared Sub OnTable(ByVal C As Company, ByVal lang As Integer, ByVal n As Integer, ByVal ParamArray Steps() As Action)
-        EatIn.PickTable(lang, EatIn.Table(C, n))
-        For Each S In Steps
-            S()
-        Next
-        Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-    End Sub
-
-    ''' <summary>Holds an order of Burger and Cola on table n.</summary>
-    Private Shared Sub Hold(ByVal C As Company, ByVal lang As Integer, ByVal n As Integer)
-        OnTable(C, lang, n, Sub() EatIn.OnScreen(lang, Sub(F)
-                                                           EatIn.Scan(F, EatIn.BurgerBarCode)
-                                                           EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
-                                                           EatIn.Press(F, "CmdDraftSave")
-                                                           EatIn.Press(F, "CmdExit")
-                                                       End Sub))
-    End Sub
-
-    ''' <summary>The saved lines of table n's order, as "name qty".</summary>
-    Private Shared Function Saved(ByVal C As Company, ByVal n As Integer) As String
-        Dim T = C.Query("SELECT G.Name, G.Qty FROM Stock_G G JOIN Stock_F F ON F.Number = G.Number WHERE F.Customer = '" & EatIn.Table(C, n) & "' ORDER BY G.Name")
-        Return String.Join("|", T.Rows.Cast(Of DataRow).Select(Function(r) r("Name") & " " & CDbl(r("Qty"))))
-    End Function
-
     ''' <summary>The colour of table n's button on the table map form F.</summary>
     Private Shared Function Colour(ByVal C As Company, ByVal F As Form, ByVal n As Integer) As Color
         Return CType(EatIn.Field(F, "Panel1"), Panel).Controls.OfType(Of Button)().Single(Function(x) x.Text = EatIn.Table(C, n)).BackColor
-    End Function
-
-    ''' <summary>
-    ''' This company's printed pages once there are Expected of them, or after three minutes (the
-    ''' shared PDF printer may still be working through other tests' pages).
-    ''' </summary>
-    Public Shared Function Pages(ByVal C As Company, ByVal Expected As Integer) As Integer
-        Dim Until = DateTime.Now.AddSeconds(180)
-        Dim N = EatIn.Printed(C)
-        While N < Expected And DateTime.Now < Until
-            N = EatIn.Printed(C)
-        End While
-        Return N
     End Function
 
     ''' <summary>I12: the bill goes to Printer 1, counts one copy in Stock_F.CPay, and the table turns pink on the map.</summary>
@@ -52,7 +14,7 @@ Public Class EatInTableTests
     <InlineData(1)>
     Public Sub PrintBillCountsACopyAndTurnsTheTablePink(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
-            Hold(C, lang, 1)
+            EatIn.Hold(C, lang, 1, EatIn.Burger, EatIn.Cola)
             Dim P0 = EatIn.Printed(C), Before As Color, After As Color
             EatIn.OnForm(Of FrmSMA3, FrmSME3)(lang, Sub(F)
                                                         Before = Colour(C, F, 1)
@@ -63,7 +25,7 @@ Public Class EatInTableTests
                                      EatIn.Press(F, "CmdExit")
                                  End Sub)
             Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-            Assert.Equal(P0 + 1, Pages(C, P0 + 1))
+            Assert.Equal(P0 + 1, EatIn.Pages(C, P0 + 1))
             Assert.Equal(1, CInt(C.Scalar("SELECT CPay FROM Stock_F")))
             EatIn.OnForm(Of FrmSMA3, FrmSME3)(lang, Sub(F)
                                                         After = Colour(C, F, 1)
@@ -82,7 +44,7 @@ Public Class EatInTableTests
     Public Sub AddOrderMovesLinesToPreviousOrders(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
             Dim L As List(Of String()) = Nothing, Old As String = "", Marked As Color
-            OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                                EatIn.Scan(F, EatIn.BurgerBarCode)
                                                                EatIn.Press(F, "CmdAddOrder")
                                                                L = EatIn.Lines(F)
@@ -96,7 +58,7 @@ Public Class EatInTableTests
             Assert.Empty(L)
             Assert.Equal("Burger 1", Old)
             Assert.Equal(Color.Yellow, Marked)
-            Assert.Equal("Burger 1|Cola 1", Saved(C, 1))
+            Assert.Equal("Burger 1|Cola 1", EatIn.Saved(C, 1))
         End Using
     End Sub
 
@@ -109,10 +71,10 @@ Public Class EatInTableTests
     <InlineData(1)>
     Public Sub ChangeTableMovesTheOrder(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
-            Hold(C, lang, 1)
-            Hold(C, lang, 3)
+            EatIn.Hold(C, lang, 1, EatIn.Burger, EatIn.Cola)
+            EatIn.Hold(C, lang, 3, EatIn.Burger, EatIn.Cola)
             Dim P0 = EatIn.Printed(C), Busy As Boolean, Shown = ""
-            OnTable(C, lang, 1,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdCustomer")),
                     Sub() EatIn.OnForm(Of FrmSMA3, FrmSME3)(lang, Sub(F)
                                                                       EatIn.Touch(EatIn.Field(F, "Panel1"), EatIn.Table(C, 3))
@@ -126,10 +88,10 @@ Public Class EatInTableTests
                                                End Sub))
             Assert.True(Busy)
             Assert.Equal(EatIn.Table(C, 2), Shown)
-            Assert.Equal("", Saved(C, 1))
-            Assert.Equal("Burger 1|Cola 1", Saved(C, 2))
+            Assert.Equal("", EatIn.Saved(C, 1))
+            Assert.Equal("Burger 1|Cola 1", EatIn.Saved(C, 2))
             Assert.Equal(1L, C.Scalar("SELECT COUNT(*) FROM Stock_F F JOIN ACC_X X ON X.Number = F.NCustomer WHERE F.Customer = X.UserName AND X.UserName = '" & EatIn.Table(C, 2) & "'"))
-            Assert.Equal(P0 + 2, Pages(C, P0 + 2))
+            Assert.Equal(P0 + 2, EatIn.Pages(C, P0 + 2))
         End Using
     End Sub
 End Class

@@ -2,15 +2,6 @@ Imports POS
 
 ''' <summary>Point Of Sale > Eat in (issue 7): FrmQUABELIX1 / FrmSNE1 and their dialogs.</summary>
 Public Class EatInTests
-    ''' <summary>Opens Point Of Sale > Eat in on table n and runs the queued steps.</summary>
-    Private Shared Sub OnTable(ByVal C As Company, ByVal lang As Integer, ByVal n As Integer, ByVal ParamArray Steps() As Action)
-        EatIn.PickTable(lang, EatIn.Table(C, n))
-        For Each S In Steps
-            S()
-        Next
-        Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-    End Sub
-
     ''' <summary>Steps that ring Burger by its barcode and Cola from the touch menu.</summary>
     Private Shared Sub RingUp(ByVal F As Form)
         EatIn.Scan(F, EatIn.BurgerBarCode)
@@ -29,7 +20,7 @@ Public Class EatInTests
         Using C = EatIn.Open(lang)
             Dim L As List(Of String()) = Nothing
             Dim P0 = EatIn.Printed(C), P1 = 0
-            OnTable(C, lang, 1,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F)
                                                    RingUp(F)
                                                    EatIn.Click(EatIn.Field(F, "Label20"))
@@ -58,7 +49,7 @@ Public Class EatInTests
 
             ' Reopened from the open-orders list on another table's screen, paid 20 in cash.
             Dim Reopened As List(Of String()) = Nothing, Change = ""
-            OnTable(C, lang, 2,
+            EatIn.OnTable(C, lang, 2,
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdDraftList")),
                     Sub() EatIn.OnForm(Of FrmSMA1, FrmSME1)(lang, Sub(F) CType(EatIn.Field(F, "Panel1"), Panel).Controls.OfType(Of Button)().Single().PerformClick()),
                     Sub() EatIn.OnScreen(lang, Sub(F)
@@ -87,7 +78,7 @@ Public Class EatInTests
 
             ' The paid invoice is in the paid-invoices list.
             Dim PaidList As String() = Nothing
-            OnTable(C, lang, 3,
+            EatIn.OnTable(C, lang, 3,
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdInvList")),
                     Sub() EatIn.OnForm(Of FrmSMA2, FrmSME2)(lang, Sub(F)
                                                                       ' Before 06:00 a sale belongs to the day before.
@@ -107,7 +98,7 @@ Public Class EatInTests
     <InlineData(1)>
     Public Sub OpenDrawerSendsItsCode(ByVal lang As Integer)
         Using Drawer As New Pty("/tmp/pe-drawer"), C = EatIn.Open(lang, "UPDATE Constants SET Check9 = 1; UPDATE ACC_T SET NumDoc = '/tmp/pe-drawer' WHERE Number = 1")
-            OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                                EatIn.Press(F, "CmdCashDrawer")
                                                                EatIn.Press(F, "CmdExit")
                                                            End Sub))
@@ -121,7 +112,7 @@ Public Class EatInTests
     <InlineData(1)>
     Public Sub PoleDisplayShowsLineAndTotal(ByVal lang As Integer)
         Using Pole As New Pty("/tmp/pe-pole"), C = EatIn.Open(lang, "UPDATE ACC_T SET Num = 1, Note = 'Welcome', NumDoc = '/tmp/pe-pole' WHERE Number = 22; UPDATE ACC_T SET Note = 'Total' WHERE Number = 24")
-            OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                                RingUp(F)
                                                                EatIn.Press(F, "CmdExit")
                                                            End Sub))
@@ -139,7 +130,7 @@ Public Class EatInTests
     Public Sub UnknownBarCodeAddsNothing(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
             Dim L0 As Integer = -1, L1 As Integer = -1
-            OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                                EatIn.Scan(F, "999999")
                                                                L0 = EatIn.Lines(F).Count
                                                                EatIn.Scan(F, EatIn.BurgerBarCode)

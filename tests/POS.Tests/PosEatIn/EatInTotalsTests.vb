@@ -2,15 +2,6 @@ Imports POS
 
 ''' <summary>Point Of Sale > Eat in (issue 7): finding and tidying lines, the VIP discount and rounding the total.</summary>
 Public Class EatInTotalsTests
-    ''' <summary>Opens Point Of Sale > Eat in on table 1 and runs the queued steps.</summary>
-    Private Shared Sub OnTable(ByVal C As Company, ByVal lang As Integer, ByVal ParamArray Steps() As Action)
-        EatIn.PickTable(lang, EatIn.Table(C, 1))
-        For Each S In Steps
-            S()
-        Next
-        Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
-    End Sub
-
     ''' <summary>Queues typing Text in the on-screen keyboard FrmKey and OK.</summary>
     Private Shared Sub Type(ByVal Text As String)
         Ui.OnForm(Of FrmKey)(Sub(K)
@@ -38,7 +29,7 @@ Public Class EatInTotalsTests
     Public Sub FindSelectsTheLineAndSortCompacts(ByVal lang As Integer)
         Using C = EatIn.Open(lang)
             Dim Found = False, Again = False, Names As String() = Nothing, Rows = 0
-            OnTable(C, lang,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F)
                                                    EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
                                                    EatIn.Scan(F, EatIn.BurgerBarCode)
@@ -77,7 +68,7 @@ Public Class EatInTotalsTests
     Public Sub VipCodeGivesTheCustomersDiscount(ByVal lang As Integer)
         Using C = EatIn.Open(lang, "INSERT INTO ACC_B (Code, Name, CodeR, KindR, Identity, NoName, SP) VALUES ('C1', 'Sara', '', '20', 'ID1', 0, 0)")
             Dim Box = "", SolH = "", SolNet = ""
-            OnTable(C, lang,
+            EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F)
                                                    EatIn.Scan(F, EatIn.BurgerBarCode)
                                                    EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
@@ -112,7 +103,7 @@ Public Class EatInTotalsTests
     Public Sub RoundBringsTheNetToTheStep(ByVal lang As Integer)
         Using C = EatIn.Open(lang, "UPDATE Constants SET Check23 = 1; UPDATE ACC_T SET Num = 5 WHERE Number = 7")
             Dim First = "", Second = ""
-            OnTable(C, lang, Sub() EatIn.OnScreen(lang, Sub(F)
+            EatIn.OnTable(C, lang, 1, Sub() EatIn.OnScreen(lang, Sub(F)
                                                             EatIn.Scan(F, EatIn.BurgerBarCode)
                                                             EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
                                                             EatIn.Press(F, "CmdRound")
