@@ -24,10 +24,13 @@ Public Class Ui
         Next
     End Sub
 
-    ''' <summary>Waits for a visible form of type T, then runs act on it.</summary>
+    ''' <summary>
+    ''' Waits for a visible form of type T that no dialog covers (Mono's ShowDialog disables the
+    ''' other forms until it returns), then runs act on it.
+    ''' </summary>
     Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
         Steps.Enqueue(Function()
-                          Dim F = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(x) x.Visible)
+                          Dim F = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(x) x.Visible AndAlso x.Enabled)
                           If F Is Nothing Then Return False
                           If Not Touched.Contains(F) Then Touched.Add(F)
                           ' Posted, so that a dialog the action opens does not stop this timer.
