@@ -254,7 +254,7 @@ Module MdlNewDatabase
             "SolH|SolH|الحسم|Discount|80|N", _
             "MVAT|MVAT|الضريبة|VAT|80|N", _
             "SolNet|SolNet|الصافي|Net|90|N", _
-            "Pay|PayE|الدفع|Payment|70|T", _
+            "PayE|PayE|الدفع|Payment|70|T", _
             "SSend|SSendE|الحالة|Status|70|T", _
             "UserName|UserName|المستخدم|User|100|T"})
 

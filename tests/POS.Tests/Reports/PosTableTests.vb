@@ -25,6 +25,8 @@ Public Class PosTableTests
             Dim Seen As New List(Of String)
             Dim Check = Sub(DG As DataGridView, CodeInv As ComboBox, Drafts As CheckBox, TQty As Object, STotal As Object, TCash As Object, TCredit As Object, TDebit As Object)
                             Seen.Add(DG.RowCount & "|" & Amount(TQty) & "|" & Amount(STotal) & "|" & Amount(TCash) & "|" & Amount(TCredit) & "|" & Amount(TDebit))
+                            Dim Pay = DG.Columns.Cast(Of DataGridViewColumn).First(Function(X) X.HeaderText = If(lang = 0, "الدفع", "Payment")).Index
+                            Seen.Add(String.Join(",", DG.Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(Pay).Value)).Distinct().OrderBy(Function(X) X)))
                             CodeInv.SelectedIndex = 2
                             Seen.Add(DG.RowCount & "|" & Amount(STotal))
                             Drafts.Checked = True
@@ -42,9 +44,9 @@ Public Class PosTableTests
                                       End Sub)
             End If
             Ui.Run(Sub() Company.Main.MenuS14.PerformClick())
-            ' All 9 invoices: cash 72, card 30, held and on account 18, total 120; takeaway only: 3
-            ' invoices, 24 + 10 + 6; takeaway drafts: 1 invoice of 6.
-            Assert.Equal({"9|9|120|72|30|18", "3|40", "1|6"}, Seen.ToArray())
+            ' All 9 invoices: cash 72, card 30, held and on account 18, total 120, each with its kind of
+            ' payment; takeaway only: 3 invoices, 24 + 10 + 6; takeaway drafts: 1 invoice of 6.
+            Assert.Equal({"9|9|120|72|30|18", "Cash,Credit", "3|40", "1|6"}, Seen.ToArray())
         End Using
     End Sub
     ''' <summary>Runs act with the flag SAMER22 (Edit, Delete, Collect, Renumber of the POS table), which nothing in the program sets.</summary>
