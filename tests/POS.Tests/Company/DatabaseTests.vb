@@ -3,20 +3,9 @@ Imports POS
 ''' <summary>Files > New Database, Open Database and sign-in (issue "Company databases").</summary>
 Public Class DatabaseTests
 
-    ''' <summary>Files > Open Database: the company is picked from the list and its first user signs in.</summary>
-    <Theory, InlineData(0), InlineData(1)>
-    Public Sub NewDatabaseOpensAndItsFirstUserSignsIn(ByVal lang As Integer)
-        Using C As New Company(lang)
-            Assert.True(Users_CheckL(0))
-            Assert.Equal(Company.User, Users_UserName)
-            Assert.True(Company.Main.MenuF1.Enabled)
-            Assert.True(Company.Main.MenuC2.Enabled)
-        End Using
-    End Sub
-
     ''' <summary>
-    ''' Files > New Database: FrmNewA/E makes a company that is listed in the Open list, opens
-    ''' and signs its first user in with every right.
+    ''' Files > New Database: FrmNewA/E makes a company with every table and view, listed in the
+    ''' Open list, that opens and signs its first user in with every right.
     ''' </summary>
     <Theory, InlineData(0), InlineData(1)>
     Public Sub NewDatabaseFormMakesACompanyThatOpens(ByVal lang As Integer)
@@ -37,8 +26,10 @@ Public Class DatabaseTests
                 Assert.Equal(File, DataName)
                 Assert.Equal("boss", Users_UserName)
                 Assert.True(Users_CheckL(0))
-                Assert.True(Company.Main.MenuC2.Enabled)
+                Assert.True(Company.Main.MenuF1.Enabled And Company.Main.MenuC2.Enabled)
                 Assert.Equal("New " & File, FilesRows(File).Rows(0)("DataName"))
+                Dim Kinds = C.Query("SELECT TABLE_TYPE, COUNT(*) FROM information_schema.TABLES Where TABLE_SCHEMA = '" & File & "' Group By TABLE_TYPE Order By TABLE_TYPE")
+                Assert.Equal({"BASE TABLE 36", "VIEW 6"}, Kinds.Rows.Cast(Of DataRow).Select(Function(R) CStr(R(0)) & " " & CStr(R(1))))
             End Using
         Finally
             DropCompany(File)
