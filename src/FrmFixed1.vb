@@ -21,12 +21,13 @@ Public Class FrmFixed1
 
                 ' Index i maps to Serial_Number i + 1, so the Tools rows must be numbered 1 to N
                 ' with no gaps.
-                Cmd.CommandText = "UPDATE [Tools] SET [Tool_Caption2] = ?, [Tool_Width] = ? Where [Serial_Number] = " & (i + 1)
+                Cmd.CommandText = "UPDATE [Tools] SET [Tool_Caption2] = ?, [Tool_Width] = ? Where [Serial_Number] = ?"
                 Cmd.Parameters.Clear()
                 ' OLE DB parameters bind by position, so they must be added in the order of the
                 ' placeholders.
                 Cmd.Parameters.AddWithValue("?", List2.Items(i).ToString)
                 Cmd.Parameters.AddWithValue("?", Val(List3.Items(i)))
+                Cmd.Parameters.AddWithValue("?", i + 1)
                 Cmd.ExecuteNonQuery()
             Next i
             Cmd.Parameters.Clear()

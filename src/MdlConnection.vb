@@ -489,10 +489,11 @@ Module MdlConnection
     End Function
 
     ''' <summary>
-    ''' Adds the rows of SQL to DS.Tables(STable) (rows are appended; callers clear).
+    ''' Adds the rows of SQL to DS.Tables(STable) (rows are appended; callers clear), with Values
+    ''' bound to @P0, @P1... as in Run_SQL.
     ''' </summary>
-    Public Sub Read_To_DataSet(ByVal SQL As String, ByVal STable As String, ByVal DS As DataSet)
-        Using A As Common.DbDataAdapter = Company_Adapter(SQL)
+    Public Sub Read_To_DataSet(ByVal SQL As String, ByVal STable As String, ByVal DS As DataSet, ByVal ParamArray Values() As Object)
+        Using A As Common.DbDataAdapter = Company_Adapter(SQL, Values)
             If A IsNot Nothing Then A.Fill(DS, STable)
         End Using
     End Sub
@@ -1360,8 +1361,8 @@ Module MdlConnection
     ''' </summary>
     Public Sub Remove_Invoice_Items(ByVal Number As Long)
         Dim DS As New DataSet
-        Read_To_DataSet("SELECT * FROM [Stock_F] Where [Number] = " & Number, "Stock_F", DS)
-        Read_To_DataSet("SELECT * FROM [Stock_G] Where [Number] = " & Number, "Stock_G", DS)
+        Read_To_DataSet("SELECT * FROM [Stock_F] Where [Number] = @P0", "Stock_F", DS, Number)
+        Read_To_DataSet("SELECT * FROM [Stock_G] Where [Number] = @P0", "Stock_G", DS, Number)
         For Each G As DataRow In DS.Tables("Stock_G").Rows
             With DS.Tables("Stock_F").Rows(0)
                 If G("TypeE").ToString = "" Then

@@ -14,8 +14,8 @@ Module MdlUsers
         Dim DS As New DataSet
         Dim I As Integer
 
-        Read_To_DataSet("SELECT * FROM [Users] Where [Number] = " & Number, "Users", DS)
-        Read_To_DataSet("SELECT * FROM [Emp_Users] Where [Number] = " & Number, "Emp_Users", DS)
+        Read_To_DataSet("SELECT * FROM [Users] Where [Number] = @P0", "Users", DS, Number)
+        Read_To_DataSet("SELECT * FROM [Emp_Users] Where [Number] = @P0", "Emp_Users", DS, Number)
 
         Users_Number = Number
         With DS.Tables("Users").Rows(0)
@@ -41,7 +41,7 @@ Module MdlUsers
     ''' </summary>
     Public Function Read_Users_Check(ByVal Number As Long, ByVal SField As String) As Boolean
         Dim DS As New DataSet
-        Read_To_DataSet("SELECT * FROM [Constants] Where [Number] = " & Number, "Constants", DS)
+        Read_To_DataSet("SELECT * FROM [Constants] Where [Number] = @P0", "Constants", DS, Number)
         If DS.Tables("Constants").Rows.Count = 0 Then Return False
         Return To_Boolean(DS.Tables("Constants").Rows(0)(SField))
     End Function

@@ -11,7 +11,7 @@ Module Module1
     ''' </summary>
     Public Sub Read_Records(ByRef STable As String, ByVal Field_List As ListBox, ByVal Caption1_List As ListBox, ByVal Caption2_List As ListBox, ByVal Width_List As ListBox, ByVal Table_Number As Integer)
         Dim DS As New DataSet
-        Read_To_DataSet("SELECT * FROM [List] WHERE [Table_Number] = " & Table_Number & " ORDER BY [Serial_Number]", "List", DS)
+        Read_To_DataSet("SELECT * FROM [List] WHERE [Table_Number] = @P0 ORDER BY [Serial_Number]", "List", DS, Table_Number)
         STable = ""
         Dim SField As String
         Dim I As Integer
