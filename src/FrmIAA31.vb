@@ -554,6 +554,8 @@ Public Class FrmIAA31
     End Sub
 
     Private Sub PrintPageHandler1(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         '-----------------------------------------------
         On Error Resume Next
         Dim Font7Bt As New Font("Tahoma", 8)
@@ -784,6 +786,8 @@ Public Class FrmIAA31
     End Sub
 
     Private Sub PrintPageHandler2(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         '-----------------------------------------------
         On Error Resume Next
         Dim Font7Bt As New Font("Tahoma", 8)

@@ -507,6 +507,8 @@ Public Class FrmIAA32
     ''' </summary>
     Private Sub PrintPageHandler1(ByVal sender As System.Object, _
          ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim F_Cell As Font = New Font("Tahoma", 8)
@@ -741,6 +743,8 @@ Public Class FrmIAA32
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As System.Object, _
          ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
 
         Dim F_Cell As Font = New Font("Tahoma", 8)

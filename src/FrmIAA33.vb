@@ -1891,6 +1891,8 @@ line:
     ''' leaves that line off the receipt.
     ''' </summary>
     Private Sub PrintPageHandler(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim NotMatch As Boolean
         Dim Discount, Tax, Plus As Double

@@ -494,6 +494,8 @@ Public Class FrmIAE31
     End Sub
 
     Private Sub PrintPageHandler1(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim PrintFont As New Font("Tahoma", 8)
         Dim PrintFont1 As New Font("Tahoma", 8, FontStyle.Bold)
@@ -737,6 +739,8 @@ Public Class FrmIAE31
     ''' The summary slip shows the grand total, the last invoice of the TDate day and a print stamp.
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim PrintFont As New Font("Tahoma", 8)
         Dim PrintFont1 As New Font("Tahoma", 8, FontStyle.Bold)

@@ -522,6 +522,8 @@ Public Class FrmIAE32
     ''' All output is drawn on a single page.
     ''' </summary>
     Private Sub PrintPageHandler1(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim Font1 As New Font("Tahoma", 8)
         Dim Font2 As New Font("Tahoma", 8, FontStyle.Bold)
@@ -749,6 +751,8 @@ Public Class FrmIAE32
     ''' the print time with the user name.
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         On Error Resume Next
         Dim Font1 As New Font("Tahoma", 8)
         Dim Font2 As New Font("Tahoma", 8, FontStyle.Bold)

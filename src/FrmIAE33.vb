@@ -1896,6 +1896,8 @@ Partial Public Class FrmIAE33
     ''' 5..190 and amounts use 190..270.
     ''' </summary>
     Private Sub PrintPageHandler(ByVal sender As Object, ByVal e As PrintPageEventArgs)
+        ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
+        e.Graphics.PageUnit = GraphicsUnit.Point
         ' Any error skips to the next statement. If the query fails, DT stays empty and only the
         ' "Department Sales" heading prints, followed by the payment lines.
         On Error Resume Next
