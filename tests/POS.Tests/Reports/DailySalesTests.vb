@@ -1,28 +1,26 @@
+Imports System.Text.RegularExpressions
 Imports POS
 
 ''' <summary>Daily Reports: detailed and summary daily sales and their receipt prints (R15, R16).</summary>
 Public Class DailySalesTests
-    Public Const PdfFolder As String = "/root/PDF"
+    ''' <summary>
+    ''' The texts of the count pages that print makes, oldest first, told by the open company's file
+    ''' name in their header (ReportsCompany); the shared printer may still be busy with other tests'.
+    ''' </summary>
+    Public Shared Function Pages(ByVal count As Integer, ByVal print As Action) As List(Of String)
+        Dim Start = DateTime.Now
+        print()
+        Return Pdfs.Since(Start, DataName, count, 180)
+    End Function
 
     ''' <summary>
-    ''' Runs print and waits for CUPS-PDF to write a new file; returns how many came. Earlier tests'
-    ''' pages still in the printer's queue are let through first.
+    ''' The parts that begin no line of page, "|"-joined: "" when it shows them all. The direction
+    ''' marks and control characters of the extraction go first; a part must not run on into a
+    ''' digit, point or slash (so "18" is neither "180" nor the date "18/..").
     ''' </summary>
-    Public Shared Function Printed(ByVal print As Action) As Integer
-        Dim Queue = DateTime.Now.AddMinutes(3)
-        Do While EatIn.Run("lpstat", "-o PDF").Trim <> "" And DateTime.Now < Queue
-            Threading.Thread.Sleep(300)
-        Loop
-        Threading.Thread.Sleep(700)
-        Dim Before = IO.Directory.GetFiles(PdfFolder).ToList()
-        print()
-        Dim Until = DateTime.Now.AddSeconds(30)
-        Do
-            Dim Added = IO.Directory.GetFiles(PdfFolder).Where(Function(X) Not Before.Contains(X) AndAlso New IO.FileInfo(X).Length > 0).Count()
-            If Added > 0 Then Return Added
-            Threading.Thread.Sleep(200)
-        Loop While DateTime.Now < Until
-        Return 0
+    Public Shared Function Lacks(ByVal page As String, ByVal ParamArray parts() As String) As String
+        page = New String(page.Where(Function(c) c = ControlChars.Lf OrElse Not Char.IsControl(c) AndAlso Char.GetUnicodeCategory(c) <> Globalization.UnicodeCategory.Format).ToArray())
+        Return String.Join("|", parts.Where(Function(x) Not Regex.IsMatch(page, "(?m)^" & Regex.Escape(x) & "(?![0-9./])")))
     End Function
 
     ''' <summary>Grid rows, the sum of its amount column (SumOut), cash, card, credit and grand total.</summary>
@@ -35,13 +33,22 @@ Public Class DailySalesTests
         Return DG.RowCount & "|" & Sum & "|" & Rpt.Amount(Rpt.G(F, "TCash")) & "|" & Rpt.Amount(Rpt.G(F, "TCredit")) & "|" & Rpt.Amount(Rpt.G(F, "TDebit")) & "|" & Rpt.Amount(Rpt.G(F, "TTotal"))
     End Function
 
-    Private Shared Sub Check_Sales(ByVal lang As Integer, ByVal detailed As Boolean, ByVal expected As String)
+    Private Shared Sub Check_Sales(ByVal lang As Integer, ByVal detailed As Boolean, ByVal expected As String, ByVal lines() As String)
         Using C = PosTableTests.ReportsCompany(lang)
             Dim Seen As New List(Of String)
             Dim Act As Action(Of Object) = Sub(F)
                                                Seen.Add(Sales_Snap(F))
-                                               Seen.Add("printed " & Printed(Sub() Rpt.G(F, "P10").PerformClick()))
-                                               Seen.Add("printed " & Printed(Sub() Rpt.G(F, "P02").PerformClick()))
+                                               Dim P = Pages(2, Sub()
+                                                                    Rpt.G(F, "P10").PerformClick()
+                                                                    Rpt.G(F, "P02").PerformClick()
+                                                                End Sub)
+                                               Seen.Add(P.Count & " pages")
+                                               If P.Count = 2 Then
+                                                   ' The slip: its lines, each type's total, cash, card, on account and the grand total.
+                                                   Seen.Add(Lacks(P(0), lines.Concat(If(lang = 1, {"Eatin", "Total38.00", "Cash72.00", "CreditCard30.00", "Credit18.00", "GrandTotal120.00"}, {"38", "72", "30", "18", "120"})).ToArray()))
+                                                   ' The summary slip: the grand total.
+                                                   Seen.Add(Lacks(P(1), If(lang = 1, {"GrandTotal", "120.00", "******"}, {"120.00", "******"})))
+                                               End If
                                                Rpt.G(F, "SDate").Value = Today.AddDays(-20)
                                                Rpt.Call_(F, "Flex_Ref")
                                                Seen.Add(CStr(CType(Rpt.G(F, "DG"), DataGridView).RowCount))
@@ -54,21 +61,23 @@ Public Class DailySalesTests
                 Rpt.OnForm(Of FrmIAA32, FrmIAE32)(lang, Act)
                 Ui.Run(Sub() Company.Main.ToolS32.PerformClick())
             End If
-            ' The day: cash 72, card 30, held and on account 18, grand total 120; both receipts
-            ' print; a day without invoices shows nothing.
-            Assert.Equal({expected, "printed 1", "printed 1", "0"}, Seen.ToArray())
+            ' The day: cash 72, card 30, held and on account 18, grand total 120; both slips print
+            ' them; a day without invoices shows nothing.
+            Assert.Equal({expected, "2 pages", "", "", "0"}, Seen.ToArray())
         End Using
     End Sub
 
     <Theory, InlineData(0), InlineData(1)>
     Public Sub DetailedDailySalesMatchTheInvoicesAndPrint(ByVal lang As Integer)
-        ' One row per product and service type: 2 products x 3 types.
-        Check_Sales(lang, True, "6|120|72|30|18|120")
+        ' One row per product and service type: 2 products x 3 types. The Arabic slip's words do
+        ' not read back from the page (pdftotext), so it is checked by its figures and names:
+        ' amount, quantity, product.
+        Check_Sales(lang, True, "6|120|72|30|18|120", If(lang = 1, {"DailySalesReport-Detailed", "Cola48.00", "Burger330.00"}, {"84Cola", "303Burger"}))
     End Sub
 
     <Theory, InlineData(0), InlineData(1)>
     Public Sub SummaryDailySalesMatchTheInvoicesAndPrint(ByVal lang As Integer)
         ' One row per category and service type: 2 categories x 3 types.
-        Check_Sales(lang, False, "6|120|72|30|18|120")
+        Check_Sales(lang, False, "6|120|72|30|18|120", If(lang = 1, {"DailySalesReport-Summary", "Drinks48.00", "Food330.00"}, {"84Drinks", "303Food"}))
     End Sub
 End Class

@@ -8,6 +8,8 @@ Public Class PosTableTests
         C.Query("UPDATE Constants SET Check15 = 1")
         ' Printer 1 (receipts) is the CUPS PDF printer.
         C.Query("UPDATE Others SET Text01 = 'PDF'")
+        ' The slips' header: the company's file name, which tells its pages from other tests'.
+        C.Query("UPDATE ACC_T SET Note = '" & C.File & "' WHERE Number = 7")
         C.Open()
         Assert.True(Company.Main.ReportsMenu.Visible Or Users_Check(15))
         If sales Then ReportSales.DaySales(C, Today)

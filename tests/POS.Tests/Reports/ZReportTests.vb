@@ -6,8 +6,11 @@ Imports POS
 ''' it for the screen's life, as the missing code that grants it would.
 ''' </summary>
 Public Class ZReportTests
-    ''' <summary>Opens the Z report from the toolbar on today's sales, notes what it shows and saves it.</summary>
-    Public Shared Function Save_Z(ByVal lang As Integer) As List(Of String)
+    ''' <summary>
+    ''' Opens the Z report from the toolbar on today's sales, notes what it shows and saves it; with
+    ''' slip, prints the saved report (P10) and adds its page's text.
+    ''' </summary>
+    Public Shared Function Save_Z(ByVal lang As Integer, Optional ByVal slip As Boolean = False) As List(Of String)
         Dim Seen As New List(Of String)
         ELVIZA22 = True
         Try
@@ -18,6 +21,7 @@ Public Class ZReportTests
             Ui.OnMessage(DialogResult.Yes)
             Rpt.OnForm(Of FrmIAA33, FrmIAE33)(lang, Sub(F)
                                                         Seen.Add(Rpt.G(F, "NumInv").Text)
+                                                        If slip Then Seen.AddRange(DailySalesTests.Pages(1, Sub() Rpt.G(F, "P10").PerformClick()))
                                                         F.Close()
                                                     End Sub)
             Ui.Run(Sub() Company.Main.ToolS33.PerformClick())
@@ -55,7 +59,10 @@ Public Class ZReportTests
     <Theory, InlineData(0), InlineData(1)>
     Public Sub ZReportsTableListsTheSavedZAndTheDailyTotals(ByVal lang As Integer)
         Using C = PosTableTests.ReportsCompany(lang)
-            Save_Z(lang)
+            Dim Z = Save_Z(lang, True)
+            ' The slip of Z1: each category's sales and each type's total, cash (with the held
+            ' order), card and the grand total. The Arabic words do not read back from the page.
+            Assert.Equal("", DailySalesTests.Lacks(Z.Last(), If(lang = 1, {"Z.Report:Z1", "Drinks8.00", "Food30.00", "EatinTotal38.00", "Cash90.00", "CreditCard30.00", "GrandTotal120.00"}, {"Z1:", "8Drinks", "30Food", "38", "90", "120"})))
             ' Without option M99 the sales stay.
             Assert.Equal(9L, CLng(C.Scalar("SELECT Count(*) FROM Stock_F")))
             Dim Seen As New List(Of String)
