@@ -548,56 +548,43 @@ Module MdlConnection
     End Sub
 
     ''' <summary>
-    ''' Adds an empty row to STable and returns its Number. The flag columns of the table (Kind
-    ''' names it: 1 Stock_A, 2 Users, 4 Constants, 5 ACC_S, 6 Others, 8 Phones, 9 ACC_Z, 10 ACC_A,
-    ''' 13 Stock_F, 15 Emp_Users, 17 Stock_V/Stock_W, 18 ACC_X, 19 ACC_B) are written False,
-    ''' because SQL Server keeps them NOT NULL without a default and the screens read them back
-    ''' as Booleans.
+    ''' Adds an empty row to STable and returns its Number. Kind names the table (1 Stock_A,
+    ''' 2 Users, 3 ACC_Y, 4 Constants, 5 ACC_S, 6 Others, 8 Phones, 9 ACC_Z, 10 ACC_A, 13 Stock_F,
+    ''' 15 Emp_Users, 17 Stock_V/Stock_W, 18 ACC_X, 19 ACC_B) and the text columns written ''.
+    ''' Every flag column of the table is written False (SQL Server keeps them NOT NULL without a
+    ''' default), every number column 0 and every date column today, because the screens, the
+    ''' import and the export read them back as Booleans, numbers and dates and paste them into
+    ''' their SQL (and the customers lists show only rows with Allow = 0).
     ''' </summary>
     Public Function Add_Rec_Empty(ByVal Kind As Integer, ByVal STable As String) As Long
-        Dim Flags As New List(Of String)
-        Dim Texts As New List(Of String)
-        Dim Zeros As New List(Of String)
-        Select Case Kind
-            Case 1 : Flags.AddRange({"Gather", "DefType", "SP"})
-            Case 2
-                Flags.AddRange({"Net", "Code"})
-                For g As Integer = 1 To 169 : Flags.Add("U" & g) : Next
-            Case 4
-                For g As Integer = 0 To 39 : Flags.Add("Check" & g) : Next
-            Case 5, 13 : Flags.AddRange({"Audit", "SP", "Send"})
-            Case 6 : Texts.AddRange({"Text01", "Text02", "Text03", "Text04", "Text05", "Text06"})
-            Case 8, 18 : Texts.Add("Note")
-            Case 9 : Texts.Add("Ras")
-            Case 10 : Flags.AddRange({"NoName", "Gift", "SP", "Tools"})
-            Case 15
-                For g As Integer = 1 To 100 : Flags.Add("U" & g) : Next
-            Case 17 : Texts.Add("Code")
-            Case 19
-                Flags.AddRange({"NoName", "SP"})
-                ' The customers lists and lookups show only rows with Allow = 0, which the card never sets.
-                Zeros.Add("Allow")
-            Case Else : Texts.Add("UserName")
-        End Select
         Dim Fields As New List(Of String)
-        Dim SValues As New List(Of String)
-        For Each F As String In Flags
-            Fields.Add("[" & F & "]") : SValues.Add(Change_To_String(False))
+        Dim Values As New List(Of Object)
+        Select Case Kind
+            Case 3 : Fields.Add("UserName")
+            Case 6 : Fields.AddRange({"Text01", "Text02", "Text03", "Text04", "Text05", "Text06"})
+            Case 8, 18 : Fields.Add("Note")
+            Case 9 : Fields.Add("Ras")
+            Case 17 : Fields.Add("Code")
+        End Select
+        For Each F As String In Fields : Values.Add("") : Next
+        For Each Col As DataColumn In Read_Table("SELECT * FROM [" & STable & "] WHERE 1 = 0").Columns
+            If Col.ColumnName = "Number" Then Continue For
+            Select Case Type.GetTypeCode(Col.DataType)
+                Case TypeCode.Boolean : Fields.Add(Col.ColumnName) : Values.Add(False)
+                Case TypeCode.SByte To TypeCode.Decimal : Fields.Add(Col.ColumnName) : Values.Add(0)
+                Case TypeCode.DateTime : Fields.Add(Col.ColumnName) : Values.Add(Today)
+            End Select
         Next
-        For Each F As String In Texts
-            Fields.Add("[" & F & "]") : SValues.Add("''")
-        Next
-        For Each F As String In Zeros
-            Fields.Add("[" & F & "]") : SValues.Add("0")
-        Next
-        Dim SQL As String = "INSERT INTO [" & STable & "] (" & String.Join(", ", Fields) & ") VALUES (" & String.Join(", ", SValues) & ")"
+        Dim SQL As String = "INSERT INTO [" & STable & "] ([" & String.Join("], [", Fields) & "]) VALUES (" & String.Join(", ", Fields.Select(Function(F, i) "@P" & i)) & ")"
         Select Case DatabaseType
             Case 0
                 Using C As New SqlCommand(SQL & "; SELECT CAST(SCOPE_IDENTITY() AS bigint)", GSQLConnection)
+                    For i As Integer = 0 To Values.Count - 1 : C.Parameters.AddWithValue("@P" & i, Values(i)) : Next
                     Return CLng(C.ExecuteScalar())
                 End Using
             Case 1
-                Using C As New OleDbCommand(SQL, AccessConnection)
+                Using C As New OleDbCommand(Jet_Marks(SQL, Values.Count), AccessConnection)
+                    For i As Integer = 0 To Values.Count - 1 : C.Parameters.AddWithValue("@P" & i, Values(i)) : Next
                     C.ExecuteNonQuery()
                 End Using
                 Using C As New OleDbCommand("SELECT Max([Number]) FROM [" & STable & "]", AccessConnection)
@@ -605,6 +592,7 @@ Module MdlConnection
                 End Using
             Case 2
                 Using C As New MySql.Data.MySqlClient.MySqlCommand(Replace_MySql(SQL), MySQLConnection)
+                    For i As Integer = 0 To Values.Count - 1 : C.Parameters.AddWithValue("@P" & i, Values(i)) : Next
                     C.ExecuteNonQuery()
                     Return C.LastInsertedId
                 End Using
