@@ -24,28 +24,50 @@ Public Class FilesTests
     End Function
 
     ''' <summary>
-    ''' Two accounts, a customer, a section, a category, two products and three POS invoices of one
-    ''' line each on the days before today (days ago 3, 2, 1), every field filled the way the card
-    ''' and POS screens fill them (numbers 0, flags False, no NULLs).
+    ''' Two accounts, a customer, a category and two products saved on their cards, and three
+    ''' takeaway sales paid in cash (one, two and three teas: 15 in all), made on the screens the
+    ''' way a user makes them; the till takes the cash box and warehouse of the user's constants.
     ''' </summary>
     Public Shared Sub Seed(ByVal C As Company)
-        Dim D = "DATE_SUB(CURDATE(), INTERVAL 3 DAY)"
-        C.Query("INSERT INTO ACC_A (Code, Name, Money, Date, UserName, LastDate) VALUES ('1101', 'Cash box', 'USD', " & D & ", 'admin', " & D & "), ('1201', 'Card sales', 'USD', " & D & ", 'admin', " & D & ")")
-        C.Query("INSERT INTO ACC_B (Code, Name, Money, UserName, LastDate) VALUES ('B1', 'Walk-in Ann', 'USD', 'admin', " & D & ")")
-        C.Query("INSERT INTO ACC_Z (Ras, UserName, LastDate) VALUES ('Hall', 'admin', " & D & ")")
-        C.Query("INSERT INTO Stock_W (Code, Name, UserName, LastDate) VALUES ('1', 'Drinks', 'admin', " & D & ")")
-        C.Query("INSERT INTO Stock_A (Code, NameA, NameE, SGroup, Money, NumType, Sale01, UserName, LastDate) VALUES ('P1', 'Tea', 'Tea', 'Drinks', 'USD', 1, 2.5, 'admin', " & D & "), ('P2', 'Coffee', 'Coffee', 'Drinks', 'USD', 1, 3, 'admin', " & D & ")")
+        Card(Of FrmAAA1, FrmAAE1, FrmANA1, FrmANE1)(Company.Main.MenuA1, {"SCode", "SName"}, {"1101", "Cash box"}, {"1201", "Card sales"})
+        Card(Of FrmAAA5, FrmAAE5, FrmANA5, FrmANE5)(Company.Main.MenuA5, {"SCode", "SName"}, {"B1", "Walk-in Ann"})
+        Card(Of FrmCAA3, FrmCAE3, FrmDORLEZO3, FrmCNE3)(Company.Main.MenuC3, {"SName"}, {"Drinks"})
+        Card(Of FrmBAA1, FrmBAE1, FrmBNA1, FrmBNE1)(Company.Main.MenuB1, {"SCode", "NameA", "NameE", "SGroup", "Serial1", "Sale01", "Sale02"},
+                                                    {"P1", "Tea", "Tea", "Drinks", "101", "2.5", "2.5"}, {"P2", "Coffee", "Coffee", "Drinks", "102", "3", "3"})
+        C.Query("UPDATE Constants SET Code3 = '1101', Name3 = 'Cash box', NumCode3 = (SELECT Number FROM ACC_A WHERE Code = '1101'), Stock = 'Main'")
+        C.Open()
         For I = 1 To 3
-            Dim Day = "DATE_SUB(CURDATE(), INTERVAL " & (4 - I) & " DAY)"
-            C.Query("INSERT INTO Stock_F (Date, NumB, NumInv, CodeInv, NoInv, NoInvE, Total, SolNet, Money, RMoney, SolM, NumCode, Code, Name, SSend, SSendE, FPay, UserName, LastDate) VALUES (" & Day & ", " & I & ", '" & I & "', 8, 'POS', 'POS Cash', " & (I * 2.5) & ", " & (I * 2.5) & ", 'USD', 'R', 1, 1, '1101', 'Cash box', 'x', 'Posted', " & Day & ", 'admin', " & Day & ")")
-            C.Query("INSERT INTO Stock_G (Number, Num, Stock, SGroup, NumCode, Code, Name, Serial, BarCode, Note, Mensure, Color, Date1, Date2, Type, TypeE, Qty, UPrice, Total) VALUES (" & C.Scalar("SELECT MAX(Number) FROM Stock_F").ToString & ", 1, 'Main', 'Drinks', 1, 'P1', 'Tea', '', '', '', '', '', " & Day & ", " & Day & ", '1', '', " & I & ", 2.5, " & (I * 2.5) & ")")
+            Dim Teas = I
+            PosKit.OnScreen(False, Sub(F)
+                                       For Q = 1 To Teas : PosKit.Scan(F, "101") : Next
+                                       PosKit.Press(F, "CmdCash")
+                                   End Sub)
+            ' The sale warns that the tea's stock goes below zero.
+            Ui.OnMessage()
+            PosKit.OnDialog(Of FrmSEA2, FrmSEE2)(Sub(P) PosKit.Press(P, "CmdPrint"))
         Next
-        ' What the screens leave at zero or False.
-        For Each T In {"ACC_A", "ACC_B", "Stock_A", "Stock_F", "Stock_G"}
-            For Each R As DataRow In C.Query("SELECT COLUMN_NAME FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = '" & C.File & "' AND TABLE_NAME = '" & T.ToLower() & "' AND DATA_TYPE IN ('tinyint', 'int', 'bigint', 'float', 'double')").Rows
-                C.Query("UPDATE " & T & " SET `" & CStr(R(0)) & "` = 0 WHERE `" & CStr(R(0)) & "` IS NULL")
-            Next
-        Next
+        PosKit.Leave(False)
+        PosKit.Open(False)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the list of menu, presses New and saves a card for each of rows, its values typed
+    ''' into the controls named in fields.
+    ''' </summary>
+    Private Shared Sub Card(Of LA As Form, LE As Form, KA As Form, KE As Form)(ByVal menu As ToolStripMenuItem, ByVal fields As String(), ByVal ParamArray rows()() As String)
+        Cards.OnForm(Of LA, LE)(xLang, Sub(F) Cards.Click(F, "P05"))
+        Cards.OnForm(Of KA, KE)(xLang, Sub(F)
+                                           For Each R In rows
+                                               For I = 0 To fields.Length - 1
+                                                   Cards.SetText(F, fields(I), R(I))
+                                               Next
+                                               Cards.Click(F, "CmdSave")
+                                               Cards.Click(F, "CmdNew")
+                                           Next
+                                           Cards.Click(F, "CmdExit")
+                                       End Sub)
+        Cards.OnForm(Of LA, LE)(xLang, Sub(F) Cards.Click(F, "P01"))
+        Cards.Run(Sub() menu.PerformClick())
     End Sub
 
     Private Shared Function Rows(ByVal C As Company) As Dictionary(Of String, Long)
@@ -237,16 +259,18 @@ Public Class FilesTests
     End Sub
 
     ''' <summary>
-    ''' Opens Import (FrmImpA2/FrmImpE2), picks the source with pick, checks every group, syncs over
-    ''' the days from three days ago to today and answers the confirmation and the closing message.
+    ''' Opens Import (FrmImpA2/FrmImpE2), picks the source with pick, checks every group, syncs (or
+    ''' not) over the days from three days ago to today and answers the confirmation and the
+    ''' closing message.
     ''' </summary>
-    Private Shared Sub Import(ByVal pick As Action(Of Form), Optional ByVal dialogs As Action = Nothing)
+    Private Shared Sub Import(ByVal pick As Action(Of Form), Optional ByVal dialogs As Action = Nothing, Optional ByVal sync As Boolean = True)
         Folder("Export")
         Dim Act As Action(Of Form) = Sub(F)
                                          pick(F)
                                          Ctl(Of CheckBox)(F, "CheckBox1").Checked = True
                                          Ctl(Of CheckBox)(F, "CheckBox2").Checked = True
                                          Ctl(Of CheckBox)(F, "CheckBox3").Checked = True
+                                         Ctl(Of CheckBox)(F, "Check2").Checked = sync
                                          Ctl(Of DateTimePicker)(F, "FDate").Value = Now.Date.AddDays(-3)
                                          Ctl(Of DateTimePicker)(F, "TDate").Value = Now.Date
                                          Ctl(Of Button)(F, "CmdOk").PerformClick()
@@ -260,34 +284,38 @@ Public Class FilesTests
 
     ''' <summary>What an import of the seeded company into one holding an older P1 must leave.</summary>
     Private Shared Sub AssertMerged(ByVal B As Company)
-        ' Cards matched by code are updated, the others added.
+        ' The cards arrive with their codes, names and prices, P1 over the local one.
         Assert.Equal(2L, CLng(B.Scalar("SELECT COUNT(*) FROM Stock_A")))
         Assert.Equal("Tea", B.Scalar("SELECT NameE FROM Stock_A WHERE Code = 'P1'"))
         Assert.Equal(3.0, CDbl(B.Scalar("SELECT Sale01 FROM Stock_A WHERE Code = 'P2'")))
-        Assert.Equal("Cash box", B.Scalar("SELECT Name FROM ACC_A WHERE Code = '1101'"))
+        Assert.Equal("Cash box|Card sales", String.Join("|", B.Query("SELECT Name FROM ACC_A ORDER BY Code").Rows.Cast(Of DataRow)().Select(Function(R) R(0))))
         Assert.Equal("Walk-in Ann", B.Scalar("SELECT Name FROM ACC_B WHERE Code = 'B1'"))
-        ' POS invoices come in as new invoices with their lines, linked to the local product.
-        Assert.Equal(3L, CLng(B.Scalar("SELECT COUNT(*) FROM Stock_F WHERE CodeInv = 8")))
+        Assert.Equal("Drinks", B.Scalar("SELECT Name FROM Stock_W"))
+        ' The takeaway sales come in as new invoices of the cash box with their totals and lines.
+        Assert.Equal(3L, CLng(B.Scalar("SELECT COUNT(*) FROM Stock_F WHERE Code = '1101' AND Name = 'Cash box'")))
         Assert.Equal(15.0, CDbl(B.Scalar("SELECT SUM(Total) FROM Stock_F")))
-        Assert.Equal(6.0, CDbl(B.Scalar("SELECT SUM(Qty) FROM Stock_G")))
-        Assert.Equal(CLng(B.Scalar("SELECT Number FROM Stock_A WHERE Code = 'P1'")), CLng(B.Scalar("SELECT MAX(NumCode) FROM Stock_G")))
+        Assert.Equal(6.0, CDbl(B.Scalar("SELECT SUM(Qty) FROM Stock_G WHERE Code = 'P1'")))
         ' A copy of the imported sales is written to Export\.
         Assert.True(IO.File.Exists(IO.Path.Combine(Folder("Export"), B.File & Format(Now, "ddMMyyyy") & ".MDB")))
     End Sub
 
-    <Theory, InlineData(0), InlineData(1)>
-    Public Sub ImportReadsACopiedSQLiteFileAndMerges(ByVal lang As Integer)
-        Dim Path = TempFile(".DB")
+    ''' <summary>
+    ''' Import from a copy made by Files > Copy to SQLite (.DB) or Copy to Access (.MDB), syncing or
+    ''' (sync False) emptying the local tables first.
+    ''' </summary>
+    <Theory, InlineData(0, ".DB", True), InlineData(1, ".DB", True), InlineData(1, ".MDB", True), InlineData(0, ".MDB", False)>
+    Public Sub ImportReadsACopiedFileAndMerges(ByVal lang As Integer, ByVal ext As String, ByVal sync As Boolean)
+        Dim Path = TempFile(ext)
         Using A As New Company(lang)
             Seed(A)
             FileDialogs.Answer(Path)
             Ui.OnMessage()
-            Ui.Run(Sub() Company.Main.MenuF8.PerformClick())
+            Ui.Run(Sub() If ext = ".DB" Then Company.Main.MenuF8.PerformClick() Else Company.Main.MenuF6.PerformClick())
             Using B As New Company(lang)
                 B.Query("INSERT INTO Stock_A (Code, NameA, NameE, SP, LastDate) VALUES ('P1', 'Old tea', 'Old tea', 0, CURDATE())")
-                ' Browse, file type "Database SQLite Files (*.DB)".
-                FileDialogs.Answer(Path, 3)
-                Import(Sub(F) Ctl(Of Button)(F, "CmdEdit").PerformClick())
+                ' Browse, file type "Microsoft Office Access Files (*.MDB)" or "Database SQLite Files (*.DB)".
+                FileDialogs.Answer(Path, If(ext = ".DB", 3, 1))
+                Import(Sub(F) Ctl(Of Button)(F, "CmdEdit").PerformClick(), sync:=sync)
                 Assert.Equal(0, FileDialogs.Left())
                 AssertMerged(B)
             End Using
@@ -297,7 +325,7 @@ Public Class FilesTests
 
     <Theory, InlineData(0), InlineData(1)>
     Public Sub ImportReadsTheServerDatabaseAndMerges(ByVal lang As Integer)
-        Using A As New Company(lang, False)
+        Using A As New Company(lang)
             Seed(A)
             Using B As New Company(lang)
                 B.Query("INSERT INTO Stock_A (Code, NameA, NameE, SP, LastDate) VALUES ('P1', 'Old tea', 'Old tea', 0, CURDATE())")
@@ -326,7 +354,7 @@ Public Class FilesTests
                 Ui.OnMessage(DialogResult.Yes)
                 Ui.OnMessage()
                 Ui.Run(Sub() Company.Main.MenuF9.PerformClick())
-                Assert.Equal("Cash box", S.Scalar("SELECT Name FROM ACC_A WHERE Code = '1101'"))
+                Assert.Equal("Cash box|Card sales", String.Join("|", S.Query("SELECT Name FROM ACC_A ORDER BY Code").Rows.Cast(Of DataRow)().Select(Function(R) R(0))))
                 Assert.Equal("Walk-in Ann", S.Scalar("SELECT Name FROM ACC_B WHERE Code = 'B1'"))
                 Assert.Equal(3.0, CDbl(S.Scalar("SELECT Sale01 FROM Stock_A WHERE Code = 'P2'")))
                 Assert.Equal(1L, CLng(S.Scalar("SELECT COUNT(*) FROM Stock_W WHERE Name = 'Drinks'")))
@@ -337,7 +365,7 @@ Public Class FilesTests
 
                 ' Save the chosen groups, POS sales too, to an Access file: only what has not gone
                 ' out yet, so of the accounts only the one added since.
-                C.Query("INSERT INTO ACC_A (Code, Name, Mos, NoName, Sol, Money, Date, Discount, Gift, PayPer, SP, Tools, UserName, LastDate) VALUES ('1301', 'Bank', 0, 0, 0, 'USD', CURDATE(), 0, 0, 0, 0, 0, 'admin', CURDATE())")
+                Card(Of FrmAAA1, FrmAAE1, FrmANA1, FrmANE1)(Company.Main.MenuA1, {"SCode", "SName"}, {"1301", "Bank"})
                 Dim Path = TempFile(".MDB")
                 Dim Save As Action(Of Form) = Sub(F)
                                                   Ctl(Of CheckBox)(F, "CheckBox1").Checked = True
@@ -353,7 +381,7 @@ Public Class FilesTests
                 Assert.Equal("Bank", FileScalar(Path, "SELECT group_concat([Name]) FROM [ACC_A]"))
                 Assert.Equal(0L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [ACC_B]")))
                 Assert.Equal(0L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [Stock_A]")))
-                Assert.Equal(3L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [Stock_F]")))
+                Assert.Equal(15.0, CDbl(FileScalar(Path, "SELECT SUM([Total]) FROM [Stock_F]")))
                 Assert.Equal(3L, CLng(FileScalar(Path, "SELECT COUNT(*) FROM [Stock_G]")))
                 Assert.Equal(0L, CLng(C.Scalar("SELECT COUNT(*) FROM Stock_F WHERE SP = 0")))
                 IO.File.Delete(Path)
