@@ -23,7 +23,12 @@ Public Class PublicConstantsTests
                               K("Text01").Text = "PDF" : K("Text02").Text = "PDF" : K("Text03").Text = "PDF"
                               K("Check1").Checked = True
                               K("Title1").Text = "Cafe"
-                              K("CmdSave").PerformClick()
+                              ' F10 saves: the form sends Enter to CmdSave through the X input focus.
+                              K.Form.Activate()
+                              PosKit.Press(K.Form, Keys.F10)
+                          End Sub)
+            Screen.OnForm(lang, "FrmDORLEZO1", "FrmCNE1",
+                          Sub(K)
                               K("Users_List").SelectedIndex = K("Users_List").Items.IndexOf("waiter")
                               K("Button1").PerformClick()
                               K("CmdSave").PerformClick()

@@ -142,6 +142,11 @@ Public Class PosKit
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(X, {New KeyEventArgs(key)})
     End Sub
 
+    ''' <summary>Types character ch on control X (its KeyPress handlers run).</summary>
+    Public Shared Sub Press(ByVal X As Control, ByVal ch As Char)
+        GetType(Control).GetMethod("OnKeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(X, {New KeyPressEventArgs(ch)})
+    End Sub
+
     ''' <summary>Clicks control X (a label or a box: its Click handlers run).</summary>
     Public Shared Sub Click(ByVal X As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(X, {EventArgs.Empty})

@@ -155,6 +155,50 @@ Public Class TakeawayTests
             Assert.Contains(CStr(20 - Net(delivery)), Bill(0))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Keys the screens pass on with SendKeys, which reach the focused control only through the
+    ''' X input focus that the window manager of tests/run gives: a quantity typed straight onto
+    ''' the cola line's Qty cell, and the tendered amount on the keypad of the cash dialog.
+    ''' </summary>
+    <Theory>
+    <InlineData(1, False)>
+    <InlineData(1, True)>
+    <InlineData(0, False)>
+    <InlineData(0, True)>
+    Public Sub TypesTheQuantityAndTheAmountTendered(ByVal lang As Integer, ByVal delivery As Boolean)
+        Using C = PosKit.NewCompany(lang)
+            Dim Lines As List(Of String) = Nothing, Change As String = ""
+            PosKit.TwoItems(delivery)
+            PosKit.OnScreen(delivery, Sub(F)
+                                          Dim DG = PosKit.Ctl(Of DataGridView)(F, "DG1")
+                                          F.Activate()
+                                          DG.Focus()
+                                          DG.CurrentCell = DG.Item(8, 1)
+                                          PosKit.Press(DG, "2"c)
+                                          Ui.Pump()
+                                          PosKit.Press(PosKit.Ctl(Of TextBox)(F, "Text1"), Keys.Enter)
+                                          Lines = PosKit.Lines(F)
+                                          PosKit.Press(F, "CmdCash")
+                                      End Sub)
+            PosKit.OnDialog(Of FrmSEA2, FrmSEE2)(Sub(P)
+                                                    P.Activate()
+                                                    PosKit.Ctl(Of TextBox)(P, "SolD").Focus()
+                                                    For Each K In "20"
+                                                        P.Controls.OfType(Of Button)().First(Function(b) b.Text = K).PerformClick()
+                                                        Ui.Pump()
+                                                    Next
+                                                    Change = PosKit.Text(P, "Balance")
+                                                    PosKit.Press(P, "CmdExit")
+                                                End Sub)
+            PosKit.Leave(delivery)
+            PosKit.Open(delivery)
+            Dim Price = If(delivery, {"11", "3.5"}, {"10", "3"})
+            Assert.Equal({"11 x1 @" & Price(0) & " =" & Price(0), "21 x2 @" & Price(1) & " =" & 2 * Price(1)}, Lines)
+            Assert.Equal(20 - Price(0) - 2 * Price(1) - Fee(delivery), Val(Change))
+        End Using
+    End Sub
+
     <Theory>
     <InlineData(1, False)>
     <InlineData(1, True)>
