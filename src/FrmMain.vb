@@ -1185,7 +1185,7 @@ Partial Public Class FrmMain
 
                     ' From this delete until the next compaction ends, the data exists only in
                     ' Compact_db1.mdb, so no step may be placed between them.
-                    System.IO.File.Delete(DataName)
+                    System.IO.File.Delete(New OleDbConnection("Data Source=" & DataName).DataSource)
 
                     xName.CompactDatabase("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & _
                                             "\Compact_db1.mdb", "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DataName)

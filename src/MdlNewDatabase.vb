@@ -44,7 +44,7 @@ Module MdlNewDatabase
             End If
             Con.Close()
         ElseIf DatabaseType = 1 Then
-            Ext = System.IO.File.Exists(DataName)
+            Ext = System.IO.File.Exists(New OleDbConnection("Data Source=" & DataName).DataSource)
             If Ext = False Then
                 ' A new Access database is a compacted copy of the empty template Backup.dat, which
                 ' already holds every table.

@@ -12,11 +12,26 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         ' The file named by Data Source= in a Jet connection string, with "\" turned into "/" so
-        ' the native SQLite library finds it.
+        ' the native SQLite library finds it, and found as Windows finds it, whatever the case of
+        ' the folders and the file that already exist.
         Friend Shared Function FileOf(ByVal connectionString As String) As String
             Dim m As Match = Regex.Match(connectionString, "Data Source\s*=\s*([^;]*)", RegexOptions.IgnoreCase)
             If Not m.Success Then Throw New ArgumentException("The connection string names no Data Source.")
-            Return m.Groups(1).Value.Trim().Trim(""""c).Replace("\", "/")
+            Return Existing(m.Groups(1).Value.Trim().Trim(""""c).Replace("\", "/"))
+        End Function
+
+        Private Shared Function Existing(ByVal path As String) As String
+            If IO.File.Exists(path) OrElse IO.Directory.Exists(path) Then Return path
+            Dim folder As String = IO.Path.GetDirectoryName(path)
+            If String.IsNullOrEmpty(folder) Then Return path
+            folder = Existing(folder)
+            Dim name As String = IO.Path.GetFileName(path)
+            If IO.Directory.Exists(folder) Then
+                For Each entry As String In IO.Directory.EnumerateFileSystemEntries(folder)
+                    If String.Equals(IO.Path.GetFileName(entry), name, StringComparison.OrdinalIgnoreCase) Then Return entry
+                Next
+            End If
+            Return IO.Path.Combine(folder, name)
         End Function
 
         ' Opens the file. As with Jet, a file that is not there is an error, not a new database.
