@@ -1035,10 +1035,15 @@ Partial Public Class FrmMain
         MySQLConnection.Close()
         Dorrivia()
         DataName = ""
+        ' A dialog is only hidden when it closes. It is disposed here, while its fonts are still
+        ' there: left to its finalizer, it would lay itself out again for the message boxes it
+        ' owns after those fonts are gone, which throws and ends the program.
         If xLang = 0 Then
             FrmNewA.ShowDialog(Me)
+            FrmNewA.Dispose()
         Else
             FrmNewE.ShowDialog(Me)
+            FrmNewE.Dispose()
         End If
     End Sub
 

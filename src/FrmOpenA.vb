@@ -275,7 +275,9 @@ Public Class FrmOpenA
     End Sub
 
     Private Sub CmdNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdNew.Click
+        ' Disposed once closed, as in FrmMain's New Database.
         FrmNewA.ShowDialog(Me)
+        FrmNewA.Dispose()
         DataName = ""
         Ref_Flex()
     End Sub

@@ -245,7 +245,9 @@ Public Class FrmOpenE
     End Sub
 
     Private Sub CmdNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdNew.Click
+        ' Disposed once closed, as in FrmMain's New Database.
         FrmNewE.ShowDialog(Me)
+        FrmNewE.Dispose()
         DataName = ""
         Ref_Flex()
     End Sub
