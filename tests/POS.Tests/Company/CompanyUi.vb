@@ -69,6 +69,11 @@ Friend Module CompanyUi
                 C.ExecuteNonQuery()
             End Using
         End Using
+        DeleteFilesRows(file)
+    End Sub
+
+    ''' <summary>Takes the Files rows of DataBase.Mdb whose FileName is file off the list.</summary>
+    Public Sub DeleteFilesRows(ByVal file As String)
         Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
         Cmd.Connection = Cn
         Cmd.CommandText = "Delete From [Files] Where [FileName] = ?"

@@ -174,6 +174,46 @@ Public Class DatabaseTests
     End Sub
 
     ''' <summary>
+    ''' The Open list's Access engine: Create (FrmNewA/E) makes the company's file under Data and
+    ''' lists it under its path in upper case, not the case of the folders on disk, and it opens
+    ''' and signs its user in; a second Create of that file, typed in lower case, is refused with
+    ''' LMessage(26) and lists nothing more.
+    ''' </summary>
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub AccessCompanyIsCreatedOnceAndOpensUnderItsUpperCaseName(ByVal lang As Integer)
+        Dim File = "T" & Guid.NewGuid().ToString("N").Substring(0, 10).ToUpper()
+        Dim Dat = UCase(Application.StartupPath & "\Data\" & File & ".DAT")
+        Try
+            Using C As New Company(lang)
+                Ui.Messages.Clear()
+                OnOpen(lang, Sub(F)
+                                 DirectCast(Ctl(F, "Option2"), RadioButton).PerformClick()
+                                 Click(F, "CmdNew")
+                                 Click(F, "CmdNew")
+                                 PickAndOpen(F, Dat)
+                             End Sub)
+                OnNew(lang, Sub(F) FillNew(F, "Access " & File, File, "boss"))
+                Ui.OnMessage(DialogResult.Yes)
+                OnNew(lang, Sub(F) FillNew(F, "Again", LCase(File), "boss"))
+                Ui.OnMessage(DialogResult.Yes)
+                Ui.OnMessage()
+                OnNew(lang, Sub(F) Click(F, "CmdCancel"))
+                OnPass(lang, Sub(F) SignIn(F, "boss", "9"))
+                Ui.Run(Sub() Company.Main.MenuF2.PerformClick())
+                Assert.Equal({LMessage(8), LMessage(8), LMessage(26)}, Ui.Messages)
+                Assert.Equal(Dat, DataName)
+                Assert.Equal("boss", Users_UserName)
+                Assert.Equal("Access " & File, FilesRows(Dat).Rows.Cast(Of DataRow).Single()("DataName"))
+            End Using
+        Finally
+            DatabaseType = 2
+            SetSetting("SType", 2)
+            DeleteFilesRows(Dat)
+            IO.File.Delete(Application.StartupPath & "/Data/" & File & ".DAT")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Data Server Options (FrmServer) shows the server settings and saves them: the next open
     ''' connects with what was saved, so a wrong password fails with LMessage(28) and the right
     ''' one opens again.
