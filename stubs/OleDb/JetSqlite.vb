@@ -41,7 +41,33 @@ Namespace Global.System.Data.OleDb
             b.FailIfMissing = True
             Dim cn As New SQLiteConnection(b.ConnectionString)
             cn.Open()
+            cn.BindFunction(New SQLiteFunctionAttribute("jet_date", 1, FunctionType.Scalar), New SQLiteInvokeDelegate(AddressOf ToDate), Nothing)
+            Dates(cn)
             Return cn
+        End Function
+
+        ' As Jet, text written into a Date/Time column is stored as a date: after each insert and
+        ' update, TEMP triggers of this connection turn every date column of the row with jet_date.
+        Private Shared Sub Dates(ByVal cn As SQLiteConnection)
+            Dim t As New DataTable()
+            Using c As SQLiteCommand = Command(cn, "SELECT m.name, group_concat('[' || p.name || '] = jet_date([' || p.name || '])', ', ') FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table' AND p.type LIKE '%date%' GROUP BY m.name", Nothing), a As New SQLiteDataAdapter(c)
+                a.Fill(t)
+            End Using
+            For Each r As DataRow In t.Rows
+                For Each e As String In {"INSERT", "UPDATE"}
+                    Using c As SQLiteCommand = Command(cn, "CREATE TEMP TRIGGER IF NOT EXISTS [jet_" & e & "_" & CStr(r(0)) & "] AFTER " & e & " ON main.[" & CStr(r(0)) & "] BEGIN UPDATE [" & CStr(r(0)) & "] SET " & CStr(r(1)) & " WHERE rowid = NEW.rowid; END", Nothing)
+                        c.ExecuteNonQuery()
+                    End Using
+                Next
+            Next
+        End Sub
+
+        ' Text in the current culture's date form (dd/MM/yyyy, with or without a time) becomes the
+        ' text that dates are stored as; other values stay as they are.
+        Private Shared Function ToDate(ByVal name As String, ByVal args As Object()) As Object
+            Dim d As Date
+            If TypeOf args(0) Is String AndAlso Date.TryParse(CStr(args(0)), CultureInfo.CurrentCulture, DateTimeStyles.None, d) Then Return d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
+            Return args(0)
         End Function
 
         ' A command whose ? placeholders take the values in order, as Jet binds them.
@@ -63,8 +89,10 @@ Namespace Global.System.Data.OleDb
             Dim m As Match = Regex.Match(sql, "^\s*INSERT\s+INTO\s+(\[[^\]]*\]|\S+)\s+IN\s+'([^']*)'\s+(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success Then
                 Using c As SQLiteCommand = Command(cn, Translate(sql), values)
-                    Return c.ExecuteNonQuery()
+                    Execute = c.ExecuteNonQuery()
                 End Using
+                If Regex.IsMatch(sql, "^\s*CREATE\s+TABLE\b", RegexOptions.IgnoreCase) Then Dates(cn)
+                Return Execute
             End If
             Dim other As String = FileOf("Data Source=" & m.Groups(2).Value)
             If Not IO.File.Exists(other) Then Throw New IO.FileNotFoundException("Could not find file '" & m.Groups(2).Value & "'.", other)
