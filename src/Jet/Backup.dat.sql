@@ -1237,3 +1237,86 @@ CREATE TABLE [Users] (
     [U168] bit NOT NULL DEFAULT 0,
     [U169] bit NOT NULL DEFAULT 0
 );
+
+-- The view Stock_F_G of Module3.Create_Tables_Data, which the sales reports read: a Jet query,
+-- so its Yes/No Gather is compared with True and False.
+CREATE VIEW Stock_F_G
+    ([Number], [Date], [NumB], [NumInv], [NumOrder], [NumRec], [CodeInv], [NoInv],
+    [NoInvE], [Total], [SolNet], [SolH], [SolOther],
+    SolD, SolPay, SolRet, MVAT,
+    [Discount], [Money], [RMoney], [SolM], [NumCode], [Code],
+    [Name], [NCustomer], [CCode], [Customer], [TSale], [TSaleE],
+    [TPay], [TPayE], [PayTime], [Note], [SalesMan], [SP],
+    [Audit], [Send], [SSend], [SSendE], [Pay], [PayE], [Payment], [CPay],
+    [FPay], [UserName], [LastDate], [G_Number], [Num], [Stock], SGroup ,
+    [G_NumCode], [G_Code], [G_Name], [Serial], [BarCode], [G_Note], [Mensure],
+    [Color], [Date1], [Date2], [Type], [TypeE], [G_Discount], [VAT], [Qty], [UPrice],
+    G_Total, TVAT, G_SolRet, Gather, NNoInv, [QtyIn], [QtyOut], G_VAT, GG_Total) AS
+    Select Stock_F.Number, Stock_F.Date, Stock_F.NumB, Stock_F.NumInv,
+    Stock_F.NumOrder, Stock_F.NumRec, Stock_F.CodeInv, Stock_F.NoInv, Stock_F.NoInvE,
+    Stock_F.Total, Stock_F.SolNet, Stock_F.SolH, Stock_F.SolOther, Stock_F.SolD,
+    Stock_F.SolPay, Stock_F.SolRet, Stock_F.MVAT, Stock_F.Discount, Stock_F.Money,
+    Stock_F.RMoney, Stock_F.SolM, Stock_F.NumCode, Stock_F.Code, Stock_F.Name,
+    Stock_F.NCustomer, Stock_F.CCode, Stock_F.Customer, Stock_F.TSale,
+    Stock_F.TSaleE, Stock_F.TPay, Stock_F.TPayE, Stock_F.PayTime, Stock_F.Note,
+    Stock_F.SalesMan, Stock_F.SP, Stock_F.Audit, Stock_F.Send, Stock_F.SSend,
+    Stock_F.SSendE, Stock_F.Pay, Stock_F.PayE, Stock_F.Payment, Stock_F.CPay,
+    Stock_F.FPay, Stock_F.UserName, Stock_F.LastDate, Stock_G.Number, Stock_G.Num,
+    Stock_G.Stock, Stock_G.SGroup , Stock_G.NumCode, Stock_G.Code, Stock_G.Name,
+    Stock_G.Serial, Stock_G.BarCode, Stock_G.Note, Stock_G.Mensure,
+    Stock_G.Color, Stock_G.Date1, Stock_G.Date2, Stock_G.Type, Stock_G.TypeE,
+    Stock_G.Discount, Stock_G.VAT, Stock_G.Qty, Stock_G.UPrice, Stock_G.Total,
+    Stock_G.TVAT, Stock_G.SolRet, Stock_G.Gather,
+    CASE
+    WHEN Stock_F.NoInv IN ('مر.مشتريات','مر.مبيعات','مر.مبيعات نقدية') Or (Stock_F.NoInv = 'تصحيح' AND Stock_G.Qty < 0) THEN -1
+    ELSE 1
+    END,
+    CASE
+    WHEN (Stock_F.NoInv IN ('مشتريات','إدخال','إدخال أمانات','أول المدة','مر.مشتريات') And
+    (Stock_F.CodeInv <> 6 And Stock_F.CodeInv <> 7 And Stock_G.TypeE = '')) Or
+    (Stock_F.NoInv IN ('مبيعات','إخراج','إخراج أمانات','مبيعات نقدية','نقاط البيع','مر.مبيعات','مر.مبيعات نقدية') And
+    (Stock_F.CodeInv <> 6 And Stock_F.CodeInv <> 7 And Stock_G.TypeE = 'X' And Stock_G.Gather = True)) Or
+    (Stock_F.NoInv IN ('تجميع','تفكيك') And
+    (Stock_G.VAT = 1 And Stock_G.TypeE = '')) Or
+    (Stock_F.NoInv IN ('تجميع','تفكيك') And
+    (Stock_G.VAT = 0 And Stock_G.TypeE = 'X' And Stock_G.Gather = True)) Or
+    ((Stock_F.NoInv = 'تصحيح') Or (Stock_F.NoInv = 'مناقلة' And Stock_G.TypeE = 'X')) THEN
+    Stock_G.Qty *
+    CASE
+    WHEN Stock_F.NoInv IN ('مر.مشتريات','مر.مبيعات','مر.مبيعات نقدية') Or (Stock_F.NoInv = 'تصحيح' AND Stock_G.Qty < 0) THEN -1
+    ELSE 1
+    END *
+    CASE
+    WHEN Stock_F.NoInv = 'تصحيح' AND Stock_G.Qty < 0 THEN Stock_G.TVAT
+    ELSE 1
+    END
+    ELSE 0
+    END,
+    CASE
+    WHEN (Stock_F.NoInv IN ('مبيعات','إخراج','إخراج أمانات','مبيعات نقدية','نقاط البيع','مر.مبيعات','مر.مبيعات نقدية') And
+    (Stock_F.CodeInv <> 6 And Stock_F.CodeInv <> 7 And Stock_G.TypeE = '')) Or
+    (Stock_F.NoInv IN ('مبيعات','إخراج','إخراج أمانات','مبيعات نقدية','نقاط البيع','مر.مبيعات','مر.مبيعات نقدية') And
+    (Stock_F.CodeInv <> 6 And Stock_F.CodeInv <> 7 And Stock_G.TypeE = 'X' And Stock_G.Gather = False)) Or
+    (Stock_F.NoInv IN ('تجميع','تفكيك') And
+    (Stock_G.VAT = 0 And Stock_G.TypeE = '')) Or
+    (Stock_F.NoInv IN ('تجميع','تفكيك') And
+    (Stock_G.VAT = 0 And Stock_G.TypeE = 'X' And Stock_G.Gather = False)) Or
+    ((Stock_F.NoInv = 'تصحيح') Or (Stock_F.NoInv = 'مناقلة' And Stock_G.TypeE = '')) THEN
+    Stock_G.Qty *
+    CASE
+    WHEN Stock_F.NoInv IN ('مر.مشتريات','مر.مبيعات','مر.مبيعات نقدية') Or (Stock_F.NoInv = 'تصحيح' AND Stock_G.Qty < 0) THEN -1
+    ELSE 1
+    END *
+    CASE
+    WHEN Stock_F.NoInv = 'تصحيح' AND Stock_G.Qty > 0 THEN Stock_G.TVAT
+    ELSE 1
+    END
+    ELSE 0
+    END,
+    CASE WHEN Stock_F.CodeInv <> 6 And Stock_F.CodeInv <> 7 THEN Stock_G.VAT ELSE 0 END,
+    Stock_G.Total *
+    CASE
+    WHEN Stock_F.NoInv IN ('مر.مشتريات','مر.مبيعات','مر.مبيعات نقدية') Or (Stock_F.NoInv = 'تصحيح' AND Stock_G.Qty < 0) THEN -1
+    ELSE 1
+    END
+    FROM Stock_F INNER JOIN Stock_G ON Stock_F.Number = Stock_G.Number;
