@@ -1,7 +1,7 @@
 Imports POS
 
 ''' <summary>Files > New Database, Open Database and sign-in (issue "Company databases").</summary>
-Public Class DatabaseTests
+Partial Public Class DatabaseTests
 
     ''' <summary>
     ''' Files > New Database: FrmNewA/E makes a company with every table and view, listed in the

@@ -54,7 +54,7 @@ Public Class FilesTests
     ''' Opens the list of menu, presses New and saves a card for each of rows, its values typed
     ''' into the controls named in fields.
     ''' </summary>
-    Private Shared Sub Card(Of LA As Form, LE As Form, KA As Form, KE As Form)(ByVal menu As ToolStripMenuItem, ByVal fields As String(), ByVal ParamArray rows()() As String)
+    Public Shared Sub Card(Of LA As Form, LE As Form, KA As Form, KE As Form)(ByVal menu As ToolStripMenuItem, ByVal fields As String(), ByVal ParamArray rows()() As String)
         Cards.OnForm(Of LA, LE)(xLang, Sub(F) Cards.Click(F, "P05"))
         Cards.OnForm(Of KA, KE)(xLang, Sub(F)
                                            For Each R In rows
