@@ -1238,6 +1238,26 @@ CREATE TABLE [Users] (
     [U169] bit NOT NULL DEFAULT 0
 );
 
+-- The view ACC_D_E of Module3.Create_Tables_Data, which the account lists' Delete reads to keep
+-- an account that vouchers use.
+CREATE VIEW ACC_D_E
+    ([Number], [Date], [NumB], [NumRec], [NumInv], [Code], [NoInv], [NoInvE],
+    [Maden], [Daen], [Betwen], [Money], [RMoney], [SolM], [NumCodeD], [CodeD],
+    [NameD], [Note], [Abeer], [SP], [Audit], [Send], [SSend], [SSendE],
+    [UserName], [LastDate], [E_Number], [Num], [E_Money], [E_RMoney], [E_SolM],
+    [NumCode], [E_Code], [Name], [E_Maden], [E_Daen], [E_Note], [E_Abeer],
+    [SNumInv], [E_NumInv], [SNumDoc], [NumDoc], [Type], [NCustomer], [CCode],
+    [Customer], [E_Date], [Amount]) AS SELECT
+    ACC_D.Number, ACC_D.Date, ACC_D.NumB, ACC_D.NumRec, ACC_D.NumInv, ACC_D.Code, ACC_D.NoInv,
+    ACC_D.NoInvE, ACC_D.Maden, ACC_D.Daen, ACC_D.Betwen, ACC_D.Money, ACC_D.RMoney,
+    ACC_D.SolM, ACC_D.NumCodeD, ACC_D.CodeD, ACC_D.NameD, ACC_D.Note, ACC_D.Abeer, ACC_D.SP,
+    ACC_D.Audit, ACC_D.Send, ACC_D.SSend, ACC_D.SSendE, ACC_D.UserName, ACC_D.LastDate,
+    ACC_E.Number, ACC_E.Num, ACC_E.Money, ACC_E.RMoney, ACC_E.SolM, ACC_E.NumCode,
+    ACC_E.Code, ACC_E.Name, ACC_E.Maden, ACC_E.Daen, ACC_E.Note, ACC_E.Abeer,
+    ACC_E.SNumInv, ACC_E.NumInv, ACC_E.SNumDoc, ACC_E.NumDoc, ACC_E.Type,
+    ACC_E.NCustomer, ACC_E.CCode, ACC_E.Customer, ACC_E.Date, (ACC_D.Maden + ACC_D.Daen)
+    FROM ACC_D INNER JOIN ACC_E ON ACC_D.Number = ACC_E.Number;
+
 -- The view Stock_F_G of Module3.Create_Tables_Data, which the sales reports read: a Jet query,
 -- so its Yes/No Gather is compared with True and False.
 CREATE VIEW Stock_F_G
