@@ -56,16 +56,8 @@ Partial Public Class DatabaseTests
             AccessConnection.Close()
             DataName = ""
             DatabaseType = Was
-            Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
-            Cmd.Connection = Cn
-            Cmd.CommandText = "UPDATE ConnectionToServer SET [SType] = " & Was
-            Cmd.ExecuteNonQuery()
-            Cmd.CommandText = "Delete From [Files] Where [FileName] = ?"
-            Cmd.Parameters.Clear()
-            Cmd.Parameters.AddWithValue("@FileName", Path)
-            Cmd.ExecuteNonQuery()
-            Cmd.Parameters.Clear()
-            CLose_DataBaseAccess(Cn)
+            SetSetting("SType", Was)
+            DeleteFilesRows(Path)
             IO.File.Delete(IO.Path.Combine(Application.StartupPath, "Data", File & ".DAT"))
         End Try
     End Sub
