@@ -45,13 +45,16 @@ Public Class Ui
                       End Function)
     End Sub
 
-    ''' <summary>Waits for a message box, keeps its text in Messages and answers it.</summary>
-    Public Shared Sub OnMessage(Optional ByVal answer As DialogResult = DialogResult.OK)
+    ''' <summary>
+    ''' Waits for a message box, keeps its text in Messages and answers it, or presses key on the
+    ''' keyboard (xdotool) when one is given.
+    ''' </summary>
+    Public Shared Sub OnMessage(Optional ByVal answer As DialogResult = DialogResult.OK, Optional ByVal key As String = Nothing)
         Steps.Enqueue(Function()
                           Dim F = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm")
                           If F Is Nothing Then Return False
                           Messages.Add(MessageText(F))
-                          F.DialogResult = answer
+                          If key Is Nothing Then F.DialogResult = answer Else Process.Start("xdotool", "key " & key).WaitForExit()
                           Touched.Add(F)
                           Return True
                       End Function)

@@ -118,4 +118,35 @@ Public Class AccountsTests
             Assert.Equal("7", CStr(C.Scalar("SELECT CodeA FROM Stock_D")))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' F10 presses Save by sending Enter (SendKeys) to the focused control. After the empty-name
+    ''' message is closed with Enter, the window manager of tests/run gives the X input focus back to
+    ''' the card, so that F10 saves the name typed then. The keys are pressed on the keyboard (xdotool).
+    ''' </summary>
+    <Fact>
+    Public Sub F10SavesAfterTheEmptyNameMessage()
+        Using C As New Company(1)
+            Ui.Messages.Clear()
+            ' The pointer rests on the accounts table, as after a click on its New.
+            Cards.OnForm(Of FrmAAA1, FrmAAE1)(1, Sub(F)
+                                                     Process.Start("xdotool", "mousemove 100 100").WaitForExit()
+                                                     Cards.Click(F, "P05")
+                                                 End Sub)
+            Cards.OnForm(Of FrmANA1, FrmANE1)(1, Sub(F)
+                                                     Cards.SetText(F, "SName", "")
+                                                     Process.Start("xdotool", "key F10").WaitForExit()
+                                                 End Sub)
+            Ui.OnMessage(key:="Return")
+            Cards.OnForm(Of FrmANA1, FrmANE1)(1, Sub(F)
+                                                     Cards.SetText(F, "SName", "Typed After The Message")
+                                                     Process.Start("xdotool", "key F10").WaitForExit()
+                                                 End Sub)
+            Cards.OnForm(Of FrmANA1, FrmANE1)(1, Sub(F) Cards.Click(F, "CmdExit"))
+            Cards.OnForm(Of FrmAAA1, FrmAAE1)(1, Sub(F) Cards.Click(F, "P01"))
+            Cards.Run(Sub() Company.Main.MenuA1.PerformClick())
+            Assert.Equal(1, Ui.Messages.Count)
+            Assert.Equal(1L, CLng(C.Scalar("SELECT Count(*) FROM ACC_A WHERE Name = 'Typed After The Message'")))
+        End Using
+    End Sub
 End Class

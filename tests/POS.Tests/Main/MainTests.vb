@@ -353,6 +353,38 @@ Public Class MainTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Public Constants closed with Esc while the pointer rests on the main window: the window manager
+    ''' of tests/run gives the X input focus back to the main window, so that Alt+X opens the drawer.
+    ''' The keys are pressed on the keyboard (xdotool), since the keys Mono's SendKeys queues carry no
+    ''' modifier state; menu shortcuts are read in a message loop (Application.Run), not in DoEvents.
+    ''' </summary>
+    <Fact>
+    Public Sub AfterPublicConstantsClosedWithEscapeAltXOpensTheDrawer()
+        Using Drawer As New Pty("/tmp/tmescdraw"), C As New Company(1)
+            C.Query("UPDATE ACC_T SET NumDoc = '/tmp/tmescdraw' WHERE Number = 1")
+            C.Open()
+            ' The pointer rests on the main window's menu bar, as after using the menu.
+            Process.Start("xdotool", "mousemove 20 10").WaitForExit()
+            Ui.OnForm(Of FrmCNE1)(Sub(F)
+                                      F.Activate()
+                                      Process.Start("xdotool", "key Escape").WaitForExit()
+                                  End Sub)
+            Ui.Run(Sub() M.MenuC1.PerformClick())
+            Dim Context As New ApplicationContext
+            Dim Ticks = 0
+            Dim Tm As New Timer With {.Interval = 1000}
+            AddHandler Tm.Tick, Sub()
+                                    Ticks += 1
+                                    If Ticks = 1 Then Process.Start("xdotool", "key alt+x").WaitForExit() Else Tm.Stop() : Context.ExitThread()
+                                End Sub
+            Tm.Start()
+            Application.Run(Context)
+            Tm.Dispose()
+            Assert.Equal("o", Drawer.Text)
+        End Using
+    End Sub
+
     ''' <summary>The ids of the processes this test process started.</summary>
     Private Shared Function Children() As List(Of Integer)
         Dim Self = Process.GetCurrentProcess().Id
