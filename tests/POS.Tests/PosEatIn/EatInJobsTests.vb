@@ -52,7 +52,10 @@ Public Class EatInJobsTests
         If lang = 0 Then Ui.OnForm(Of FrmPassA)(Sub(F) Act(F.UserName, F.PassWord, F.CmdOk)) Else Ui.OnForm(Of FrmPassE)(Sub(F) Act(F.UserName, F.PassWord, F.CmdOk))
     End Sub
 
-    ''' <summary>I23: a unit moved in FrmTransferE/A goes to the order of the table picked (a new one on a free table).</summary>
+    ''' <summary>
+    ''' I23: a unit moved in FrmTransferE/A goes to the order of the table picked (a new one on a free table); the
+    ''' picked table's screen opens over this one, and each is left by Exit.
+    ''' </summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -71,6 +74,7 @@ Public Class EatInJobsTests
                                                                           End Sub),
                     Sub() EatIn.PickTable(lang, EatIn.Table(C, 2)),
                     Sub() Ui.OnMessage(DialogResult.Yes),
+                    Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdExit")),
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdExit")))
             Assert.Equal({"Drinks - Cola", "Meals - Burger"}, Listed)
             Assert.Equal("Burger 1", EatIn.Saved(C, 1))
