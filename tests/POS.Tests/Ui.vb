@@ -13,7 +13,10 @@ Public Class Ui
     ''' <summary>
     ''' Disposes the screens the steps acted on, latest first, once closed. A screen shown with
     ''' ShowDialog is closed but not disposed; left to the finalizer, it lays out its owner after
-    ''' that owner is gone, which throws under Mono and ends the run.
+    ''' that owner is gone, which throws under Mono and ends the run. What the program itself left
+    ''' undisposed is finalized here too, between runs: Mono's Form.Dispose(False) takes a form out
+    ''' of Application.OpenForms and its owner's forms on the finalizer thread, which must not
+    ''' happen while a later run's dialogs open.
     ''' </summary>
     Public Shared Sub Dispose_Shown()
         For I = Touched.Count - 1 To 0 Step -1
@@ -22,6 +25,8 @@ Public Class Ui
                 Touched.RemoveAt(I)
             End If
         Next
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
     End Sub
 
     ''' <summary>
