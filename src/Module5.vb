@@ -1822,7 +1822,7 @@ Module Module5
                 AccessConnection.Close()
                 ' The live file is deleted first because CompactDatabase cannot write over an
                 ' existing file.
-                If System.IO.File.Exists(DataName) = True Then System.IO.File.Delete(DataName)
+                If System.IO.File.Exists(New OleDb.OleDbConnection("Data Source=" & DataName).DataSource) = True Then System.IO.File.Delete(New OleDb.OleDbConnection("Data Source=" & DataName).DataSource)
                 JRO.CompactDatabase("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & SS, "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DataName)
                 GeneralConnection(DataName, False)
             Catch ex As Exception

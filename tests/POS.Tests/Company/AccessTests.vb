@@ -9,22 +9,7 @@ Partial Public Class DatabaseTests
     ''' </summary>
     <Fact>
     Public Sub AccessCompanyKeepsATakeawaySale()
-        Dim File = "T" & Guid.NewGuid().ToString("N").Substring(0, 10).ToUpper()
-        Dim Path = UCase(Application.StartupPath & "\Data\" & File & ".DAT")
-        Company.SetLanguage(1)
-        Dim Was = DatabaseType
-        Try
-            Ui.OnForm(Of FrmOpenE)(Sub(F)
-                                       F.Option2.Checked = True
-                                       F.CmdNew.PerformClick()
-                                       PickAndOpen(F, Path)
-                                   End Sub)
-            OnNew(1, Sub(F) FillNew(F, "Access " & File, File, "boss"))
-            Ui.OnMessage(DialogResult.Yes)
-            OnPass(1, Sub(F) SignIn(F, "boss", "9"))
-            Ui.Run(Sub() Company.Main.MenuF2.PerformClick())
-            Assert.Equal(Path, DataName)
-
+        OnAccessCompany(Sub(File)
             FilesTests.Card(Of FrmAAA1, FrmAAE1, FrmANA1, FrmANE1)(Company.Main.MenuA1, {"SCode", "SName"}, {"1101", "Cash box"})
             Screen.OnForm(1, "FrmDORLEZO1", "FrmCNE1", Sub(K)
                                                          K("Code3").Text = "1101" : K("Name3").Text = "Cash box"
@@ -52,6 +37,61 @@ Partial Public Class DatabaseTests
                                                End Sub)
             Ui.Run(Sub() Company.Main.ToolS31.PerformClick())
             Assert.Equal("1|2.5|2.5", Seen)
+                        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Backup &amp; Restore on the Access engine (issue 25): an account saved after the backup is
+    ''' gone once the backup is restored, and only the usual closing message shows.
+    ''' </summary>
+    <Fact>
+    Public Sub AccessCompanyRestoresItsBackup()
+        OnAccessCompany(Sub(File)
+            Dim Bak = IO.Path.Combine(IO.Path.GetTempPath(), File & ".BAK")
+            Dim Names = Function()
+                            Dim T As New DataTable
+                            Call New System.Data.SQLite.SQLiteDataAdapter("SELECT Name FROM ACC_A ORDER BY Number", "Data Source=" & IO.Path.Combine(Application.StartupPath, "Data", File & ".DAT")).Fill(T)
+                            Return String.Join("|", T.Rows.Cast(Of DataRow).Select(Function(R) R(0)))
+                        End Function
+            Ui.OnForm(Of FrmImp1)(Sub(F) F.CmdBackup.PerformClick())
+            FileDialogs.Answer(Bak)
+            Ui.OnMessage()
+            Ui.Run(Sub() Company.Main.MenuF5.PerformClick())
+            FilesTests.Card(Of FrmAAA1, FrmAAE1, FrmANA1, FrmANE1)(Company.Main.MenuA1, {"SCode", "SName"}, {"1101", "After Backup"})
+            Assert.Equal("After Backup", Names())
+            Ui.Messages.Clear()
+            Ui.OnForm(Of FrmImp1)(Sub(F) F.CmdRestore.PerformClick())
+            FileDialogs.Answer(Bak)
+            Ui.OnMessage()
+            Ui.Run(Sub() Company.Main.MenuF5.PerformClick())
+            Assert.Equal(LMessage(10), Ui.Messages.Single())
+            Assert.Equal("", Names())
+            IO.File.Delete(Bak)
+                        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Creates a company on the Access engine through Open Database's "Database Access" option,
+    ''' opens it and signs in as boss in English, runs act with its file name, then drops it.
+    ''' </summary>
+    Private Shared Sub OnAccessCompany(ByVal act As Action(Of String))
+        Dim File = "T" & Guid.NewGuid().ToString("N").Substring(0, 10).ToUpper()
+        Dim Path = UCase(Application.StartupPath & "\Data\" & File & ".DAT")
+        Company.SetLanguage(1)
+        Dim Was = DatabaseType
+        Try
+            Ui.OnForm(Of FrmOpenE)(Sub(F)
+                                       F.Option2.Checked = True
+                                       F.CmdNew.PerformClick()
+                                       PickAndOpen(F, Path)
+                                   End Sub)
+            OnNew(1, Sub(F) FillNew(F, "Access " & File, File, "boss"))
+            Ui.OnMessage(DialogResult.Yes)
+            OnPass(1, Sub(F) SignIn(F, "boss", "9"))
+            Ui.Run(Sub() Company.Main.MenuF2.PerformClick())
+            Assert.Equal(Path, DataName)
+
+            act(File)
         Finally
             AccessConnection.Close()
             DataName = ""
