@@ -97,6 +97,8 @@ Partial Public Class DatabaseTests
             DataName = ""
             DatabaseType = Was
             SetSetting("SType", Was)
+            ' Backup & Restore read the server settings for the Access engine, which leaves none.
+            Read_SrvrConnectionString()
             DeleteFilesRows(Path)
             IO.File.Delete(IO.Path.Combine(Application.StartupPath, "Data", File & ".DAT"))
         End Try
