@@ -31,12 +31,13 @@ Public Class Ui
 
     ''' <summary>
     ''' Waits for a visible form of type T that no dialog covers (Mono's ShowDialog disables the
-    ''' other forms until it returns), then runs act on it.
+    ''' other forms until it returns) and for the handler that opened a closed dialog to go on,
+    ''' then runs act on it.
     ''' </summary>
     Public Shared Sub OnForm(Of T As Form)(ByVal act As Action(Of T))
         Steps.Enqueue(Function()
                           Dim F = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(x) x.Visible AndAlso x.Enabled)
-                          If F Is Nothing Then Return False
+                          If F Is Nothing OrElse ClosedDialogLoopRuns() Then Return False
                           If Not Touched.Contains(F) Then Touched.Add(F)
                           ' Posted, so that a dialog the action opens does not stop this timer.
                           F.BeginInvoke(New Action(Sub()
@@ -49,6 +50,18 @@ Public Class Ui
                           Return True
                       End Function)
     End Sub
+
+    ''' <summary>
+    ''' True while the innermost modal loop is that of a dialog already closed: Mono takes a closed
+    ''' dialog out of the open forms and enables the forms under it at once, but its loop runs the
+    ''' queued messages before ShowDialog returns to the handler that opened it.
+    ''' </summary>
+    Private Shared Function ClosedDialogLoopRuns() As Boolean
+        Dim Flags = BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+        Dim T = GetType(Application).GetNestedType("MWFThread", BindingFlags.NonPublic)
+        Dim Context = DirectCast(T.GetProperty("Context", Flags).GetValue(T.GetProperty("Current", Flags).GetValue(Nothing)), ApplicationContext)
+        Return Context IsNot Nothing AndAlso Context.MainForm IsNot Nothing AndAlso Not Application.OpenForms.Cast(Of Form)().Contains(Context.MainForm)
+    End Function
 
     ''' <summary>
     ''' Waits for a message box, keeps its text in Messages and answers it, or presses key on the

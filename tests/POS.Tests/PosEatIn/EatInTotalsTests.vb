@@ -34,10 +34,8 @@ Public Class EatInTotalsTests
                                                    EatIn.TouchItem(F, "Food", "Drinks", EatIn.Cola)
                                                    EatIn.Scan(F, EatIn.BurgerBarCode)
                                                    Grid(F).CurrentCell = Grid(F).Rows(0).Cells(3)
+                                                   ' Read in this step, once the search (FrmKey answered below) has returned.
                                                    EatIn.Press(F, "CmdFind")
-                                               End Sub),
-                    Sub() Type("Burg"),
-                    Sub() EatIn.OnScreen(lang, Sub(F)
                                                    Dim DG = Grid(F)
                                                    Found = DG.Item(3, 1).Selected
                                                    DG.CurrentCell = DG.Rows(0).Cells(3)
@@ -49,7 +47,8 @@ Public Class EatInTotalsTests
                                                    Names = Enumerable.Range(0, 3).Select(Function(i) CStr(DG.Item(3, i).Value & "")).ToArray()
                                                    Rows = DG.RowCount
                                                    EatIn.Press(F, "CmdExit")
-                                               End Sub))
+                                               End Sub),
+                    Sub() Type("Burg"))
             Assert.True(Found)
             Assert.True(Again)
             Assert.Equal({EatIn.Burger, EatIn.Cola, ""}, Names)
