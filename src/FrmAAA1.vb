@@ -126,6 +126,7 @@ Public Class FrmAAA1
 
         'Define Query Load Datagridview
         DT.Clear()
+        Err.Clear()
 
         If DatabaseType = 0 Then
             ' Sql Server Database
@@ -135,6 +136,7 @@ Public Class FrmAAA1
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         ElseIf DatabaseType = 1 Then
             ' Access Database
@@ -144,6 +146,7 @@ Public Class FrmAAA1
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         ElseIf DatabaseType = 2 Then
             ' My Sql Database
@@ -153,6 +156,7 @@ Public Class FrmAAA1
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         End If
 
@@ -221,6 +225,7 @@ Public Class FrmAAA1
             For Each myrow As DataGridViewRow In DG.SelectedRows
                 'Search to Link A with Another Transactions
                 PassGo = True
+                Err.Clear()
                 If PassGo = True Then
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = "SELECT * FROM ACC_D_E Where [CodeD] = '" & Sql_Text(DG.Item(1, myrow.Index).Value & "") _
@@ -245,6 +250,7 @@ Public Class FrmAAA1
                         MyDR.Close()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
                 If PassGo = True Then
                     'Search to Link A with A
                     If DatabaseType = 0 Then
@@ -266,6 +272,7 @@ Public Class FrmAAA1
                         If MyDR.HasRows = True Then PassGo = False
                         MyDR.Close()
                     End If
+                    If Err.Number <> 0 Then PassGo = False
                     If PassGo = True Then
                         Data_Delete("ACC_A", " Where [Number] = " & DG.Item(0, myrow.Index).Value)
                         Data_Delete("Stock_D", " Where [CodeA] = '" & Sql_Text(DG.Item(1, myrow.Index).Value & "") & "'")
@@ -301,12 +308,16 @@ Public Class FrmAAA1
         Is_Save(0) = False
         T_NumRec = Val(DG.Item(0, DG.CurrentRow.Index).Value)
         If Users_Check(10) = True Then
+            AddHandler FMain.FormClosed, AddressOf FMain_FormClosed
             FMain.Show(Me)
         Else
             FMain.ShowDialog(Me)
         End If
         If Is_Save(0) = True Then Flex_Ref()
 #End Region
+    End Sub
+    Private Sub FMain_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+        If Is_Save(0) = True Then Flex_Ref()
     End Sub
     Private Sub P05_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles P05.Click
 #Region "New Record"
@@ -317,6 +328,7 @@ Public Class FrmAAA1
         Is_Save(0) = False
         New_Edit(0) = True
         If Users_Check(10) = True Then
+            AddHandler FMain.FormClosed, AddressOf FMain_FormClosed
             FMain.Show(Me)
         Else
             FMain.ShowDialog(Me)
@@ -373,6 +385,7 @@ Public Class FrmAAA1
             New_Edit(0) = P04.Enabled
             Is_Save(0) = False
             If Users_Check(10) = True Then
+                AddHandler FMain.FormClosed, AddressOf FMain_FormClosed
                 FMain.Show(Me)
             Else
                 FMain.ShowDialog(Me)
