@@ -77,12 +77,14 @@ Public Class FrmAAE1
         Reading_Record(SWhere)
         DG.DataBindings.Clear() : DG.DataMember = "" : DG.ClearSelection() : DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If DatabaseType = 0 Then
             GSQLCmd = New SqlClient.SqlCommand("SELECT [Number], " & STable & " FROM ACC_A" & SWhere & TSFilter & " Order By [Code]", GSQLConnection)
             GDR = GSQLCmd.ExecuteReader
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
 
         ElseIf DatabaseType = 1 Then
@@ -91,6 +93,7 @@ Public Class FrmAAE1
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
 
         ElseIf DatabaseType = 2 Then
@@ -99,6 +102,7 @@ Public Class FrmAAE1
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
 
         End If
@@ -142,7 +146,7 @@ Public Class FrmAAE1
             Me.Cursor = Cursors.WaitCursor
             Open_Net()
             For Each Row As DataGridViewRow In DG.SelectedRows
-                PassGo = True
+                PassGo = True : Err.Clear()
                 If PassGo Then
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = "SELECT * FROM ACC_D_E Where [CodeD] = '" & Replace(DG.Item(1, Row.Index).Value & "", "'", "''") & "' OR E_Code = " & "'" & Replace(DG.Item(1, Row.Index).Value & "", "'", "''") & "'"
@@ -157,6 +161,7 @@ Public Class FrmAAE1
                         MyDR = MySQLCmd.ExecuteReader : MyDR.Read() : If MyDR.HasRows Then PassGo = False
                         MyDR.Close()
                     End If
+                    If Err.Number <> 0 Then PassGo = False
                 End If
                 If PassGo Then
                     If DatabaseType = 0 Then
@@ -172,6 +177,7 @@ Public Class FrmAAE1
                         MyDR = MySQLCmd.ExecuteReader : MyDR.Read() : If MyDR.HasRows Then PassGo = False
                         MyDR.Close()
                     End If
+                    If Err.Number <> 0 Then PassGo = False
                     If PassGo Then
                         Data_Delete("ACC_A", " Where [Number] = " & DG.Item(0, Row.Index).Value)
                         Data_Delete("Stock_D", " Where [CodeA] = '" & Replace(DG.Item(1, Row.Index).Value & "", "'", "''") & "'")
@@ -196,14 +202,17 @@ Public Class FrmAAE1
         If DG.RowCount = 0 Then Exit Sub
         Dim FrmAP As New FrmANE1
         tCodeR = "" : DG.Focus() : New_Edit(0) = P04.Enabled : Is_Save(0) = False : T_NumRec = Val(DG.Item(0, DG.CurrentRow.Index).Value)
-        If Users_Check(10) Then FrmAP.Show(Me) Else FrmAP.ShowDialog(Me)
+        If Users_Check(10) Then AddHandler FrmAP.FormClosed, AddressOf FrmAP_FormClosed : FrmAP.Show(Me) Else FrmAP.ShowDialog(Me)
+        If Is_Save(0) Then Flex_Ref()
+    End Sub
+    Private Sub FrmAP_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs)
         If Is_Save(0) Then Flex_Ref()
     End Sub
     Private Sub P05_Click(sender As Object, e As EventArgs) Handles P05.Click
         On Error Resume Next
         Dim FrmAP As New FrmANE1
         tCodeR = "" : T_NumRec = 0 : Is_Save(0) = False : New_Edit(0) = True
-        If Users_Check(10) Then FrmAP.Show(Me) Else FrmAP.ShowDialog(Me)
+        If Users_Check(10) Then AddHandler FrmAP.FormClosed, AddressOf FrmAP_FormClosed : FrmAP.Show(Me) Else FrmAP.ShowDialog(Me)
         If Is_Save(0) Then Flex_Ref()
     End Sub
     Private Sub P06_Click(sender As Object, e As EventArgs) Handles P06.Click
@@ -234,7 +243,7 @@ Public Class FrmAAE1
             e.SuppressKeyPress = True
             Dim FrmAP As New FrmANE1
             T_NumRec = Val(DG.Item(0, DG.CurrentRow.Index).Value) : tCodeR = "" : New_Edit(0) = P04.Enabled : Is_Save(0) = False
-            If Users_Check(10) Then FrmAP.Show(Me) Else FrmAP.ShowDialog(Me)
+            If Users_Check(10) Then AddHandler FrmAP.FormClosed, AddressOf FrmAP_FormClosed : FrmAP.Show(Me) Else FrmAP.ShowDialog(Me)
             If Is_Save(0) Then Flex_Ref()
         End If
     End Sub
