@@ -153,12 +153,14 @@ Public Partial Class FrmAAE5
         DG.ClearSelection()
         DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If DatabaseType = 0 Then
             GSQLCmd = New SqlCommand("SELECT [Number], " & STable & " FROM ACC_B" & SWhere & TSFilter & " Order By [Code]", GSQLConnection)
             GDR = GSQLCmd.ExecuteReader
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             Call S_Enabled()
         ElseIf DatabaseType = 1 Then
             AccessCmd = New OleDbCommand("SELECT [Number], " & STable & " FROM ACC_B" & SWhere & TSFilter & " Order By [Code]", AccessConnection)
@@ -166,6 +168,7 @@ Public Partial Class FrmAAE5
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             Call S_Enabled()
         ElseIf DatabaseType = 2 Then
             MySQLCmd = New MySqlCommand("SELECT Number, " & STable & " FROM ACC_B" & SWhere & TSFilter & " Order By Code", MySQLConnection)
@@ -173,6 +176,7 @@ Public Partial Class FrmAAE5
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             Call S_Enabled()
         End If
         ' Captions and widths can only be applied once the columns exist, that is, after binding.
@@ -246,6 +250,7 @@ Public Partial Class FrmAAE5
             Call Open_Net()
             For Each WRows As DataGridViewRow In DG.SelectedRows
                 PassGo = True
+                Err.Clear()
                 If PassGo = True Then
                     If DatabaseType = 0 Then
                         ' Column 1 holds the customer code. A customer whose code appears in ACC_E
@@ -269,6 +274,7 @@ Public Partial Class FrmAAE5
                         MyDR.Close()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
                 If PassGo = True Then
                     If DatabaseType = 0 Then
                         ' A customer whose code is the CodeR of other ACC_B rows is kept too,
@@ -291,6 +297,7 @@ Public Partial Class FrmAAE5
                         If MyDR.HasRows = True Then PassGo = False
                         MyDR.Close()
                     End If
+                    If Err.Number <> 0 Then PassGo = False
                     If PassGo = True Then
                         Call Data_Delete("ACC_B", " Where [Number] = " & DG.Item(0, WRows.Index).Value)
                         ' The row goes through its bound DataRowView: Mono's Rows.RemoveAt leaves the DataTable as it was.
@@ -327,6 +334,7 @@ Public Partial Class FrmAAE5
         Is_Save(1) = False
         T_NumRec = Val(DG.Item(0, DG.CurrentRow.Index).Value)
         If Users_Check(10) = True Then
+            AddHandler FClient.FormClosed, AddressOf FClient_FormClosed
             FClient.Show(Me)
         Else
             FClient.ShowDialog(Me)
@@ -334,6 +342,9 @@ Public Partial Class FrmAAE5
         If Is_Save(1) = True Then
             Call Flex_Ref()
         End If
+    End Sub
+    Private Sub FClient_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+        If Is_Save(1) = True Then Call Flex_Ref()
     End Sub
 
     Private Sub P05_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles P05.Click
@@ -345,6 +356,7 @@ Public Partial Class FrmAAE5
         Is_Save(1) = False
         New_Edit(1) = True
         If Users_Check(10) = True Then
+            AddHandler FClient.FormClosed, AddressOf FClient_FormClosed
             FClient.Show(Me)
         Else
             FClient.ShowDialog(Me)
@@ -408,6 +420,7 @@ Public Partial Class FrmAAE5
             New_Edit(1) = P04.Enabled
             Is_Save(1) = False
             If Users_Check(10) = True Then
+                AddHandler FClient.FormClosed, AddressOf FClient_FormClosed
                 FClient.Show(Me)
             Else
                 FClient.ShowDialog(Me)
