@@ -10,7 +10,7 @@ Public Class  FrmALA1
     Dim DT As New DataTable
     Dim TSFilter As String
     Private Sub Write_DG()
-        On Error Resume Next
+        On Error GoTo ErrW
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM [ACC_A] Where [Number] = " & Ni
             GDR = GSQLCmd.ExecuteReader : GDR.Read()
@@ -50,6 +50,13 @@ Public Class  FrmALA1
             DG.Item(8, DG.CurrentRow.Index).Value = MyDR.Item("SSelect")
             MyDR.Close()
         End If
+        Exit Sub
+ErrW:
+        Dim WMsg As String = Err.Description
+        If DatabaseType = 0 AndAlso GDR IsNot Nothing AndAlso Not GDR.IsClosed Then GDR.Close()
+        If DatabaseType = 1 AndAlso AccessDR IsNot Nothing AndAlso Not AccessDR.IsClosed Then AccessDR.Close()
+        If DatabaseType = 2 AndAlso MyDR IsNot Nothing AndAlso Not MyDR.IsClosed Then MyDR.Close()
+        MsgBox(WMsg, MsgBoxStyle.Exclamation)
     End Sub
     Private Sub S_Enabled()
         On Error Resume Next
@@ -69,6 +76,7 @@ Public Class  FrmALA1
 
         DG.DataBindings.Clear() : DG.DataMember = ""
         DG.ClearSelection() : DG.DataSource = Nothing : DT.Clear()
+        On Error GoTo ErrQ
 
         If DatabaseType = 0 Then
             GSQLCmd = New SqlCommand("SELECT [Number], [Code], [Name], [SNoName], [Rased], [RMoney], [SRased], [Phone3], [SSelect] FROM ACC_A Where [Code] Like @SCode And [Name] Like @SName And [CodeR] = @CodeR" & TSFilter & " Order By [Code]", GSQLConnection)
@@ -93,6 +101,7 @@ Public Class  FrmALA1
             MyDR = MySQLCmd.ExecuteReader() : DT.Load(MyDR)
             DG.DataSource = DT : MyDR.Close() : S_Enabled()
         End If
+        On Error Resume Next
 
         DG.Columns(1).HeaderText = "رمز الحساب" : DG.Columns(2).HeaderText = "إسم الحساب" : DG.Columns(3).HeaderText = "نوعه"
         DG.Columns(4).HeaderText = "الرصيد" : DG.Columns(5).HeaderText = "العملة" : DG.Columns(6).HeaderText = "نوعه"
@@ -109,6 +118,14 @@ Public Class  FrmALA1
         End If
 
         Me.Cursor = Cursors.Default
+        Exit Sub
+ErrQ:
+        Dim QMsg As String = Err.Description
+        If DatabaseType = 0 AndAlso GDR IsNot Nothing AndAlso Not GDR.IsClosed Then GDR.Close()
+        If DatabaseType = 1 AndAlso AccessDR IsNot Nothing AndAlso Not AccessDR.IsClosed Then AccessDR.Close()
+        If DatabaseType = 2 AndAlso MyDR IsNot Nothing AndAlso Not MyDR.IsClosed Then MyDR.Close()
+        Me.Cursor = Cursors.Default
+        MsgBox(QMsg, MsgBoxStyle.Exclamation)
     End Sub
     Private Sub DG_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles DG.CellFormatting
         DG.DefaultCellStyle.BackColor = Color.Yellow
