@@ -55,7 +55,7 @@ Public Class FrmALA5
             DG(9, DG.CurrentRow.Index).Value = MyDR("KindR")
             MyDR.Close()
         End If
-
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
     End Sub
 
     Private Sub S_Enabled()
@@ -89,6 +89,7 @@ Public Class FrmALA5
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         ElseIf DatabaseType = 1 Then
             AccessCmd = New OleDb.OleDbCommand("SELECT [Number], [Code], [Name], [SNoName], [Rased], [RMoney], [SRased], [Phone3], [SSelect], [KindR] FROM ACC_B Where ([Code] Like '%' & ? & '%' or [Phone1] Like '%' & ? & '%' Or [Phone2] Like '%' & ? & '%' Or [Phone3] Like '%' & ? & '%') And [Name] Like '%' & ? & '%' And [CodeR] = '" & Users_Code13 & "'" & TSFilter & " Order By [Code]", AccessConnection)
@@ -101,6 +102,7 @@ Public Class FrmALA5
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         ElseIf DatabaseType = 2 Then
             MySQLCmd = New MySql.Data.MySqlClient.MySqlCommand("SELECT Number, Code, Name, SNoName, Rased, RMoney, SRased, Phone3, SSelect, KindR FROM ACC_B Where (Code Like CONCAT('%', @SCode, '%') or Phone1 Like CONCAT('%', @SCode, '%') Or Phone2 Like CONCAT('%', @SCode, '%') Or Phone3 Like CONCAT('%', @SCode, '%')) And Name Like CONCAT('%', @SName, '%') And CodeR = '" & Users_Code13 & "'" & TSFilter & " Order By Code", MySQLConnection)
@@ -110,6 +112,7 @@ Public Class FrmALA5
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         End If
         DG.Columns(1).HeaderText = "رمز الزبون"
