@@ -9,7 +9,7 @@ Public Class FrmALE1
     Dim TSFilter As String
 
     Private Sub Write_DG()
-        On Error Resume Next
+        On Error GoTo ErrW
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM [ACC_A] Where [Number] = " & Ni
             GDR = GSQLCmd.ExecuteReader
@@ -50,6 +50,13 @@ Public Class FrmALE1
             DG(8, DG.CurrentRow.Index).Value = MyDR("SSelect")
             MyDR.Close()
         End If
+        Exit Sub
+ErrW:
+        Dim WMsg As String = Err.Description
+        If DatabaseType = 0 AndAlso GDR IsNot Nothing AndAlso Not GDR.IsClosed Then GDR.Close()
+        If DatabaseType = 1 AndAlso AccessDR IsNot Nothing AndAlso Not AccessDR.IsClosed Then AccessDR.Close()
+        If DatabaseType = 2 AndAlso MyDR IsNot Nothing AndAlso Not MyDR.IsClosed Then MyDR.Close()
+        MsgBox(WMsg, MsgBoxStyle.Exclamation)
     End Sub
 
     Private Sub S_Enabled()
@@ -80,6 +87,7 @@ Public Class FrmALE1
         DG.DataSource = Nothing
 
         DT.Clear()
+        On Error GoTo Flex_Err
 
         If DatabaseType = 0 Then
             GSQLCmd = New SqlCommand("SELECT [Number], [Code], [Name], [SNoNameE], [Rased], [RMoney], [SRasedE], [Phone3], [SSelect] FROM ACC_A Where [Code] Like @Code And [Name] Like @Name And [CodeR] = @CodeR" & TSFilter & " Order By [Code]", GSQLConnection)
@@ -112,6 +120,7 @@ Public Class FrmALE1
             MyDR.Close()
             S_Enabled()
         End If
+        On Error Resume Next
 
         DG.Columns(1).HeaderText = "Account Code"
         DG.Columns(2).HeaderText = "Account Name"
@@ -142,6 +151,13 @@ Public Class FrmALE1
             TQty.Text = "Accounts Total : 0"
         End If
         Cursor = Cursors.Default
+        Exit Sub
+Flex_Err:
+        Cursor = Cursors.Default
+        If DatabaseType = 0 AndAlso GDR IsNot Nothing Then GDR.Close()
+        If DatabaseType = 1 AndAlso AccessDR IsNot Nothing Then AccessDR.Close()
+        If DatabaseType = 2 AndAlso MyDR IsNot Nothing Then MyDR.Close()
+        MsgBox(Err.Description, MsgBoxStyle.Critical)
     End Sub
 
     Private Sub DG_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles DG.CellFormatting
