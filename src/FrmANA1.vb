@@ -124,6 +124,7 @@ Public Class FrmANA1
             If Not MyDR.HasRows Then Ok = True Else If MyDR("Number") = NumRec Then Ok = True Else If MyDR("Number") <> NumRec Then Ok = False
             MyDR.Close()
         End If
+        If Err.Number <> 0 Then Ok = False
     End Sub
     '---------------------------------------------------------
     Private Sub S_Save()
@@ -139,12 +140,19 @@ Public Class FrmANA1
         Else
             Call Is_Older()
             If Ok = True Then
+                Err.Clear()
                 ' A new account first gets an empty row and its number. The update below matches
                 ' on [Number], so it must come after this.
                 If NumRec = 0 Then NumRec = Add_Rec_Empty(10, "ACC_A")
                 ' CodeR, NameR and UserName are written without SqlText. LastDate is stored in
                 ' S_Date format.
                 Call Data_UpDate("ACC_A", "[Mos] = 4, [Code] = '" & SqlText(SCode.Text) & "', [Name] = '" & SqlText(SName.Text) & "', [CodeR] = '" & Users_Code13 & "', [NameR] = '" & Users_Name13 & "', [Note] = '" & SqlText(Note.Text) & "', [Phone1] = '" & SqlText(Phone1.Text) & "', [Phone2] = '" & SqlText(Phone2.Text) & "', [Phone3] = '" & SqlText(Phone3.Text) & "', [Fax] = '" & SqlText(Fax.Text) & "', [EMail] = '" & SqlText(EMail.Text) & "', [Addr1] = '" & SqlText(Addr1.Text) & "', [Addr2] = '" & SqlText(Addr2.Text) & "', [Addr3] = '" & SqlText(Addr3.Text) & "', [Addr4] = '" & SqlText(Addr4.Text) & "', [Addr5] = '" & SqlText(Addr5.Text) & "', [Addr6] = '" & SqlText(Addr6.Text) & "', [Tools] = " & Change_To_String(False) & ", [UserName] = '" & Users_UserName & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+                If Err.Number <> 0 Then
+                    MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
+                    Ok = False
+                    Call Close_Net()
+                    Exit Sub
+                End If
                 Is_Save(0) = True
                 ' Runs only for an account that already had a code, and only when its code or name
                 ' changed.
