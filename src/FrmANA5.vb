@@ -101,7 +101,7 @@ Public Class FrmANA5
     ''' <summary>
     ''' Sets Ok to True when no customer has this code or when the one that has it is this record.
     ''' Sets it to False when another record has it. Only the first matching row is read. On an
-    ''' error, Ok keeps its earlier value.
+    ''' error, Ok is False.
     ''' </summary>
     Private Sub Is_Older()
         On Error Resume Next
@@ -148,6 +148,7 @@ Public Class FrmANA5
             End If
             MyDR.Close()
         End If
+        If Err.Number <> 0 Then Ok = False
     End Sub
     Private Sub S_Save()
         On Error Resume Next
@@ -170,6 +171,7 @@ Public Class FrmANA5
             If Ok Then
                 ' A new card first gets an empty row so the update below can find it by Number.
                 ' NumRec then stays set, so saving again updates the same row.
+                Err.Clear()
                 If NumRec = 0 Then NumRec = Add_Rec_Empty(19, "ACC_B")
                 ' KindR goes through Val, so "12.5%" is stored as 12.5, and empty or non-numeric
                 ' text is stored as 0.
@@ -194,6 +196,12 @@ Public Class FrmANA5
                 "[SP] = " & Change_To_String(False) & ", " & _
                 "[UserName] = '" & Users_UserName & "', " & _
                 "[LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+                If Err.Number <> 0 Then
+                    MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
+                    Ok = False
+                    Close_Net()
+                    Exit Sub
+                End If
                 Is_Save(1) = True
                 ' Related rows are rewritten only for a customer that was loaded with a code and
                 ' whose code or name has changed. A new card has LCode empty and skips this. Rows
