@@ -118,6 +118,7 @@ Public Class FrmANE5
             End If
             MyDR.Close() : MySQLCmd.Parameters.Clear()
         End If
+        If Err.Number <> 0 Then Ok = False
     End Sub
     ''' <summary>
     ''' Order matters here. A blank code is generated before the duplicate check, a blank name stops
@@ -136,6 +137,7 @@ Public Class FrmANE5
         Else
             Is_Older()
             If Ok Then
+                Err.Clear()
                 If NumRec = 0 Then
                     NumRec = Add_Rec_Empty(19, "ACC_B")
                 End If
@@ -151,6 +153,7 @@ Public Class FrmANE5
                             "[Addr6] = '" + Quote_Text(Addr6.Text) + "', [SP] = " & Change_To_String(False) + ", " + _
                             "[UserName] = '" + Quote_Text(Users_UserName) + "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", _
                             " Where [Number] = " & NumRec)
+                If Err.Number <> 0 Then Ok = False : MsgBox(Err.Description, MsgBoxStyle.Critical, STitle) : GoTo SaveDone
 
                 Is_Save(1) = True
 
@@ -179,6 +182,7 @@ Public Class FrmANE5
             End If
         End If
         ' Pairs with Open_Net at the top. There is no early exit, so every path reaches it.
+SaveDone:
         Close_Net()
     End Sub
     ''' <summary>
