@@ -191,12 +191,14 @@ Public Class FrmBAA1
         DG.ClearSelection()
         DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If DatabaseType = 0 Then
             ' Number must stay the first column: the delete, edit and mark handlers read it as
             ' DG.Item(0). GSearch(1) keeps the same filter and order for use outside this form.
             GSQLCmd = New SqlCommand("SELECT [Number], " & STable & " FROM Stock_A" & SWhere & TSFilter & " Order By [SGroup], [Code]", GSQLConnection)
             GSearch(1) = "SELECT [Number] FROM Stock_A" & SWhere & TSFilter & " Order By [SGroup], [Code]"
             GDR = GSQLCmd.ExecuteReader()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
@@ -205,6 +207,7 @@ Public Class FrmBAA1
             AccessCmd = New OleDbCommand("SELECT [Number], " & STable & " FROM Stock_A" & SWhere & TSFilter & " Order By [SGroup], [Code]", AccessConnection)
             GSearch(1) = "SELECT [Number] FROM Stock_A" & SWhere & TSFilter & " Order By [SGroup], [Code]"
             AccessDR = AccessCmd.ExecuteReader()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
@@ -213,6 +216,7 @@ Public Class FrmBAA1
             MySQLCmd = New MySqlCommand("SELECT Number, " & STable & " FROM Stock_A" & SWhere & TSFilter & " Order By SGroup, Code", MySQLConnection)
             GSearch(1) = "SELECT Number FROM Stock_A" & SWhere & TSFilter & " Order By SGroup, Code"
             MyDR = MySQLCmd.ExecuteReader()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
@@ -283,6 +287,7 @@ Public Class FrmBAA1
                 ' Reset for each row. An item whose Code appears in Stock_G is kept and the
                 ' message is shown instead.
                 PassGo = True
+                Err.Clear()
                 If PassGo = True Then
                     If DatabaseType = 0 Then
                         ' Column 1 is used as the item code here and in the Stock_D delete below.
@@ -304,6 +309,7 @@ Public Class FrmBAA1
                         If MyDR.HasRows Then PassGo = False
                         MyDR.Close()
                     End If
+                    If Err.Number <> 0 Then PassGo = False
                 End If
                 If PassGo = True Then
                     Data_Delete("Stock_A", " Where [Number] = " & DG.Item(0, Row.Index).Value)
