@@ -167,11 +167,13 @@ Public Class FrmBAE1
         DG.ClearSelection()
         DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If DatabaseType = 0 Then
             SQLQ = "SELECT [Number], " & STable & " FROM Stock_A" & SWhere & TSFilter & " Order By [SGroup], [Code]"
             GSQLCmd = New SqlCommand(SQLQ, GSQLConnection)
             GSearch(1) = "SELECT [Number] FROM Stock_A" & SWhere & TSFilter & " Order By [SGroup], [Code]"
             GDR = GSQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
@@ -181,6 +183,7 @@ Public Class FrmBAE1
             AccessCmd = New OleDbCommand(SQLQ, AccessConnection)
             GSearch(1) = "SELECT [Number] FROM Stock_A" & SWhere & TSFilter & " Order By [SGroup], [Code]"
             AccessDR = AccessCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
@@ -190,6 +193,7 @@ Public Class FrmBAE1
             MySQLCmd = New MySqlCommand(SQLQ, MySQLConnection)
             GSearch(1) = "SELECT Number FROM Stock_A" & SWhere & TSFilter & " Order By SGroup, Code"
             MyDR = MySQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
@@ -263,6 +267,7 @@ Public Class FrmBAE1
             Dim row As DataGridViewRow
             For Each row In DG.SelectedRows
                 PassGo = True
+                Err.Clear()
                 If PassGo = True Then
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = "SELECT * FROM Stock_G Where [Code] = '" & Sql_Text(DG.Item(1, row.Index).Value & "") & "'"
@@ -283,6 +288,7 @@ Public Class FrmBAE1
                         If MyDR.HasRows Then PassGo = False
                         MyDR.Close()
                     End If
+                    If Err.Number <> 0 Then PassGo = False
                 End If
                 If PassGo = True Then
                     Data_Delete("Stock_A", " Where [Number] = " & DG.Item(0, row.Index).Value)
