@@ -72,6 +72,7 @@ Public Class FrmBLA1
         DG.ClearSelection()
         DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If SGroup.Text <> "" Then
             S1 = " And SGroup = '" & SqlText(SGroup.Text) & "'"
         Else
@@ -81,6 +82,7 @@ Public Class FrmBLA1
             GSQLCmd = New SqlCommand("SELECT [Number], [Code], [NameA], [SGroup], [NameE], Round([" & US & "NumNow1], " & Users_Digits & ") AS Exp1, Round([" & US & "NumNow2], " & Users_Digits & ") AS Exp2, [NoPec], SSelect FROM Stock_A Where [Code] Like '%" & SqlText(SCode.Text) & "%' And ([NameA] Like '%" & SqlText(NameA.Text) & "%' Or [NameE] Like '%" & SqlText(NameA.Text) & "%') And [Quality] Like '%" & SqlText(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]", GSQLConnection)
             GSearch(1) = "SELECT [Number] FROM Stock_A Where [Code] Like '%" & SqlText(SCode.Text) & "%' And ([NameA] Like '%" & SqlText(NameA.Text) & "%' Or [NameE] Like '%" & SqlText(NameA.Text) & "%') And [Quality] Like '%" & SqlText(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]"
             GDR = GSQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
@@ -88,6 +90,7 @@ Public Class FrmBLA1
         ElseIf DatabaseType = 1 Then
             AccessCmd = New OleDbCommand("SELECT [Number], [Code], [NameA], [SGroup], [NameE], Round([" & US & "NumNow1], " & Users_Digits & ") AS Exp1, Round([" & US & "NumNow2], " & Users_Digits & ") AS Exp2, [NoPec], SSelect FROM Stock_A Where [Code] Like '%" & SqlText(SCode.Text) & "%' And ([NameA] Like '%" & SqlText(NameA.Text) & "%' Or [NameE] Like '%" & SqlText(NameA.Text) & "%') And [Quality] Like '%" & SqlText(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]", AccessConnection)
             AccessDR = AccessCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(AccessDR)
             GSearch(1) = "SELECT [Number] FROM Stock_A Where [Code] Like '%" & SqlText(SCode.Text) & "%' And ([NameA] Like '%" & SqlText(NameA.Text) & "%' Or [NameE] Like '%" & SqlText(NameA.Text) & "%') And [Quality] Like '%" & SqlText(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]"
             DG.DataSource = DT
@@ -97,6 +100,7 @@ Public Class FrmBLA1
             MySQLCmd = New MySql.Data.MySqlClient.MySqlCommand("SELECT Number, Code, NameA, SGroup, NameE, Round(" & US & "NumNow1, " & Users_Digits & ") AS Exp1, Round(" & US & "NumNow2, " & Users_Digits & ") AS Exp2, NoPec, SSelect FROM Stock_A Where Code Like '%" & SqlText(SCode.Text) & "%' And (NameA Like '%" & SqlText(NameA.Text) & "%' Or NameE Like '%" & SqlText(NameA.Text) & "%') And Quality Like '%" & SqlText(Quality.Text) & "%'" & S1 & TSFilter & " Order By Code", MySQLConnection)
             GSearch(1) = "SELECT Number FROM Stock_A Where Code Like '%" & SqlText(SCode.Text) & "%' And (NameA Like '%" & SqlText(NameA.Text) & "%' Or NameE Like '%" & SqlText(NameA.Text) & "%') And Quality Like '%" & SqlText(Quality.Text) & "%'" & S1 & TSFilter & " Order By Code"
             MyDR = MySQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
