@@ -71,11 +71,13 @@ Public Class FrmBLE1
         DG.ClearSelection()
         DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If SGroup.Text <> "" Then S1 = " And SGroup = '" & Esc(SGroup.Text) & "'" Else S1 = ""
         If DatabaseType = 0 Then
             GSQLCmd = New SqlCommand("SELECT [Number], [Code], [NameA], [SGroup], [NameE], Round([" & US & "NumNow1], " & Users_Digits & ") AS Exp1, Round([" & US & "NumNow2], " & Users_Digits & ") AS Exp2, NoPecE , SSelect FROM Stock_A Where [Code] Like '%" & Esc(SCode.Text) & "%' And ([NameA] Like '%" & Esc(NameA.Text) & "%' Or [NameE] Like '%" & Esc(NameA.Text) & "%') And [Quality] Like '%" & Esc(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]", GSQLConnection)
             GSearch(1) = "SELECT [Number] FROM Stock_A Where [Code] Like '%" & Esc(SCode.Text) & "%' And ([NameA] Like '%" & Esc(NameA.Text) & "%' Or [NameE] Like '%" & Esc(NameA.Text) & "%') And [Quality] Like '%" & Esc(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]"
             GDR = GSQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
@@ -84,6 +86,7 @@ Public Class FrmBLE1
             AccessCmd = New OleDbCommand("SELECT [Number], [Code], [NameA], [SGroup], [NameE], Round([" & US & "NumNow1], " & Users_Digits & ") AS Exp1, Round([" & US & "NumNow2], " & Users_Digits & ") AS Exp2, NoPecE , SSelect FROM Stock_A Where [Code] Like '%" & Esc(SCode.Text) & "%' And ([NameA] Like '%" & Esc(NameA.Text) & "%' Or [NameE] Like '%" & Esc(NameA.Text) & "%') And [Quality] Like '%" & Esc(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]", AccessConnection)
             GSearch(1) = "SELECT [Number] FROM Stock_A Where [Code] Like '%" & Esc(SCode.Text) & "%' And ([NameA] Like '%" & Esc(NameA.Text) & "%' Or [NameE] Like '%" & Esc(NameA.Text) & "%') And [Quality] Like '%" & Esc(Quality.Text) & "%'" & S1 & TSFilter & " Order By [Code]"
             AccessDR = AccessCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
@@ -92,6 +95,7 @@ Public Class FrmBLE1
             MySQLCmd = New MySqlCommand("SELECT Number, Code, NameA, SGroup, NameE, Round(" & US & "NumNow1, " & Users_Digits & ") AS Exp1, Round(" & US & "NumNow2, " & Users_Digits & ") AS Exp2, NoPecE,SSelect FROM Stock_A Where Code Like '%" & Esc(SCode.Text) & "%' And (NameA Like '%" & Esc(NameA.Text) & "%' Or NameE Like '%" & Esc(NameA.Text) & "%') And Quality Like '%" & Esc(Quality.Text) & "%'" & S1 & TSFilter & " Order By Code", MySQLConnection)
             GSearch(1) = "SELECT Number FROM Stock_A Where Code Like '%" & Esc(SCode.Text) & "%' And (NameA Like '%" & Esc(NameA.Text) & "%' Or NameE Like '%" & Esc(NameA.Text) & "%') And Quality Like '%" & Esc(Quality.Text) & "%'" & S1 & TSFilter & " Order By Code"
             MyDR = MySQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
