@@ -103,6 +103,7 @@ Public Class FrmCAA7
             Dim V As DataGridViewRow
             For Each V In DG.SelectedRows
                 PassGo = True
+                Err.Clear()
                 If PassGo Then
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = "SELECT * FROM Stock_A Where [Mensure] = @Mensure"
@@ -132,6 +133,7 @@ Public Class FrmCAA7
                         MySQLCmd.Parameters.Clear()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
                 ' Stock_G is queried only when Stock_A had no match.
                 If PassGo Then
                     If DatabaseType = 0 Then
@@ -160,6 +162,7 @@ Public Class FrmCAA7
                         MySQLCmd.Parameters.Clear()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
                 If PassGo Then
                     ' The row is deleted by Number from hidden column 0, although the stock check
                     ' used the name.
