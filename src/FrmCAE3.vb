@@ -151,6 +151,7 @@ Public Class FrmCAE3
             ' deleted.
             For Each T1 As DataGridViewRow In DG.SelectedRows
                 PassGo = True
+                Err.Clear()
                 If PassGo = True Then
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = "SELECT * FROM Stock_A Where [GCode] = @GCode"
@@ -213,6 +214,7 @@ Public Class FrmCAE3
                         MySQLCmd.Parameters.Clear()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
                 If PassGo = True Then
                     Call Data_Delete("Stock_W", " Where [Number] = " & DG.Item(0, T1.Index).Value)
                     CType(T1.DataBoundItem, DataRowView).Delete()
