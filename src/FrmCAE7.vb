@@ -93,6 +93,7 @@ Public Class FrmCAE7
             For Each item As DataGridViewRow In DG.SelectedRows
                 ' Reset for every row so that a blocked row does not block the next one.
                 PassGo = True
+                Err.Clear()
                 If PassGo Then
                     If DatabaseType = 0 Then
                         GSQLCmd.Parameters.Clear()
@@ -121,6 +122,7 @@ Public Class FrmCAE7
                         MyDR.Close() : MySQLCmd.Parameters.Clear()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
                 ' Stock_G is queried only when Stock_A has no matching item.
                 If PassGo Then
                     If DatabaseType = 0 Then
@@ -146,6 +148,7 @@ Public Class FrmCAE7
                         MyDR.Close() : MySQLCmd.Parameters.Clear()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
                 If PassGo Then
                     ' Number (hidden column 0) identifies the row to delete. Val gives 0 for an
                     ' empty or non-numeric cell.
