@@ -394,6 +394,8 @@ Public Class FrmCNE2
     End Sub
     Private Sub Read_Card(ByVal Change As Boolean)
         On Error Resume Next
+        Array.Clear(CheckList, 0, CheckList.Length)
+        Array.Clear(ChkEmpList, 0, ChkEmpList.Length)
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM [Users] Where [Number] = " & NumRec
             GDR = GSQLCmd.ExecuteReader
@@ -481,6 +483,7 @@ Public Class FrmCNE2
         Checks()
     End Sub
     Private Sub Users_List_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Users_List.SelectedIndexChanged
+        If Users_List.SelectedIndex < 0 Then Exit Sub
         List_Id.SelectedIndex = Users_List.SelectedIndex
         NumRec = CType(List_Id.Items(List_Id.SelectedIndex), Long)
         Call Read_Card(True)
