@@ -9,7 +9,7 @@ Public Class FrmCNE3
         ' stays blank with the next suggested code.
         SCode.Text = "" : SName.Text = "" : UserName.Text = "" : LUserName = "" : LCode = "" : LName = "" : FileName = ""
         SCode.Text = Read_SCode_Stock("Stock_W")
-        Picx1.ImageLocation = "" : Picx1.Refresh()
+        Picx1.ImageLocation = "" : Picx1.Refresh() : LColor.BackColor = Color.White
         Me.Text = "Category Card / New"
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM Stock_W Where [Number] = " & NumRec : GDR = GSQLCmd.ExecuteReader() : GDR.Read()
@@ -64,7 +64,7 @@ Public Class FrmCNE3
     End Function
 
     ''' <summary>
-    ''' Sets Ok to True when no row has this code or name, or when the first row returned is this
+    ''' Sets Ok to True when no row has this code or name, or when every row returned is this
     ''' record. For a new card NumRec is 0, so any match sets Ok to False.
     ''' </summary>
     Private Sub Is_Older()
@@ -75,11 +75,10 @@ Public Class FrmCNE3
             If Not GDR.HasRows Then
                 Ok = True
             Else
-                If GDR.Item("Number") = NumRec Then
-                    Ok = True
-                ElseIf GDR.Item("Number") <> NumRec Then
-                    Ok = False
-                End If
+                Ok = True
+                Do
+                    If GDR.Item("Number") <> NumRec Then Ok = False
+                Loop While GDR.Read()
             End If : GDR.Close()
         ElseIf DatabaseType = 1 Then
             AccessCmd.CommandText = "Select [Number] From [Stock_W] Where [Code] = '" & Sql_Text(SCode.Text) & "' Or [Name] = '" & Sql_Text(SName.Text) & "'"
@@ -87,11 +86,10 @@ Public Class FrmCNE3
             If Not AccessDR.HasRows Then
                 Ok = True
             Else
-                If AccessDR.Item("Number") = NumRec Then
-                    Ok = True
-                ElseIf AccessDR.Item("Number") <> NumRec Then
-                    Ok = False
-                End If
+                Ok = True
+                Do
+                    If AccessDR.Item("Number") <> NumRec Then Ok = False
+                Loop While AccessDR.Read()
             End If : AccessDR.Close()
         ElseIf DatabaseType = 2 Then
             MySQLCmd.CommandText = "Select Number From Stock_W Where Code = '" & Sql_Text(SCode.Text) & "' Or Name = '" & Sql_Text(SName.Text) & "'"
@@ -99,11 +97,10 @@ Public Class FrmCNE3
             If Not MyDR.HasRows Then
                 Ok = True
             Else
-                If MyDR.Item("Number") = NumRec Then
-                    Ok = True
-                ElseIf MyDR.Item("Number") <> NumRec Then
-                    Ok = False
-                End If
+                Ok = True
+                Do
+                    If MyDR.Item("Number") <> NumRec Then Ok = False
+                Loop While MyDR.Read()
             End If : MyDR.Close()
         End If
     End Sub
@@ -121,8 +118,12 @@ Public Class FrmCNE3
             Is_Older()
             If Ok = True Then
                 ' A new card first gets an empty row, and the UPDATE below then fills it in.
+                Err.Clear()
                 If NumRec = 0 Then NumRec = Add_Rec_Empty(17, "Stock_W")
                 Data_UpDate("Stock_W", "[Code] = '" & Sql_Text(SCode.Text) & "', [Name] = '" & Sql_Text(SName.Text) & "', [Note] = '" & Sql_Text(FileName) & "', [UserName] = '" & Sql_Text(UserName.Text) & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+                If Err.Number <> 0 Then
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle) : Ok = False : Close_Net() : Exit Sub
+                End If
                 ' Renames are pushed to related tables only for a record that was loaded or saved
                 ' before (LCode not empty). Rows are matched by the old name, so this must run
                 ' before LName is overwritten below.
