@@ -91,11 +91,17 @@ Public Class FrmCNE5
             Ok = False
         Else
             '-------------------------------------------------------------
+            Err.Clear()
             If NumRec = 0 Then NumRec = Add_Rec_Empty(18, "ACC_X")
             '-------
-            Data_UpDate("ACC_X", "[Note] = '" & Note.Text.Replace("'", "''") & "'" & ", [UserName] = '" & UserName.Text.Replace("'", "''") & "'" & ", [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+            If Err.Number = 0 Then Data_UpDate("ACC_X", "[Note] = '" & If(DatabaseType = 2, Note.Text.Replace("\", "\\"), Note.Text).Replace("'", "''") & "'" & ", [UserName] = '" & If(DatabaseType = 2, UserName.Text.Replace("\", "\\"), UserName.Text).Replace("'", "''") & "'" & ", [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
             '-------
-            Is_Save(6) = True
+            If Err.Number <> 0 Then
+                MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
+                Ok = False
+            Else
+                Is_Save(6) = True
+            End If
             UserName.Focus()
         End If
 
