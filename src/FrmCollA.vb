@@ -204,7 +204,7 @@ Public Class FrmCollA
                 F_SolOther = Val(DS.Tables("Stock_F").Rows(i).Item("SolOther").ToString)
                 ' Formatting both sides with R_Date compares dates only, ignoring time parts. FPay
                 ' is hidden and this file never sets it, so it holds its designer value.
-                If Format(CDate(DS.Tables("Stock_F").Rows(i).Item("LastDate").ToString), R_Date) = Format(FPay.Value, R_Date) Then
+                If Format(CDate(DS.Tables("Stock_F").Rows(i).Item("FPay").ToString), R_Date) = Format(FPay.Value, R_Date) Then
                     F_PayTime = Val(DS.Tables("Stock_F").Rows(i).Item("PayTime").ToString)
                 Else
                     F_PayTime = 1
