@@ -12,7 +12,7 @@ Public Class FrmCollE
         Collecting = False
         Dim Record_Info, Rec_CodeB, Rec_Num As String, J, l As Integer
 
-        Record_Info = " Where [CodeInv] = " & CodeInv & " And [Number] <> " & DS.Tables("Stock_F").Rows(i)("Number").ToString & " And [Money] = '" & DS.Tables("Stock_F").Rows(i)("Money").ToString & "' And [SolM] = " & DS.Tables("Stock_F").Rows(i)("SolM").ToString & " And [Code] = '" & DS.Tables("Stock_F").Rows(i)("Code").ToString & "' And [TPay] = '" & DS.Tables("Stock_F").Rows(i)("TPay").ToString & "' And [SalesMan] = '" & DS.Tables("Stock_F").Rows(i)("SalesMan").ToString & "' And [PayE] ='" & DS.Tables("Stock_F").Rows(i)("PayE").ToString & "'"
+        Record_Info = " Where [CodeInv] = " & CodeInv & " And [Number] <> " & DS.Tables("Stock_F").Rows(i)("Number").ToString & " And [Money] = '" & DS.Tables("Stock_F").Rows(i)("Money").ToString & "' And [SolM] = " & DS.Tables("Stock_F").Rows(i)("SolM").ToString & " And [Code] = '" & Replace(DS.Tables("Stock_F").Rows(i)("Code").ToString, "'", "''") & "' And [TPay] = '" & DS.Tables("Stock_F").Rows(i)("TPay").ToString & "' And [SalesMan] = '" & Replace(DS.Tables("Stock_F").Rows(i)("SalesMan").ToString, "'", "''") & "' And [PayE] ='" & DS.Tables("Stock_F").Rows(i)("PayE").ToString & "'"
         If DatabaseType = SQLServer Then
             Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [Stock_F]" & Record_Info & " And [Date] = '" & Format(CType(DS.Tables("Stock_F").Rows(i)("Date").ToString, Date), R_Date) & "' And [SP] = '" & CBool(DS.Tables("Stock_F").Rows(i)("SP").ToString) & "' And [Send] = '" & CBool(DS.Tables("Stock_F").Rows(i)("Send").ToString) & "' Order By [Date], [NumB]", GSQLConnection)
             Adapt.Fill(DS1, "Stock_F")
@@ -137,7 +137,7 @@ Public Class FrmCollE
                 F_Payment = Val(DS.Tables("Stock_F").Rows(I)("Payment").ToString)
                 F_SolOther = Val(DS.Tables("Stock_F").Rows(I)("SolOther").ToString)
 
-                If Format(CType(DS.Tables("Stock_F").Rows(I)("LastDate").ToString, Date), R_Date) = Format(FPay.Value, R_Date) Then
+                If Format(CType(DS.Tables("Stock_F").Rows(I)("FPay").ToString, Date), R_Date) = Format(FPay.Value, R_Date) Then
                     F_PayTime = Val(DS.Tables("Stock_F").Rows(I)("PayTime").ToString)
                 Else
                     F_PayTime = 1
