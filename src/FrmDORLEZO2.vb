@@ -417,6 +417,8 @@ Public Class FrmDORLEZO2
 
     Private Sub Read_Card(ByVal Change As Boolean)
         On Error Resume Next
+        Array.Clear(CheckList, 0, CheckList.Length)
+        Array.Clear(ChkEmpList, 0, ChkEmpList.Length)
         If DatabaseType = ServerType.DataSQL Then
 
             GSQLCmd.CommandText = "SELECT * FROM [Users] Where [Number] = " & NumRec
@@ -507,6 +509,7 @@ Public Class FrmDORLEZO2
     End Sub
 
     Private Sub Users_List_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Users_List.SelectedIndexChanged
+        If Users_List.SelectedIndex < 0 Then Exit Sub
         List_Id.SelectedIndex = Users_List.SelectedIndex
         NumRec = List_Id.Items(List_Id.SelectedIndex)
         Call Read_Card(True)
