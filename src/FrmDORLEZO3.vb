@@ -25,6 +25,7 @@ Public Class FrmDORLEZO3
         SCode.Text = Read_SCode_Stock("Stock_W")
         Picx1.ImageLocation = ""
         Picx1.Refresh()
+        LColor.BackColor = Color.White
         Me.Text = "بطاقة المجموعة / جديد"
         '=========================================
         If DatabaseType = 0 Then
@@ -106,7 +107,7 @@ Public Class FrmDORLEZO3
     End Function
 
     ''' <summary>
-    ''' Sets Ok to True when no group has this code or name, or when the row found is the one being
+    ''' Sets Ok to True when no group has this code or name, or when every row found is the one being
     ''' edited. Saving an unchanged group again is therefore not treated as a duplicate.
     ''' </summary>
     Private Sub Is_Older()
@@ -118,11 +119,10 @@ Public Class FrmDORLEZO3
             If GDR.HasRows = False Then
                 Ok = True
             Else
-                If GDR("Number") = NumRec Then
-                    Ok = True
-                ElseIf GDR("Number") <> NumRec Then
-                    Ok = False
-                End If
+                Ok = True
+                Do
+                    If GDR("Number") <> NumRec Then Ok = False
+                Loop While GDR.Read()
             End If
             GDR.Close()
         ElseIf DatabaseType = 1 Then
@@ -132,11 +132,10 @@ Public Class FrmDORLEZO3
             If AccessDR.HasRows = False Then
                 Ok = True
             Else
-                If AccessDR("Number") = NumRec Then
-                    Ok = True
-                ElseIf AccessDR("Number") <> NumRec Then
-                    Ok = False
-                End If
+                Ok = True
+                Do
+                    If AccessDR("Number") <> NumRec Then Ok = False
+                Loop While AccessDR.Read()
             End If
             AccessDR.Close()
         ElseIf DatabaseType = 2 Then
@@ -147,11 +146,10 @@ Public Class FrmDORLEZO3
             If MyDR.HasRows = False Then
                 Ok = True
             Else
-                If MyDR("Number") = NumRec Then
-                    Ok = True
-                ElseIf MyDR("Number") <> NumRec Then
-                    Ok = False
-                End If
+                Ok = True
+                Do
+                    If MyDR("Number") <> NumRec Then Ok = False
+                Loop While MyDR.Read()
             End If
             MyDR.Close()
         End If
@@ -176,8 +174,12 @@ Public Class FrmDORLEZO3
             If Ok = True Then
                 ' A new group first gets an empty row. The update below then fills the row with
                 ' the returned number.
+                Err.Clear()
                 If NumRec = 0 Then NumRec = Add_Rec_Empty(17, "Stock_W")
                 Data_UpDate("Stock_W", "[Code] = '" & SqlStr(SCode.Text) & "', [Name] = '" & SqlStr(SName.Text) & "', [Note] = '" & SqlStr(FileName) & "', [UserName] = '" & SqlStr(UserName.Text) & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+                If Err.Number <> 0 Then
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle) : Ok = False : Close_Net() : Exit Sub
+                End If
                 '=============================================================
                 If LCode <> "" And (LCode <> SCode.Text Or LName <> SName.Text Or LUserName <> UserName.Text) Then
                     Data_UpDate("Stock_A", "[SGroup] = '" & SqlStr(SName.Text) & "', [Place] = '" & SqlStr(UserName.Text) & "'", " Where [SGroup] = '" & SqlStr(LName) & "'")
