@@ -83,10 +83,18 @@ Public Class FrmDORLEZO5
         End If
 
         ' An empty row is added first so the update below can find it by Number.
+        Err.Clear()
         If NumRec = 0 Then NumRec = Add_Rec_Empty(18, "ACC_X")
 
         ' Quotes are doubled because typing them is blocked but pasted text can still hold them.
-        Data_UpDate("ACC_X", "[Note] = '" & Replace(Note.Text, "'", "''") & "', [UserName] = '" & Replace(UserName.Text, "'", "''") & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+        ' MySQL also reads a backslash as an escape, so it is doubled there.
+        Data_UpDate("ACC_X", "[Note] = '" & Replace(If(DatabaseType = 2, Note.Text.Replace("\", "\\"), Note.Text), "'", "''") & "', [UserName] = '" & Replace(If(DatabaseType = 2, UserName.Text.Replace("\", "\\"), UserName.Text), "'", "''") & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description, vbCritical, STitle)
+            Ok = False
+            GoTo _Err
+        End If
 
         Is_Save(6) = True
 
