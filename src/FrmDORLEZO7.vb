@@ -9,6 +9,7 @@ Public Class FrmDORLEZO7
         On Error Resume Next
 
         Ras.Text = ""
+        LRas = ""
         Me.Text = "بطاقة القسم / جديد"
 
         If DatabaseType = 0 Then
