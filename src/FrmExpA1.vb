@@ -102,9 +102,13 @@ Public Class FrmExpA1
     End Sub
 
     Private Sub Add_To_Data(ByVal NumRec As Integer, ByVal S As String, ByVal Y As Integer)
-        On Error Resume Next
+        On Error GoTo 0
 
         If NumRec = 0 Then Exit Sub
+        Dim tRow As DataRow = tDS.Tables(S).Rows(Y)
+        For Each tCol As DataColumn In tDS.Tables(S).Columns
+            If tCol.DataType Is GetType(String) AndAlso Not tCol.ReadOnly AndAlso Not IsDBNull(tRow(tCol)) Then tRow(tCol) = tRow(tCol).ToString.Replace("'", "''")
+        Next
 
         Select Case S
             Case "ACC_A"
@@ -293,7 +297,9 @@ Public Class FrmExpA1
     End Sub
 
     Private Sub CmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOk.Click
-        On Error Resume Next
+        Dim ExportFailed As Boolean = False
+        Dim ExportError As String = ""
+        On Error GoTo ExportFail
 
         If MsgBox(LMessage(36), vbYesNo + vbQuestion, STitle) = vbYes Then
 
@@ -318,7 +324,7 @@ Public Class FrmExpA1
                 MdlConnection.tAccessConnection = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:DataBase Password=YOUR_DATABASE_PASSWORD;Data Source=" & MdlConnection.DataName & ";")
                 MdlConnection.tAccessConnection.Open()
             ElseIf tDatabaseType = 2 Then
-                MdlConnection.tMySQLConnection.ConnectionString = tSrvrConnectionString & _
+                MdlConnection.tMySQLConnection.ConnectionString = MdlConnection.SrvrConnectionString & _
                     "Database=" & MdlConnection.DataName & ";"
                 MdlConnection.tMySQLConnection.Open()
             End If
@@ -352,7 +358,7 @@ Public Class FrmExpA1
 
                 For I = 0 To tDS.Tables("ACC_A").Rows.Count - 1
 
-                    Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = '" & tDS.Tables("ACC_A").Rows(I).Item("Code").ToString & "'", "ACC_A", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = @P0", "ACC_A", DS, tDS.Tables("ACC_A").Rows(I).Item("Code").ToString)
 
                     If DS.Tables("ACC_A").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(10, "ACC_A")
@@ -382,7 +388,7 @@ Public Class FrmExpA1
                 Bar1.Maximum = tDS.Tables("ACC_B").Rows.Count
                 Bar1.Value = 0
                 For J = 0 To tDS.Tables("ACC_B").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = '" & tDS.Tables("ACC_B").Rows(J).Item("Code").ToString & "'", "ACC_B", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = @P0", "ACC_B", DS, tDS.Tables("ACC_B").Rows(J).Item("Code").ToString)
                     If DS.Tables("ACC_B").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(19, "ACC_B")
                     ElseIf CDate(tDS.Tables("ACC_B").Rows(J).Item("LastDate").ToString) >= CDate(DS.Tables("ACC_B").Rows(0).Item("LastDate").ToString) Then
@@ -408,7 +414,7 @@ Public Class FrmExpA1
                 Bar1.Maximum = tDS.Tables("ACC_X").Rows.Count
                 Bar1.Value = 0
                 For X = 0 To tDS.Tables("ACC_X").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = '" & tDS.Tables("ACC_X").Rows(X).Item("UserName").ToString & "'", "ACC_X", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = @P0", "ACC_X", DS, tDS.Tables("ACC_X").Rows(X).Item("UserName").ToString)
                     If DS.Tables("ACC_X").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(18, "ACC_X")
                     ElseIf CDate(tDS.Tables("ACC_X").Rows(X).Item("LastDate").ToString) >= CDate(DS.Tables("ACC_X").Rows(0).Item("LastDate").ToString) Then
@@ -430,7 +436,7 @@ Public Class FrmExpA1
                 Bar1.Maximum = tDS.Tables("ACC_Z").Rows.Count
                 Bar1.Value = 0
                 For Z = 0 To tDS.Tables("ACC_Z").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = '" & tDS.Tables("ACC_Z").Rows(Z).Item("Ras").ToString & "'", "ACC_Z", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = @P0", "ACC_Z", DS, tDS.Tables("ACC_Z").Rows(Z).Item("Ras").ToString)
                     If DS.Tables("ACC_Z").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(9, "ACC_Z")
                     ElseIf CDate(tDS.Tables("ACC_Z").Rows(Z).Item("LastDate").ToString) >= CDate(DS.Tables("ACC_Z").Rows(0).Item("LastDate").ToString) Then
@@ -447,7 +453,7 @@ Public Class FrmExpA1
 
                 Label1.Text = "جاري تصدير جداول المواد"
 
-                If MdlConnection.DatabaseType = 0 Then
+                If MdlConnection.tDatabaseType = 0 Then
                     tRead_To_DataSet("SELECT * FROM [Stock_A] Where SP = 'False' Order By [Code]", "Stock_A", tDS)
                 Else
                     tRead_To_DataSet("SELECT * FROM [Stock_A] Where SP = False Order By [Code]", "Stock_A", tDS)
@@ -456,7 +462,7 @@ Public Class FrmExpA1
                 Bar1.Maximum = tDS.Tables("Stock_A").Rows.Count
                 Bar1.Value = 0
                 For Y = 0 To tDS.Tables("Stock_A").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = '" & tDS.Tables("Stock_A").Rows(Y).Item("Code").ToString & "'", "Stock_A", DS)
+                    Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = @P0", "Stock_A", DS, tDS.Tables("Stock_A").Rows(Y).Item("Code").ToString)
                     If DS.Tables("Stock_A").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(1, "Stock_A")
                     ElseIf CDate(tDS.Tables("Stock_A").Rows(Y).Item("LastDate").ToString) >= CDate(DS.Tables("Stock_A").Rows(0).Item("LastDate").ToString) Then
@@ -490,9 +496,9 @@ Public Class FrmExpA1
                     For K = 0 To DS.Tables("Stock_A").Rows.Count - 1
                         tCode = DS.Tables("Stock_A").Rows(K).Item("Code").ToString
                         T_NumRec = DS.Tables("Stock_A").Rows(K).Item("Number").ToString
-                        Data_UpDate("Stock_A", "[NumG] = " & T_NumRec, " Where [CodeG] = '" & tCode & "'")
-                        Data_UpDate("Stock_C", "[NumCode] = " & T_NumRec & ", [Name] = '" & DS.Tables("Stock_A").Rows(K).Item("NameA").ToString & "'", _
-                        " Where [Code] = '" & tCode & "' And [NumCode] <> 0")
+                        Data_UpDate("Stock_A", "[NumG] = " & T_NumRec, " Where [CodeG] = '" & Replace(tCode, "'", "''") & "'")
+                        Data_UpDate("Stock_C", "[NumCode] = " & T_NumRec & ", [Name] = '" & DS.Tables("Stock_A").Rows(K).Item("NameA").ToString.Replace("'", "''") & "'", _
+                        " Where [Code] = '" & Replace(tCode, "'", "''") & "' And [NumCode] <> 0")
                         Bar1.Value = K + 1
                         System.Windows.Forms.Application.DoEvents()
                     Next
@@ -507,7 +513,7 @@ Public Class FrmExpA1
                 Bar1.Maximum = tDS.Tables("Stock_W").Rows.Count
                 Bar1.Value = 0
                 For T = 0 To tDS.Tables("Stock_W").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = '" & tDS.Tables("Stock_W").Rows(T).Item("Name").ToString & "'", "Stock_W", DS)
+                    Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = @P0", "Stock_W", DS, tDS.Tables("Stock_W").Rows(T).Item("Name").ToString)
                     If DS.Tables("Stock_W").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(17, "Stock_W")
                     ElseIf CDate(tDS.Tables("Stock_W").Rows(T).Item("LastDate").ToString) >= CDate(DS.Tables("Stock_W").Rows(0).Item("LastDate").ToString) Then
@@ -527,7 +533,7 @@ Public Class FrmExpA1
                 Bar1.Maximum = tDS.Tables("Stock_V").Rows.Count
                 Bar1.Value = 0
                 For W = 0 To tDS.Tables("Stock_V").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = '" & tDS.Tables("Stock_V").Rows(W).Item("Name").ToString & "'", "Stock_V", DS)
+                    Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = @P0", "Stock_V", DS, tDS.Tables("Stock_V").Rows(W).Item("Name").ToString)
                     If DS.Tables("Stock_V").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(17, "Stock_V")
                     ElseIf CDate(tDS.Tables("Stock_V").Rows(W).Item("LastDate").ToString) >= CDate(DS.Tables("Stock_V").Rows(0).Item("LastDate").ToString) Then
@@ -544,6 +550,8 @@ Public Class FrmExpA1
 
             End If
 
+ExportRestore:
+            On Error Resume Next
             Mos = MdlConnection.tDatabaseType
             MdlConnection.tDatabaseType = MdlConnection.DatabaseType
             MdlConnection.DatabaseType = Mos
@@ -563,13 +571,17 @@ Public Class FrmExpA1
                 MdlConnection.AccessConnection = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:DataBase Password=YOUR_DATABASE_PASSWORD;Data Source=" & MdlConnection.DataName & ";")
                 MdlConnection.AccessConnection.Open()
             ElseIf DatabaseType = 2 Then
-                MdlConnection.MySQLConnection.ConnectionString = tSrvrConnectionString & _
+                MdlConnection.MySQLConnection.ConnectionString = MdlConnection.SrvrConnectionString & _
                     "Database=" & MdlConnection.DataName & ";"
                 MdlConnection.MySQLConnection.Open()
             End If
 
             Me.Cursor = Cursors.Default
-            MessageBox.Show("تمت عملية التصدير بنجاح", STitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If ExportFailed Then
+                MessageBox.Show(ExportError, STitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Else
+                MessageBox.Show("تمت عملية التصدير بنجاح", STitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
 
             CmdOk.Enabled = True
             CmdCancel.Enabled = True
@@ -579,6 +591,12 @@ Public Class FrmExpA1
             Me.Close()
 
         End If
+        Exit Sub
+
+ExportFail:
+        ExportFailed = True
+        ExportError = Err.Description
+        Resume ExportRestore
 
     End Sub
 
