@@ -81,8 +81,12 @@ Public Class FrmExpE1
     End Sub
 
     Private Sub Add_To_Data(ByVal NumRec As Integer, ByVal S As String, ByVal Y As Integer) 'S tebel name,y to reading value
-        On Error Resume Next
+        On Error GoTo 0
         If NumRec = 0 Then Exit Sub
+        Dim tRow As DataRow = tDS.Tables(S).Rows(Y)
+        For Each tCol As DataColumn In tDS.Tables(S).Columns
+            If tCol.DataType Is GetType(String) AndAlso Not tCol.ReadOnly AndAlso Not IsDBNull(tRow(tCol)) Then tRow(tCol) = tRow(tCol).ToString.Replace("'", "''")
+        Next
         Select Case S
             Case "ACC_A"
                 Data_UpDate("ACC_A", "[Code] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Code").ToString & "', [Name] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Name").ToString & "', [CodeR] = '" & tDS.Tables("ACC_A").Rows(Y).Item("CodeR").ToString & "', [NameR] = '" & tDS.Tables("ACC_A").Rows(Y).Item("NameR").ToString & "', [Mos] = " & tDS.Tables("ACC_A").Rows(Y).Item("Mos").ToString & ", [NoName] = " & Change_To_String(tDS.Tables("ACC_A").Rows(Y).Item("NoName").ToString) & ", [SNoName] = '" & tDS.Tables("ACC_A").Rows(Y).Item("SNoName").ToString & "', [SNoNameE] = '" & tDS.Tables("ACC_A").Rows(Y).Item("SNoNameE").ToString & "', [NameKh] = '" & tDS.Tables("ACC_A").Rows(Y).Item("NameKh").ToString & "', [NameKhE] = '" & tDS.Tables("ACC_A").Rows(Y).Item("NameKhE").ToString & "', [Sol] = " & tDS.Tables("ACC_A").Rows(Y).Item("Sol").ToString & ", [Money] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Money").ToString & "', [RMoney] = '" & tDS.Tables("ACC_A").Rows(Y).Item("RMoney").ToString & "', [Kind] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Kind").ToString & "', [KindE] = '" & tDS.Tables("ACC_A").Rows(Y).Item("KindE").ToString & "', [KindR] = '" & tDS.Tables("ACC_A").Rows(Y).Item("KindR").ToString & "', [Date] = '" & Format(CDate(tDS.Tables("ACC_A").Rows(Y).Item("Date").ToString), S_Date) & "', [Note] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Note").ToString & "', [Nationality] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Nationality").ToString & "', [Phone1] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Phone1").ToString & "', [Phone2] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Phone2").ToString & "', [Phone3] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Phone3").ToString & "', [Fax] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Fax").ToString & "', [Identity] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Identity").ToString & "', [EMail] = '" & tDS.Tables("ACC_A").Rows(Y).Item("EMail").ToString & "', [Web] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Web").ToString & "', [Addr1] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Addr1").ToString & "', [Addr2] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Addr2").ToString & "', [Addr3] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Addr3").ToString & "', [Addr4] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Addr4").ToString & "', [Addr5] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Addr5").ToString & "', [Addr6] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Addr6").ToString & "', [TSale] = '" & tDS.Tables("ACC_A").Rows(Y).Item("TSale").ToString & "', [TSaleE] = '" & tDS.Tables("ACC_A").Rows(Y).Item("TSaleE").ToString & "', [Discount] = " & tDS.Tables("ACC_A").Rows(Y).Item("Discount").ToString & ", [Gift] = " & Change_To_String(tDS.Tables("ACC_A").Rows(Y).Item("Gift").ToString) & ", [TPay] = '" & tDS.Tables("ACC_A").Rows(Y).Item("TPay").ToString & "', [TPayE] = '" & tDS.Tables("ACC_A").Rows(Y).Item("TPayE").ToString & "', [Day] = '" & tDS.Tables("ACC_A").Rows(Y).Item("Day").ToString & "', [PayPer] = " & tDS.Tables("ACC_A").Rows(Y).Item("PayPer").ToString & ", [SP] = " & Change_To_String(tDS.Tables("ACC_A").Rows(Y).Item("SP").ToString) & ", [Tools] = " & Change_To_String(True) & ", [UserName] = '" & tDS.Tables("ACC_A").Rows(Y).Item("UserName").ToString & "', [LastDate] = '" & Format(CDate(tDS.Tables("ACC_A").Rows(Y).Item("LastDate").ToString), S_Date) & "'", " Where [Number] = " & NumRec)
@@ -104,7 +108,7 @@ Public Class FrmExpE1
     End Sub
 
     Private Sub CmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOk.Click
-        On Error Resume Next
+        Dim ExportError As String = ""
         If MsgBox(LMessage(36), vbQuestion + vbYesNo, STitle) = vbYes Then
             Me.Cursor = Cursors.WaitCursor
             CmdServer.Enabled = False
@@ -114,6 +118,7 @@ Public Class FrmExpE1
             Mos = DatabaseType
             DatabaseType = tDatabaseType
             tDatabaseType = Mos
+            Try
             GSQLConnection.Close()
             AccessConnection.Close()
             MySQLConnection.Close()
@@ -124,7 +129,7 @@ Public Class FrmExpE1
                 tAccessConnection = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:DataBase Password=YOUR_DB_PASSWORD;Data Source=" & DataName & ";")
                 tAccessConnection.Open()
             ElseIf tDatabaseType = 2 Then ' MySql
-                tMySQLConnection.ConnectionString = tSrvrConnectionString & "Database=" & DataName & ";"
+                tMySQLConnection.ConnectionString = SrvrConnectionString & "Database=" & DataName & ";"
                 tMySQLConnection.Open()
             End If
             If DatabaseType = 0 Then
@@ -148,7 +153,7 @@ Public Class FrmExpE1
                 Bar1.Maximum = tDS.Tables("ACC_A").Rows.Count
                 Bar1.Value = 0
                 For NumQ = 0 To tDS.Tables("ACC_A").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = '" & tDS.Tables("ACC_A").Rows(NumQ).Item("Code").ToString & "'", "ACC_A", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = @P0", "ACC_A", DS, tDS.Tables("ACC_A").Rows(NumQ).Item("Code").ToString)
                     If DS.Tables("ACC_A").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(10, "ACC_A")
                     ElseIf CDate(tDS.Tables("ACC_A").Rows(NumQ).Item("LastDate").ToString) >= CDate(DS.Tables("ACC_A").Rows(0).Item("LastDate").ToString) Then
@@ -172,7 +177,7 @@ Public Class FrmExpE1
                 Bar1.Maximum = tDS.Tables("ACC_B").Rows.Count
                 Bar1.Value = 0
                 For NumQ = 0 To tDS.Tables("ACC_B").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = '" & tDS.Tables("ACC_B").Rows(NumQ).Item("Code").ToString & "'", "ACC_B", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = @P0", "ACC_B", DS, tDS.Tables("ACC_B").Rows(NumQ).Item("Code").ToString)
                     If DS.Tables("ACC_B").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(19, "ACC_B")
                     ElseIf CDate(tDS.Tables("ACC_B").Rows(NumQ).Item("LastDate").ToString) >= CDate(DS.Tables("ACC_B").Rows(0).Item("LastDate").ToString) Then
@@ -193,7 +198,7 @@ Public Class FrmExpE1
                 Bar1.Maximum = tDS.Tables("ACC_X").Rows.Count
                 Bar1.Value = 0
                 For NumQ = 0 To tDS.Tables("ACC_X").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = '" & tDS.Tables("ACC_X").Rows(NumQ).Item("UserName").ToString & "'", "ACC_X", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = @P0", "ACC_X", DS, tDS.Tables("ACC_X").Rows(NumQ).Item("UserName").ToString)
                     If DS.Tables("ACC_X").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(18, "ACC_X")
                     ElseIf CDate(tDS.Tables("ACC_X").Rows(NumQ).Item("LastDate").ToString) >= CDate(DS.Tables("ACC_X").Rows(0).Item("LastDate").ToString) Then
@@ -212,7 +217,7 @@ Public Class FrmExpE1
                 Bar1.Maximum = tDS.Tables("ACC_Z").Rows.Count
                 Bar1.Value = 0
                 For NumQ = 0 To tDS.Tables("ACC_Z").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = '" & tDS.Tables("ACC_Z").Rows(NumQ).Item("Ras").ToString & "'", "ACC_Z", DS)
+                    Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = @P0", "ACC_Z", DS, tDS.Tables("ACC_Z").Rows(NumQ).Item("Ras").ToString)
                     If DS.Tables("ACC_Z").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(9, "ACC_Z")
                     ElseIf CDate(tDS.Tables("ACC_Z").Rows(NumQ).Item("LastDate").ToString) >= CDate(DS.Tables("ACC_Z").Rows(0).Item("LastDate").ToString) Then
@@ -235,7 +240,7 @@ Public Class FrmExpE1
                 Bar1.Maximum = tDS.Tables("Stock_A").Rows.Count
                 Bar1.Value = 0
                 For NumQ = 0 To tDS.Tables("Stock_A").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = '" & tDS.Tables("Stock_A").Rows(NumQ).Item("Code").ToString & "'", "Stock_A", DS)
+                    Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = @P0", "Stock_A", DS, tDS.Tables("Stock_A").Rows(NumQ).Item("Code").ToString)
                     If DS.Tables("Stock_A").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(1, "Stock_A")
                     ElseIf CDate(tDS.Tables("Stock_A").Rows(NumQ).Item("LastDate").ToString) >= CDate(DS.Tables("Stock_A").Rows(0).Item("LastDate").ToString) Then
@@ -264,8 +269,8 @@ Public Class FrmExpE1
                     For NumQ = 0 To DS.Tables("Stock_A").Rows.Count - 1
                         tCode = DS.Tables("Stock_A").Rows(NumQ).Item("Code").ToString
                         T_NumRec = DS.Tables("Stock_A").Rows(NumQ).Item("Number").ToString
-                        Data_UpDate("Stock_A", "[NumG] = " & T_NumRec, " Where [CodeG] = '" & tCode & "'")
-                        Data_UpDate("Stock_C", "[NumCode] = " & T_NumRec & ", [Name] = '" & DS.Tables("Stock_A").Rows(NumQ).Item("NameA").ToString & "'", " Where [Code] = '" & tCode & "' And [NumCode] <> 0")
+                        Data_UpDate("Stock_A", "[NumG] = " & T_NumRec, " Where [CodeG] = '" & Replace(tCode, "'", "''") & "'")
+                        Data_UpDate("Stock_C", "[NumCode] = " & T_NumRec & ", [Name] = '" & DS.Tables("Stock_A").Rows(NumQ).Item("NameA").ToString.Replace("'", "''") & "'", " Where [Code] = '" & Replace(tCode, "'", "''") & "' And [NumCode] <> 0")
                         Bar1.Value = (NumQ + 1)
                         Application.DoEvents()
                     Next
@@ -278,7 +283,7 @@ Public Class FrmExpE1
                 Bar1.Maximum = tDS.Tables("Stock_W").Rows.Count
                 Bar1.Value = 0
                 For NumQ = 0 To tDS.Tables("Stock_W").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = '" & tDS.Tables("Stock_W").Rows(NumQ).Item("Name").ToString & "'", "Stock_W", DS)
+                    Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = @P0", "Stock_W", DS, tDS.Tables("Stock_W").Rows(NumQ).Item("Name").ToString)
                     If DS.Tables("Stock_W").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(17, "Stock_W")
                     ElseIf CDate(tDS.Tables("Stock_W").Rows(NumQ).Item("LastDate").ToString) >= CDate(DS.Tables("Stock_W").Rows(0).Item("LastDate").ToString) Then
@@ -295,7 +300,7 @@ Public Class FrmExpE1
                 Bar1.Maximum = tDS.Tables("Stock_V").Rows.Count
                 Bar1.Value = 0
                 For NumQ = 0 To tDS.Tables("Stock_V").Rows.Count - 1
-                    Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = '" & tDS.Tables("Stock_V").Rows(NumQ).Item("Name").ToString & "'", "Stock_V", DS)
+                    Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = @P0", "Stock_V", DS, tDS.Tables("Stock_V").Rows(NumQ).Item("Name").ToString)
                     If DS.Tables("Stock_V").Rows.Count = 0 Then
                         T_NumRec = Add_Rec_Empty(17, "Stock_V")
                     ElseIf CDate(tDS.Tables("Stock_V").Rows(NumQ).Item("LastDate").ToString) >= CDate(DS.Tables("Stock_V").Rows(0).Item("LastDate").ToString) Then
@@ -309,6 +314,9 @@ Public Class FrmExpE1
                 Next
                 tDS.Clear()
             End If
+            Catch ex As Exception
+                ExportError = ex.Message
+            End Try
             Mos = tDatabaseType
             tDatabaseType = DatabaseType
             DatabaseType = Mos
@@ -319,18 +327,25 @@ Public Class FrmExpE1
             tAccessConnection.Close()
             tMySQLConnection.Close()
 
+            Try
             If DatabaseType = 0 Then
                 GSQLConnection.ConnectionString = SrvrConnectionString & "Initial Catalog=" & DataName & ";"
                 GSQLConnection.Open()
             ElseIf DatabaseType = 1 Then
                 AccessConnection = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:DataBase Password=YOUR_DB_PASSWORD;Data Source=" & DataName & ";")
                 AccessConnection.Open()
-            ElseIf tDatabaseType = 2 Then ' MySql
-                MySQLConnection.ConnectionString = tSrvrConnectionString & "Database=" & DataName & ";"
+            ElseIf DatabaseType = 2 Then ' MySql
+                MySQLConnection.ConnectionString = SrvrConnectionString & "Database=" & DataName & ";"
                 MySQLConnection.Open()
             End If
+            Catch
+            End Try
             Me.Cursor = Cursors.Default
-            MessageBox.Show("The export process was successful", STitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If ExportError = "" Then
+                MessageBox.Show("The export process was successful", STitle, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Else
+                MessageBox.Show(ExportError, STitle, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
             CmdOk.Enabled = True
             CmdCancel.Enabled = True
             CmdSave.Enabled = True
