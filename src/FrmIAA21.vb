@@ -17,6 +17,7 @@ Public Class FrmIAA21
     Private Function SqlText(ByVal S As String) As String
         ' Doubles each single quote so typed text stays inside its quoted literal: O'Neil becomes
         ' O''Neil.
+        If DatabaseType = 2 Then S = Replace(S, "\", "\\")
         Return Replace(S, "'", "''")
     End Function
     '**********************************************************
@@ -144,7 +145,7 @@ Public Class FrmIAA21
         DG.ClearSelection() : DG.DataSource = Nothing
         ' DT is reused across refreshes, so the grid is unbound and the old rows cleared before
         ' loading.
-        DT.Clear()
+        DT.Clear() : Err.Clear()
         '---------------------------------------------------
         If DatabaseType = 0 Then
             ' Column order Number, fields, Num must match Field_List from Get_Fields. Sorting by
@@ -161,6 +162,7 @@ Public Class FrmIAA21
             MySQLCmd = New MySqlCommand("SELECT Number, " + STable + ", Num FROM Stock_F_G" + SWhere + TSFilter + " Order By Date, Number, Num, TypeE", MySQLConnection) : MyDR = MySQLCmd.ExecuteReader
             DT.Load(MyDR) : DG.DataSource = DT : MyDR.Close() : Call S_Enabled()
         End If
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical) : Err.Clear()
         '-----------------------------------------------------
         Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
         '------------------------------------------------------------
@@ -490,6 +492,7 @@ Public Class FrmIAA21
     '*****************************************************
     Private Sub Open_Form()
         On Error Resume Next
+        tNumInv = 0
         '-------------
         If DatabaseType = 0 Then
             ' Only Number is matched here, so the first row returned for it supplies CodeInv and
