@@ -5,9 +5,8 @@ Public Class FrmIAA23
 
     Private Sub CmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOk.Click
 
-        ' A failing step is skipped rather than raised, so execution still reaches the row check
-        ' below.
-        On Error Resume Next
+        ' A failing query is reported and ends the click; later steps are skipped rather than raised.
+        On Error GoTo QueryFailed
         Dim DTable As New DataTable
         ' A DatabaseType other than 0, 1 or 2 runs no query, leaves the table empty and falls
         ' through to the not-found message.
@@ -28,6 +27,7 @@ Public Class FrmIAA23
             DTable.Load(MyDR)
             MyDR.Close()
         End If
+        On Error Resume Next
 
         ' Only the first matching row is used.
         If DTable.Rows.Count > 0 Then
@@ -65,6 +65,17 @@ Public Class FrmIAA23
             MsgBox("الفاتورة غير موجودة", 64, STitle)
         End If
         DTable.Clear()
+        Exit Sub
+QueryFailed:
+        ' Resume leaves the handler first, so a failing Close below cannot escape the click.
+        Dim ErrMsg As String = Err.Description
+        Resume QueryClose
+QueryClose:
+        On Error Resume Next
+        If DatabaseType = 0 AndAlso GDR IsNot Nothing Then GDR.Close()
+        If DatabaseType = 1 AndAlso AccessDR IsNot Nothing Then AccessDR.Close()
+        If DatabaseType = 2 AndAlso MyDR IsNot Nothing Then MyDR.Close()
+        MsgBox(ErrMsg, 16, STitle)
     End Sub
 
     Private Sub CmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdCancel.Click
