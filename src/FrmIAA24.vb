@@ -150,10 +150,19 @@ Public Class FrmIAA24
                 .Fields("Date1").Value = DT2.Rows(X).Item("Date1").ToString
                 .Fields("Date2").Value = DT2.Rows(X).Item("Date2").ToString
 
-                ' Rows whose Type equals the item's first type feed Rased1, and every other type
-                ' feeds Rased2. The balances are rounded at each step, so both depend on DT2
-                ' keeping the query's date order.
-                If DT2.Rows(X).Item("Type").ToString = SType.Items(0) Then
+                ' Correction rows move both balances by NNoInv, as in MoveAC. Other rows whose Type
+                ' equals the item's first type feed Rased1, and every other type feeds Rased2. The
+                ' balances are rounded at each step, so both depend on DT2 keeping the query's
+                ' date order.
+                If DT2.Rows(X).Item("NoInv").ToString = "تصحيح" Then
+                    If Val(DT2.Rows(X).Item("NNoInv").ToString) = -1 Then
+                        Rased1 = Math.Round(Rased1 - DT2.Rows(X).Item("QtyOut").ToString, Users_Digits)
+                        Rased2 = Math.Round(Rased2 + DT2.Rows(X).Item("QtyIn").ToString, Users_Digits)
+                    ElseIf Val(DT2.Rows(X).Item("NNoInv").ToString) = 1 Then
+                        Rased1 = Math.Round(Rased1 + DT2.Rows(X).Item("QtyIn").ToString, Users_Digits)
+                        Rased2 = Math.Round(Rased2 - DT2.Rows(X).Item("QtyOut").ToString, Users_Digits)
+                    End If
+                ElseIf DT2.Rows(X).Item("Type").ToString = SType.Items(0) Then
                     Rased1 = Math.Round(Rased1 + DT2.Rows(X).Item("QtyIn").ToString - DT2.Rows(X).Item("QtyOut").ToString, Users_Digits)
                 Else
                     Rased2 = Math.Round(Rased2 + DT2.Rows(X).Item("QtyIn").ToString - DT2.Rows(X).Item("QtyOut").ToString, Users_Digits)
@@ -415,12 +424,15 @@ Public Class FrmIAA24
             DT2.Load(MyDR)
             MyDR.Close()
         End If
+        ' The form is disabled while DoEvents runs, so a second OK cannot re-enter MoveAC.
+        Me.Enabled = False
         For I As Integer = 0 To DT2.Rows.Count - 1
             Add_To_Ti(1, I)
             ' Lets the window repaint, so the row counter in the title shows progress during long
             ' copies.
             Application.DoEvents()
         Next
+        Me.Enabled = True
         ' Cleared so that a second run does not append to the rows of the first.
         DT2.Clear()
 
