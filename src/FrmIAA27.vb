@@ -11,6 +11,10 @@ Public Class FrmIAA27
     Private Caption1_List As New ListBox
     Private Caption2_List As New ListBox
     Private TSFilter, SWhere, STable As String
+    Private Function SqlText(ByVal S As String) As String
+        If DatabaseType = 2 Then S = Replace(S, "\", "\\")
+        Return Replace(S, "'", "''")
+    End Function
     Private Sub Reading_Record(ByRef SS As String)
         On Error Resume Next
         ' Date literal syntax depends on the backend. Types 0 and 2 use quoted text, and type 1
@@ -22,22 +26,22 @@ Public Class FrmIAA27
         ElseIf DatabaseType = 2 Then
             SS = " Where [Date] Between '" & Format(FDate.Value, R_Date) & "' And '" & Format(TDate.Value, R_Date) & "'"
         End If
-        ' Each text box is wrapped in %...%, so an empty box matches any non-null value. Single
-        ' quotes are doubled so typed text stays inside the literal. CodeInv 4 and the fixed NoInv
-        ' text are always excluded.
-        SS = SS & " And ([Code] Like '%" & Replace(SCode.Text, "'", "''") & "%' OR [Name] Like '%" & Replace(SCode.Text, "'", "''") & "%') And ([CCode] Like '%" & Replace(CCode.Text, "'", "''") & "%' OR [Customer] Like '%" & Replace(CCode.Text, "'", "''") _
-            & "%') And [NumInv] Like '%" & Replace(NumInv.Text, "'", "''") & "%' And [G_Name] Like '%" & Replace(BName.Text, "'", "''") & "%' And [CodeInv] <> 4 And [NoInv] <> 'نموذج صنع'"
+        ' Each text box is wrapped in %...%, so an empty box matches any non-null value. SqlText
+        ' doubles quotes (and backslashes for MySQL) so typed text stays inside the literal.
+        ' CodeInv 4 and the fixed NoInv text are always excluded.
+        SS = SS & " And ([Code] Like '%" & SqlText(SCode.Text) & "%' OR [Name] Like '%" & SqlText(SCode.Text) & "%') And ([CCode] Like '%" & SqlText(CCode.Text) & "%' OR [Customer] Like '%" & SqlText(CCode.Text) _
+            & "%') And [NumInv] Like '%" & SqlText(NumInv.Text) & "%' And [G_Name] Like '%" & SqlText(BName.Text) & "%' And [CodeInv] <> 4 And [NoInv] <> 'نموذج صنع'"
         ' Either bound of the code range may be used alone, or both together.
         If Trim(F_Code.Text) <> "" And Trim(T_Code.Text) = "" Then
-            SS = SS & " And G_Code >= '" & Replace(F_Code.Text, "'", "''") & "'"
+            SS = SS & " And G_Code >= '" & SqlText(F_Code.Text) & "'"
         ElseIf Trim(F_Code.Text) = "" And Trim(T_Code.Text) <> "" Then
-            SS = SS & " And G_Code <= '" & Replace(T_Code.Text, "'", "''") & "'"
+            SS = SS & " And G_Code <= '" & SqlText(T_Code.Text) & "'"
         ElseIf Trim(F_Code.Text) <> "" And Trim(T_Code.Text) <> "" Then
-            SS = SS & " And G_Code >= '" & Replace(F_Code.Text, "'", "''") & "' And G_Code <= '" & Replace(T_Code.Text, "'", "''") & "'"
+            SS = SS & " And G_Code >= '" & SqlText(F_Code.Text) & "' And G_Code <= '" & SqlText(T_Code.Text) & "'"
         End If
         ' The group is an exact match, unlike the Like filters above.
         If SGroup.Text <> "" Then
-            SS = SS & " And [SGroup] = '" & Replace(SGroup.Text, "'", "''") & "'"
+            SS = SS & " And [SGroup] = '" & SqlText(SGroup.Text) & "'"
         End If
         ' While Is_SP is False, only rows with G_NumCode = 0 are listed.
         If Is_SP = False Then
@@ -135,7 +139,7 @@ Public Class FrmIAA27
         SG_SolRet.Visible = Users_CheckL(0)
     End Sub
     Private Sub Flex_Ref()
-        On Error Resume Next
+        On Error GoTo Flex_Err
         Me.Cursor = Cursors.WaitCursor
         Reading_Record(SWhere)
         ' DT is reused on every refresh. The grid is detached from it before it is cleared and
@@ -168,8 +172,8 @@ Public Class FrmIAA27
         End If
         ' Captions and widths are applied after binding because the columns are generated from DT.
         Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
-        ' Labels are reset to zero first. An empty result, or a totals line that fails under On
-        ' Error Resume Next, then shows 0 instead of the previous figures.
+        ' Labels are reset to zero first. An empty result then shows 0 instead of the previous
+        ' figures.
         SumIn1.Text = "تكلفة الإدخال : 0" : SumIn2.Text = "تكلفة المبيعات : 0" : SumOut.Text = "قيمة المبيعات : 0"
         SumIn3.Text = "تكلفة المتبقي : 0" : SG_SolRet.Text = "قيمة الربح : 0"
         If DG.RowCount > 0 Then
@@ -207,6 +211,18 @@ Public Class FrmIAA27
             End If
         End If
         Me.Cursor = Cursors.Default
+        Exit Sub
+Flex_Err:
+        ' Resume leaves the handler first, so a failing Close below cannot escape Flex_Ref.
+        Dim ErrMsg As String = Err.Description
+        Resume Flex_End
+Flex_End:
+        On Error Resume Next
+        If GDR IsNot Nothing AndAlso Not GDR.IsClosed Then GDR.Close()
+        If AccessDR IsNot Nothing AndAlso Not AccessDR.IsClosed Then AccessDR.Close()
+        If MyDR IsNot Nothing AndAlso Not MyDR.IsClosed Then MyDR.Close()
+        Me.Cursor = Cursors.Default
+        MsgBox(ErrMsg, MsgBoxStyle.Critical)
     End Sub
     Private Sub DG_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles DG.CellFormatting
         DG.DefaultCellStyle.BackColor = Color.Violet
