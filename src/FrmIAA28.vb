@@ -131,7 +131,7 @@ Public Class FrmIAA28
         SG_SolRet.Visible = Users_CheckL(0)
     End Sub
     Private Sub Flex_Ref()
-        On Error Resume Next
+        On Error GoTo ErrHandler
 
         Me.Cursor = Cursors.WaitCursor
         Reading_Record(SWhere)
@@ -209,6 +209,19 @@ Public Class FrmIAA28
             End If
         End If
         Me.Cursor = Cursors.Default
+        Exit Sub
+ErrHandler:
+        ' Resume leaves the handler first, so a failing Close below cannot escape Flex_Ref; the
+        ' reader is closed before the message box waits.
+        Dim ErrMsg As String = Err.Description
+        Resume ErrClose
+ErrClose:
+        On Error Resume Next
+        Me.Cursor = Cursors.Default
+        If DatabaseType = 0 AndAlso GDR IsNot Nothing Then GDR.Close()
+        If DatabaseType = 1 AndAlso AccessDR IsNot Nothing Then AccessDR.Close()
+        If DatabaseType = 2 AndAlso MyDR IsNot Nothing Then MyDR.Close()
+        MsgBox(ErrMsg, MsgBoxStyle.Critical)
     End Sub
     Private Sub DG_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles DG.CellFormatting
         DG.DefaultCellStyle.BackColor = Color.LightGreen
