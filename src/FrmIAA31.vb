@@ -196,6 +196,7 @@ Public Class FrmIAA31
         End If
         If DatabaseType = 2 Then SGroupBy = Replace_MySql(SGroupBy)
 
+        Err.Clear()
         If DatabaseType = 0 Then
             ' TypeE = '' is appended straight after SWhere, which always ends in a complete
             ' condition.
@@ -204,6 +205,7 @@ Public Class FrmIAA31
             ' The totals query below reuses this command and connection, so this reader is loaded
             ' and closed first.
             GDR = GSQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
@@ -213,6 +215,7 @@ Public Class FrmIAA31
             AccessCmd = New OleDbCommand("SELECT " & STable & " FROM Stock_F_G" & SWhere & _
                 " And TypeE = ''" & SGroupBy & " Order By [CodeInv], [SGroup], [G_Name], [Type]", AccessConnection)
             AccessDR = AccessCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
@@ -222,6 +225,7 @@ Public Class FrmIAA31
             MySQLCmd = New MySqlCommand("SELECT " & STable & " FROM Stock_F_G" & SWhere & _
                 " And TypeE = ''" & SGroupBy & " Order By CodeInv, SGroup, G_Name, Type", MySQLConnection)
             MyDR = MySQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
@@ -571,7 +575,9 @@ Public Class FrmIAA31
         StringFormat1.FormatFlags = StringFormatFlags.DirectionRightToLeft
         '-----------------------------------------------
         If IO.File.Exists(Application.StartupPath & "\Logo.Png") Then
-            e.Graphics.DrawImage(Image.FromFile(Application.StartupPath & "\Logo.Png"), 70, 5, 135, 100)
+            Dim Logo As Image = Image.FromFile(Application.StartupPath & "\Logo.Png")
+            e.Graphics.DrawImage(Logo, 70, 5, 135, 100)
+            Logo.Dispose()
             iY = 110
         Else
             iY = 10
@@ -781,6 +787,10 @@ Public Class FrmIAA31
         ' The receipt is a single page; HasMorePages is set to False, so rows past the page bottom
         ' are not carried over.
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(5, iY, 265, 1))
+        Font7Bt.Dispose()
+        Font7B.Dispose()
+        Font14B.Dispose()
+        StringFormat1.Dispose()
         '***********************************************************
         e.HasMorePages = False
     End Sub
@@ -856,9 +866,9 @@ Public Class FrmIAA31
         If DatabaseType = 0 Then
             GDR = Nothing
             GSQLCmd.CommandType = CommandType.Text
-            ' The last-invoice line always uses TDate's day, in both date modes, and ignores the
-            ' other filters. NumOrder descending puts the latest order first for Read.
-            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(TDate.Value, R_Date) & "' Order By [NumOrder] Desc"
+            ' The last-invoice line uses TDate's day in range mode and SDate's day otherwise, and
+            ' ignores the other filters. NumOrder descending puts the latest order first for Read.
+            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(IIf(ELVIZA22, TDate.Value, SDate.Value), R_Date) & "' Order By [NumOrder] Desc"
             GDR = GSQLCmd.ExecuteReader
             GDR.Read()
             ' On a day with no orders HasRows is False and the line is skipped.
@@ -869,7 +879,7 @@ Public Class FrmIAA31
         ElseIf DatabaseType = 1 Then
             AccessDR = Nothing
             AccessCmd.CommandType = CommandType.Text
-            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(TDate.Value, R_Date) & "# Order By [NumOrder] Desc"
+            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(IIf(ELVIZA22, TDate.Value, SDate.Value), R_Date) & "# Order By [NumOrder] Desc"
             AccessDR = AccessCmd.ExecuteReader
             AccessDR.Read()
             If AccessDR.HasRows Then
@@ -879,7 +889,7 @@ Public Class FrmIAA31
         ElseIf DatabaseType = 2 Then
             MyDR = Nothing
             MySQLCmd.CommandType = CommandType.Text
-            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(TDate.Value, R_Date) & "' Order By NumOrder Desc"
+            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(IIf(ELVIZA22, TDate.Value, SDate.Value), R_Date) & "' Order By NumOrder Desc"
             MyDR = MySQLCmd.ExecuteReader
             MyDR.Read()
             If MyDR.HasRows Then
@@ -893,6 +903,10 @@ Public Class FrmIAA31
         gStr = Now.ToShortDateString & " " & Now.ToShortTimeString & " - " & Users_UserName
         e.Graphics.DrawString(gStr, Font7B, Brushes.Black, New RectangleF(5, iY + 130, 265, 20), StringFormat1)
         e.Graphics.DrawString("******", Font7B, Brushes.Black, New RectangleF(5, iY + 150, 265, 20), StringFormat1)
+        Font7Bt.Dispose()
+        Font7B.Dispose()
+        Font18B.Dispose()
+        StringFormat1.Dispose()
         '***********************************************************
         e.HasMorePages = False
     End Sub
