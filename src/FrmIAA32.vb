@@ -525,7 +525,9 @@ Public Class FrmIAA32
         ' The receipt is 265 units wide starting at x = 5. The logo is drawn 135 by 100 at y = 5,
         ' and text starts at 110, below it.
         If System.IO.File.Exists(Application.StartupPath & "\Logo.Png") Then
-            e.Graphics.DrawImage(Image.FromFile(Application.StartupPath & "\Logo.Png"), 70, 5, 135, 100)
+            Dim LogoImg As Image = Image.FromFile(Application.StartupPath & "\Logo.Png")
+            e.Graphics.DrawImage(LogoImg, 70, 5, 135, 100)
+            LogoImg.Dispose()
             Fsize = 110
         Else
             Fsize = 10
@@ -608,7 +610,7 @@ Public Class FrmIAA32
                     ' Uses the grid's filter plus the block's CodeInv. Discount, VAT, extra and
                     ' total lines print only when their rounded sum is non-zero, and the discount
                     ' gets a trailing minus sign.
-                    Dim SDa As String = "Select Sum(SolNet) AS STotal, Sum(SolH) AS SSolH, Sum(MVAT) AS SMVAT, Sum(SolOther) AS SSolOther From Stock_F" & SWhere & " And CodeInv = " & Qty
+                    Dim SDa As String = "Select Sum(SolNet) AS STotal, Sum(SolH) AS SSolH, Sum(MVAT) AS SMVAT, Sum(SolOther) AS SSolOther From Stock_F" & SWhere & " And CodeInv " & If(Qty >= 10, ">= 10", "= " & Qty)
 
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = SDa
@@ -733,6 +735,10 @@ Public Class FrmIAA32
         End If
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(5, Fsize, 265, 1))
 
+        F_Cell.Dispose()
+        F_CellB.Dispose()
+        F_Logo.Dispose()
+        St.Dispose()
         ' The whole report is drawn on one page; no second page is requested however many rows
         ' there are.
         e.HasMorePages = False
@@ -807,9 +813,9 @@ Public Class FrmIAA32
         If DatabaseType = 0 Then
             GDR = Nothing
             GSQLCmd.CommandType = CommandType.Text
-            ' The latest invoice is looked up on TDate's day only, by NumOrder descending, and
+            ' The latest invoice is looked up on the last shown day only, by NumOrder descending, and
             ' none of the grid filters apply. Nothing is printed when that day has no invoices.
-            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(TDate.Value, R_Date) & "' Order By [NumOrder] Desc"
+            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(If(SAMER22, TDate.Value, SDate.Value), R_Date) & "' Order By [NumOrder] Desc"
             GDR = GSQLCmd.ExecuteReader
             GDR.Read()
             If GDR.HasRows Then
@@ -819,7 +825,7 @@ Public Class FrmIAA32
         ElseIf DatabaseType = 1 Then
             AccessDR = Nothing
             AccessCmd.CommandType = CommandType.Text
-            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(TDate.Value, R_Date) & "# Order By [NumOrder] Desc"
+            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(If(SAMER22, TDate.Value, SDate.Value), R_Date) & "# Order By [NumOrder] Desc"
             AccessDR = AccessCmd.ExecuteReader
             AccessDR.Read()
             If AccessDR.HasRows Then
@@ -829,7 +835,7 @@ Public Class FrmIAA32
         ElseIf DatabaseType = 2 Then
             MyDR = Nothing
             MySQLCmd.CommandType = CommandType.Text
-            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(TDate.Value, R_Date) & "' Order By NumOrder Desc"
+            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(If(SAMER22, TDate.Value, SDate.Value), R_Date) & "' Order By NumOrder Desc"
             MyDR = MySQLCmd.ExecuteReader
             MyDR.Read()
             If MyDR.HasRows Then
@@ -843,6 +849,10 @@ Public Class FrmIAA32
         e.Graphics.DrawString(gStr, F_CellB, Brushes.Black, New RectangleF(5, Fsize + 130, 265, 20), St)
         e.Graphics.DrawString("******", F_CellB, Brushes.Black, New RectangleF(5, Fsize + 150, 265, 20), St)
 
+        F_Cell.Dispose()
+        F_CellB.Dispose()
+        F_Logo.Dispose()
+        St.Dispose()
         e.HasMorePages = False
     End Sub
 End Class
