@@ -160,6 +160,15 @@ Public Class FrmIAA34
         ' closed above. With no rows, every label is simply set to 0.
         If DG.RowCount > 0 Then
             TQty.Text = "التقارير : " & DG.Rows.Count
+            Cash.Text = ""
+            Card.Text = ""
+            Credit.Text = ""
+            Total.Text = ""
+            VAT.Text = ""
+            Eatin.Text = ""
+            Takeaway.Text = ""
+            Delivery.Text = ""
+            NoVAT.Text = ""
 
             If DatabaseType = 0 Then
                 If Option1.Checked = True Then
@@ -321,6 +330,7 @@ Public Class FrmIAA34
             For i = 0 To DS.Tables("Stock_F").Rows.Count - 1
                 ' T_NumRec is shared state, and it holds the invoice number used by all three
                 ' deletes below.
+                Err.Clear()
                 T_NumRec = DS.Tables("Stock_F").Rows(i).Item("Number").ToString
 
                 If DatabaseType = 0 Then
@@ -350,14 +360,17 @@ Public Class FrmIAA34
                 DS.Tables("Stock_G").Clear()
                 ' The NumInv <> 0 condition keeps Stock_D rows with a zero NumInv from being
                 ' matched.
-                Data_Delete("Stock_D", " Where [NumInv] <> 0 And [NumInv] = " & T_NumRec)
-                Data_Delete("Stock_F", " Where [Number] = " & T_NumRec)
-                Data_Delete("Stock_G", " Where [Number] = " & T_NumRec)
+                If Err.Number = 0 Then
+                    Data_Delete("Stock_D", " Where [NumInv] <> 0 And [NumInv] = " & T_NumRec)
+                    Data_Delete("Stock_F", " Where [Number] = " & T_NumRec)
+                    Data_Delete("Stock_G", " Where [Number] = " & T_NumRec)
+                End If
             Next
 
             DS.Clear()
             Me.Cursor = Cursors.Default
             Close_Net()
+            Flex_Ref()
         End If
     End Sub
 
