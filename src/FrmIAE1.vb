@@ -8,6 +8,10 @@ Public Class FrmIAE1
     Dim Width_List As New ListBox, Field_List As New ListBox, Caption1_List As New ListBox, Caption2_List As New ListBox
     Dim TSFilter As String, SWhere As String, STable As String
 
+    Private Function Esc_Text(ByVal S As String) As String
+        If DatabaseType = 2 Then S = S.Replace("\", "\\")
+        Return S.Replace("'", "''")
+    End Function
     Private Sub Reading_Record(ByRef S1 As String)
         On Error Resume Next
         If DatabaseType = 0 Then
@@ -17,7 +21,7 @@ Public Class FrmIAE1
         ElseIf DatabaseType = 2 Then
             S1 = " Where [Date] >= '" & Format(FDate.Value, R_Date) & "' And [Date] <= '" & Format(TDate.Value, R_Date) & "'"
         End If
-        S1 = S1 & " And [Name] Like '%" & SName.Text.Replace("'", "''") & "%' And [Note] Like '%" & Note.Text.Replace("'", "''") & "%' And [Customer] Like '%" & Customer.Text.Replace("'", "''") & "%' And [NumInv] Like '%" & NumInv.Text.Replace("'", "''") & "%' And [TPayE] Like '%" & TPay.Text.Replace("'", "''") & "%'"
+        S1 = S1 & " And [Name] Like '%" & Esc_Text(SName.Text) & "%' And [Note] Like '%" & Esc_Text(Note.Text) & "%' And [Customer] Like '%" & Esc_Text(Customer.Text) & "%' And [NumInv] Like '%" & Esc_Text(NumInv.Text) & "%' And [TPayE] Like '%" & Esc_Text(TPay.Text) & "%'"
         If CodeInv.SelectedIndex = 1 Then
             S1 = S1 & " And [CodeInv] = 8"
         End If
