@@ -9,6 +9,11 @@ Public Class FrmIAE21
     Dim TSFilter As String, SWhere As String, STable As String
 
 
+    Private Function SqlText(ByVal S As String) As String
+        If DatabaseType = 2 Then S = Replace(S, "\", "\\")
+        Return Replace(S, "'", "''")
+    End Function
+
     ''' <summary>
     ''' Builds the WHERE clause into SS from the filter boxes. It starts with " Where", so anything
     ''' appended after it must begin with a connector such as " And".
@@ -27,23 +32,23 @@ Public Class FrmIAE21
         End If
 
         ' Each text box becomes a Like '%text%' test, so an empty box adds no restriction on
-        ' non-null values. Single quotes are doubled before they go into the SQL. Rows with
+        ' non-null values. SqlText doubles quotes (and backslashes for MySQL). Rows with
         ' CodeInv 4, and rows with the NoInv value shown here, are always left out.
-        SS = SS & " And ([Code] Like '%" & SCode.Text.Replace("'", "''") & "%' OR [Name] Like '%" & SCode.Text.Replace("'", "''") & "%') And ([CCode] Like '%" & CCode.Text.Replace("'", "''") & _
-                  "%' OR [Customer] Like '%" & CCode.Text.Replace("'", "''") & "%') And [NumInv] Like '%" & NumInv.Text.Replace("'", "''") & "%' And [G_Name] Like '%" & BName.Text.Replace("'", "''") _
+        SS = SS & " And ([Code] Like '%" & SqlText(SCode.Text) & "%' OR [Name] Like '%" & SqlText(SCode.Text) & "%') And ([CCode] Like '%" & SqlText(CCode.Text) & _
+                  "%' OR [Customer] Like '%" & SqlText(CCode.Text) & "%') And [NumInv] Like '%" & SqlText(NumInv.Text) & "%' And [G_Name] Like '%" & SqlText(BName.Text) _
                   & "%' And [CodeInv] <> 4 And [NoInv] <> 'نموذج صنع'"
         ' The code range is open on either side. An empty box drops that bound, and two empty
         ' boxes drop the range. The values are compared as quoted strings, so '10' sorts before
         ' '9'.
         If Trim(F_Code.Text) <> "" And Trim(T_Code.Text) = "" Then
-            SS = SS & " And G_Code >= '" & F_Code.Text.Replace("'", "''") & "'"
+            SS = SS & " And G_Code >= '" & SqlText(F_Code.Text) & "'"
         ElseIf Trim(F_Code.Text) = "" And Trim(T_Code.Text) <> "" Then
-            SS = SS & " And G_Code <= '" & T_Code.Text.Replace("'", "''") & "'"
+            SS = SS & " And G_Code <= '" & SqlText(T_Code.Text) & "'"
         ElseIf Trim(F_Code.Text) <> "" And Trim(T_Code.Text) <> "" Then
-            SS = SS & " And G_Code >= '" & F_Code.Text.Replace("'", "''") & "' And G_Code <= '" & T_Code.Text.Replace("'", "''") & "'"
+            SS = SS & " And G_Code >= '" & SqlText(F_Code.Text) & "' And G_Code <= '" & SqlText(T_Code.Text) & "'"
         End If
         If SGroup.Text <> "" Then
-            SS = SS & " And [SGroup] = '" & SGroup.Text.Replace("'", "''") & "'"
+            SS = SS & " And [SGroup] = '" & SqlText(SGroup.Text) & "'"
         End If
         ' When Is_SP is False, only rows with Number = 0 pass.
         If Not Is_SP Then
@@ -164,7 +169,7 @@ Public Class FrmIAE21
         ' The grid is unbound and DT is emptied first, because DT.Load adds to the rows already in
         ' the table.
         DG.DataBindings.Clear() : DG.DataMember = "" : DG.ClearSelection()
-        DG.DataSource = Nothing : DT.Clear()
+        DG.DataSource = Nothing : DT.Clear() : Err.Clear()
 
         If DatabaseType = 0 Then
             ' SELECT lists Number, the configured fields, then Num, in the order Get_Fields
@@ -184,6 +189,7 @@ Public Class FrmIAE21
             DT.Load(MyDR) : DG.DataSource = DT
             MyDR.Close() : S_Enabled()
         End If
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical) : Err.Clear()
         Call Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
 
         ' The totals are reset first, so an empty result shows zeros, since the sums are queried
@@ -528,6 +534,7 @@ Public Class FrmIAE21
     ''' </summary>
     Private Sub Open_Form()
         On Error Resume Next
+        tNumInv = 0
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM [Stock_F_G] Where [Number] = " & Val(DG.Item(0, DG.CurrentRow.Index).Value)
             GDR = GSQLCmd.ExecuteReader : GDR.Read()
