@@ -133,7 +133,7 @@ Public Class FrmIAE22
         DG.DataMember = ""
         DG.ClearSelection()
         DG.DataSource = Nothing
-        DT.Clear()
+        DT.Clear() : Err.Clear()
         If DatabaseType = 0 Then
             GSQLCmd = New SqlCommand("SELECT [Number], " & STable & ", [TypeE], [Gather], CASE WHEN [CodeInv] = 6 THEN [VAT] ELSE 0 END AS SVAT FROM Stock_F_G" & SWhere & " Group By [Number], [Rmoney], [Stock], [SGroup], [TSaleE], [NumInv], [Date], [Code], [Name], [Ccode], [Customer], [SsendE], [TypeE], [Gather], CASE WHEN [CodeInv] = 6 THEN [VAT] ELSE 0 END" & TSFilter & " Order By [Date], [Number]", GSQLConnection)
             GDR = GSQLCmd.ExecuteReader : DT.Load(GDR) : DG.DataSource = DT : GDR.Close : Call S_Enabled()
@@ -144,6 +144,7 @@ Public Class FrmIAE22
             MySQLCmd = New MySqlCommand("SELECT Number, " & STable & ", TypeE, Gather, CASE WHEN CodeInv = 6 THEN VAT ELSE 0 END AS SVAT FROM Stock_F_G" & SWhere & " Group By Number, Rmoney, Stock, SGroup, TSaleE, NumInv, Date, Code, Name, Ccode, Customer, SsendE, TypeE, Gather, CASE WHEN CodeInv = 6 THEN VAT ELSE 0 END" & TSFilter & " Order By Date, Number", MySQLConnection)
             MyDR = MySQLCmd.ExecuteReader : DT.Load(MyDR) : DG.DataSource = DT : MyDR.Close : Call S_Enabled()
         End If
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical) : Err.Clear()
         Call Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
         TQtyIn.Text = "Total In : 0"
         SumIn.Text = "Input Value : 0"
@@ -356,6 +357,7 @@ Public Class FrmIAE22
 
     Private Sub Open_Form()
         On Error Resume Next
+        tNumInv = 0
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM [Stock_F_G] Where [Number] = " & Val(DG(0, DG.CurrentRow.Index).Value)
             GDR = GSQLCmd.ExecuteReader()
