@@ -4,9 +4,9 @@ Public Class FrmIAE23
     End Sub
     Private Sub CmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOk.Click
 
-        ' Any error moves on to the next line, so a failed query leaves Dt empty and shows the
-        ' not-found message.
-        On Error Resume Next
+        ' A failing query jumps to the handler at the end, which closes the reader and shows the
+        ' error; later steps are skipped rather than raised.
+        On Error GoTo CmdOkError
         Dim Dt As New DataTable
         If DatabaseType = 0 Then
             ' Val turns text that is not a number into 0 and reads only leading digits, so "12a"
@@ -27,6 +27,7 @@ Public Class FrmIAE23
             Dt.Load(MyDR)
             MyDR.Close()
         End If
+        On Error Resume Next
         If Dt.Rows.Count > 0 Then
             ' Only the first matching row is used.
             T_NumRec = Dt.Rows(0)("Number").ToString
@@ -62,6 +63,16 @@ Public Class FrmIAE23
             MsgBox("The Invoice Not Found", MsgBoxStyle.Information, STitle)
         End If
         Dt.Clear()
+        Exit Sub
+CmdOkError:
+        Dim ErrMsg As String = Err.Description
+        Resume CmdOkClose
+CmdOkClose:
+        On Error Resume Next
+        If DatabaseType = 0 AndAlso GDR IsNot Nothing Then GDR.Close()
+        If DatabaseType = 1 AndAlso AccessDR IsNot Nothing Then AccessDR.Close()
+        If DatabaseType = 2 AndAlso MyDR IsNot Nothing Then MyDR.Close()
+        MsgBox(ErrMsg, MsgBoxStyle.Critical, STitle)
 
 
     End Sub
