@@ -147,11 +147,20 @@ Public Class FrmIAE24
                 .Fields("Date1").Value = DT2.Rows(X)("Date1").ToString
                 .Fields("Date2").Value = DT2.Rows(X)("Date2").ToString
 
-                ' Rows whose Type equals the product's first type feed Rased1; every other Type,
-                ' including an empty one, feeds Rased2. Each stored row therefore carries both
-                ' running balances after its own movement, which only works because the rows
-                ' arrive sorted by Date, NumB, Number, Num.
-                If DT2.Rows(X)("Type").ToString = SType.Items(0) Then
+                ' Correction rows move both balances by NNoInv, as the opening queries in MoveAC
+                ' do. Other rows whose Type equals the product's first type feed Rased1; every
+                ' other Type, including an empty one, feeds Rased2. Each stored row therefore
+                ' carries both running balances after its own movement, which only works because
+                ' the rows arrive sorted by Date, NumB, Number, Num.
+                If DT2.Rows(X)("NoInv").ToString = "تصحيح" Then
+                    If Val(DT2.Rows(X)("NNoInv").ToString) = -1 Then
+                        Rased1 = Math.Round(Rased1 - CDbl(DT2.Rows(X)("QtyOut").ToString), Users_Digits)
+                        Rased2 = Math.Round(Rased2 + CDbl(DT2.Rows(X)("QtyIn").ToString), Users_Digits)
+                    ElseIf Val(DT2.Rows(X)("NNoInv").ToString) = 1 Then
+                        Rased1 = Math.Round(Rased1 + CDbl(DT2.Rows(X)("QtyIn").ToString), Users_Digits)
+                        Rased2 = Math.Round(Rased2 - CDbl(DT2.Rows(X)("QtyOut").ToString), Users_Digits)
+                    End If
+                ElseIf DT2.Rows(X)("Type").ToString = SType.Items(0) Then
                     Rased1 = Math.Round(Rased1 + CDbl(DT2.Rows(X)("QtyIn").ToString) - CDbl(DT2.Rows(X)("QtyOut").ToString), Users_Digits)
                 Else
                     Rased2 = Math.Round(Rased2 + CDbl(DT2.Rows(X)("QtyIn").ToString) - CDbl(DT2.Rows(X)("QtyOut").ToString), Users_Digits)
@@ -361,12 +370,14 @@ Public Class FrmIAE24
             DT2.Load(MyDR)
             MyDR.Close()
         End If
+        Me.Enabled = False
         For T As Integer = 0 To DT2.Rows.Count - 1
             Add_To_Ti(1, T)
 
             ' Keeps the window repainting the row counter in the caption during long statements.
             Application.DoEvents()
         Next
+        Me.Enabled = True
         ' DT2 is also filled with Load, so it must be emptied here or the next run would list
         ' these rows again.
         DT2.Clear()
