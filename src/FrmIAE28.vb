@@ -124,7 +124,7 @@ Public Class FrmIAE28
         SG_SolRet.Visible = Users_CheckL(0)
     End Sub
     Private Sub Flex_Ref()
-        On Error Resume Next
+        On Error GoTo Flex_Err
         Cursor = Cursors.WaitCursor
 
         Call Reading_Record(SWhere)
@@ -206,6 +206,23 @@ Public Class FrmIAE28
         End If
 
         Cursor = Cursors.Default
+        Exit Sub
+Flex_Err:
+        Cursor = Cursors.Default
+        Dim ErrMsg As String = Err.Description
+        Resume Flex_End
+Flex_End:
+        On Error Resume Next
+        ' The reader is closed before the message box waits.
+        If DatabaseType = 0 Then
+            GDR.Close()
+        ElseIf DatabaseType = 1 Then
+            AccessDR.Close()
+        ElseIf DatabaseType = 2 Then
+            MyDR.Close()
+        End If
+        S_Enabled()
+        MsgBox(ErrMsg, MsgBoxStyle.Critical)
     End Sub
     Private Sub DG_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles DG.CellFormatting
         DG.DefaultCellStyle.BackColor = Color.LightGreen
