@@ -180,12 +180,14 @@ Public Class FrmIAE31
             SGroupBy = " Group By [G_NumCode], [SGroup], [G_Code], [G_Name], [Type], IIf([CodeInv] = 8, 'Eat in', IIf([CodeInv] = 9, 'Takeaway', 'Delivery')), [CodeInv]"
         End If
         If DatabaseType = 2 Then SGroupBy = Replace_MySql(SGroupBy)
+        Err.Clear()
         If DatabaseType = 0 Then
             ' TypeE = '' is added only to the Stock_F_G row query. Order By CodeInv keeps each
             ' invoice type in one contiguous block, which the group headings in PrintPageHandler1
             ' depend on.
             GSQLCmd = New SqlCommand("SELECT " & STable & " FROM Stock_F_G" & SWhere & " And TypeE = ''" & SGroupBy & " Order By [CodeInv], [SGroup], [G_Name], [Type]", GSQLConnection)
             GDR = GSQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
@@ -193,6 +195,7 @@ Public Class FrmIAE31
         ElseIf DatabaseType = 1 Then
             AccessCmd = New OleDbCommand("SELECT " & STable & " FROM Stock_F_G" & SWhere & " And TypeE = ''" & SGroupBy & " Order By [CodeInv], [SGroup], [G_Name], [Type]", AccessConnection)
             AccessDR = AccessCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
@@ -200,6 +203,7 @@ Public Class FrmIAE31
         ElseIf DatabaseType = 2 Then
             MySQLCmd = New MySqlCommand("SELECT " & STable & " FROM Stock_F_G" & SWhere & " And TypeE = ''" & SGroupBy & " Order By CodeInv, SGroup, G_Name, Type", MySQLConnection)
             MyDR = MySQLCmd.ExecuteReader
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical)
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
@@ -510,7 +514,9 @@ Public Class FrmIAE31
         strFormat.LineAlignment = StringAlignment.Center
         strFormat.Trimming = StringTrimming.EllipsisCharacter
         If File.Exists(Application.StartupPath & "\Logo.Png") Then
-            e.Graphics.DrawImage(Image.FromFile(Application.StartupPath & "\Logo.Png"), 70, 5, 135, 100)
+            Dim Logo As Image = Image.FromFile(Application.StartupPath & "\Logo.Png")
+            e.Graphics.DrawImage(Logo, 70, 5, 135, 100)
+            Logo.Dispose()
             i = 110
         Else
             i = 10
@@ -732,11 +738,15 @@ Public Class FrmIAE31
             i += 20
         End If
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(5, i, 265, 1))
+        PrintFont.Dispose()
+        PrintFont1.Dispose()
+        prFont.Dispose()
+        strFormat.Dispose()
         e.HasMorePages = False
     End Sub
 
     ''' <summary>
-    ''' The summary slip shows the grand total, the last invoice of the TDate day and a print stamp.
+    ''' The summary slip shows the grand total, the last invoice of the last reported day and a print stamp.
     ''' </summary>
     Private Sub PrintPageHandler2(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         ' Under Mono the PDF printer draws text in layout boxes only with points as page unit.
@@ -799,14 +809,15 @@ Public Class FrmIAE31
         ' "0.00" on the detailed slip.
         e.Graphics.DrawString(FormatNumber(Total, Users_Digits, TriState.UseDefault, TriState.UseDefault, TriState.True), prFont, Brushes.Black, New RectangleF(5, i + 60, 265, 30), strFormat)
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(5, i + 110, 265, 1))
+        Dim LDate As Date = If(ELVIZA22, TDate.Value, SDate.Value)
 
         If DatabaseType = 0 Then
             GDR = Nothing
             GSQLCmd.CommandType = CommandType.Text
-            ' The last invoice is looked up by TDate alone, highest NumOrder first, without the
+            ' The last invoice is looked up by the last reported day alone, highest NumOrder first, without the
             ' report's other filters. When there is no row, HasRows is False and the line is left
             ' out.
-            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(TDate.Value, R_Date) & "' Order By [NumOrder] Desc"
+            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(LDate, R_Date) & "' Order By [NumOrder] Desc"
             GDR = GSQLCmd.ExecuteReader
             GDR.Read()
             If GDR.HasRows = True Then
@@ -816,7 +827,7 @@ Public Class FrmIAE31
         ElseIf DatabaseType = 1 Then
             AccessDR = Nothing
             AccessCmd.CommandType = CommandType.Text
-            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(TDate.Value, R_Date) & "# Order By [NumOrder] Desc"
+            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(LDate, R_Date) & "# Order By [NumOrder] Desc"
             AccessDR = AccessCmd.ExecuteReader
             AccessDR.Read()
             If AccessDR.HasRows = True Then
@@ -826,7 +837,7 @@ Public Class FrmIAE31
         ElseIf DatabaseType = 2 Then
             MyDR = Nothing
             MySQLCmd.CommandType = CommandType.Text
-            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(TDate.Value, R_Date) & "' Order By NumOrder Desc"
+            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(LDate, R_Date) & "' Order By NumOrder Desc"
             MyDR = MySQLCmd.ExecuteReader
             MyDR.Read()
             If MyDR.HasRows = True Then
@@ -841,6 +852,10 @@ Public Class FrmIAE31
         gStr = Now.ToShortDateString & " " & Now.ToShortTimeString & " - " & Users_UserName
         e.Graphics.DrawString(gStr, PrintFont1, Brushes.Black, New RectangleF(5, i + 130, 265, 20), strFormat)
         e.Graphics.DrawString("******", PrintFont1, Brushes.Black, New RectangleF(5, i + 150, 265, 20), strFormat)
+        PrintFont.Dispose()
+        PrintFont1.Dispose()
+        prFont.Dispose()
+        strFormat.Dispose()
         e.HasMorePages = False
     End Sub
 
