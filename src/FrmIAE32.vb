@@ -538,7 +538,9 @@ Public Class FrmIAE32
         ' When Logo.Png sits beside the executable, it takes the top 110 units. The large first
         ' header line is then skipped, because that line is drawn only while YY is still 10.
         If System.IO.File.Exists(Application.StartupPath & "\Logo.Png") Then
-            e.Graphics.DrawImage(Image.FromFile(System.Windows.Forms.Application.StartupPath & "\Logo.Png"), 70, 5, 135, 100)
+            Dim Logo As Image = Image.FromFile(System.Windows.Forms.Application.StartupPath & "\Logo.Png")
+            e.Graphics.DrawImage(Logo, 70, 5, 135, 100)
+            Logo.Dispose()
             YY = 110
         Else
 
@@ -571,7 +573,7 @@ Public Class FrmIAE32
         With DG
             For X As Integer = 0 To .RowCount - 1
                 ' A section heading is drawn whenever the invoice type text differs from the
-                ' previous row's. ID keeps that section's CodeInv for its subtotal query.
+                ' previous row's. ID keeps that section's first CodeInv for its subtotal query.
                 If TextStr <> .Item(3, X).Value Then
                     TextStr = .Item(3, X).Value
                     ID = Val(.Item(4, X).Value)
@@ -596,10 +598,11 @@ Public Class FrmIAE32
                 End If
 
                 If PP Then
-                    ' Per-type subtotals reuse SWhere plus the section's CodeInv, so they follow
+                    ' Per-type subtotals reuse SWhere plus the section's CodeInv (every code from 10
+                    ' up for Delivery), so they follow
                     ' the same filters as the grid. The settlement adjustment made to Total in
                     ' Flex_Ref does not apply to these figures.
-                    Dim SW As String = "Select Sum(SolNet) AS STotal, Sum(SolH) AS SSolH, Sum(MVAT) AS SMVAT, Sum(SolOther) AS SSolOther From Stock_F" & SWhere & " And CodeInv = " & ID
+                    Dim SW As String = "Select Sum(SolNet) AS STotal, Sum(SolH) AS SSolH, Sum(MVAT) AS SMVAT, Sum(SolOther) AS SSolOther From Stock_F" & SWhere & " And CodeInv " & If(ID >= 10, ">= 10", "= " & ID)
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = SW
                         GDR = GSQLCmd.ExecuteReader
@@ -743,6 +746,10 @@ Public Class FrmIAE32
         End If
         e.Graphics.DrawRectangle(Pens.Black, New Rectangle(5, YY, 265, 1))
         e.HasMorePages = False
+        Font1.Dispose()
+        Font2.Dispose()
+        Font3.Dispose()
+        myStringFormat.Dispose()
 
     End Sub
 
@@ -799,9 +806,9 @@ Public Class FrmIAE32
         If DatabaseType = 0 Then
             GDR = Nothing
             GSQLCmd.CommandType = CommandType.Text
-            ' This looks only at TDate, in both date modes, and applies none of the report
+            ' This looks only at the last reported day (TDate, or SDate in single-date mode), and applies none of the report
             ' filters. The first row read is the highest NumOrder on that day.
-            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(TDate.Value, R_Date) & "' Order By [NumOrder] Desc"
+            GSQLCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = '" & Format(If(ELVIZA22, TDate.Value, SDate.Value), R_Date) & "' Order By [NumOrder] Desc"
             GDR = GSQLCmd.ExecuteReader()
             GDR.Read()
             ' When that day has no invoice, the line is skipped.
@@ -812,7 +819,7 @@ Public Class FrmIAE32
         ElseIf DatabaseType = 1 Then
             AccessDR = Nothing
             AccessCmd.CommandType = CommandType.Text
-            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(TDate.Value, R_Date) & "# Order By [NumOrder] Desc"
+            AccessCmd.CommandText = "SELECT * FROM [Stock_F] Where [Date] = #" & Format(If(ELVIZA22, TDate.Value, SDate.Value), R_Date) & "# Order By [NumOrder] Desc"
             AccessDR = AccessCmd.ExecuteReader()
             AccessDR.Read()
             If AccessDR.HasRows Then
@@ -822,7 +829,7 @@ Public Class FrmIAE32
         ElseIf DatabaseType = 2 Then
             MyDR = Nothing
             MySQLCmd.CommandType = CommandType.Text
-            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(TDate.Value, R_Date) & "' Order By NumOrder Desc"
+            MySQLCmd.CommandText = "SELECT * FROM Stock_F Where Date = '" & Format(If(ELVIZA22, TDate.Value, SDate.Value), R_Date) & "' Order By NumOrder Desc"
             MyDR = MySQLCmd.ExecuteReader()
             MyDR.Read()
             If MyDR.HasRows Then
@@ -836,6 +843,10 @@ Public Class FrmIAE32
         e.Graphics.DrawString(gStr, Font2, Brushes.Black, New RectangleF(5, YY + 130, 265, 20), myStringFormat)
         e.Graphics.DrawString("******", Font2, Brushes.Black, New RectangleF(5, YY + 150, 265, 20), myStringFormat)
 
+        Font1.Dispose()
+        Font2.Dispose()
+        Font3.Dispose()
+        myStringFormat.Dispose()
         e.HasMorePages = False
     End Sub
 End Class
