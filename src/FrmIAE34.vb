@@ -55,8 +55,8 @@ Public Class FrmIAE34
     End Sub
     '=========================================================
     Private Sub Flex_Ref()
-        ' A failing query or column lookup is skipped, so the grid or the labels can keep the
-        ' values from the previous load.
+        ' A failing query or column lookup is skipped, so the grid can keep the values from the
+        ' previous load, and a total that cannot be read is left blank.
         On Error Resume Next
         Me.Cursor = Cursors.WaitCursor
         '=====================================
@@ -160,6 +160,15 @@ Public Class FrmIAE34
         '===========================================
         If DG.RowCount > 0 Then
             TQty.Text = "Reports : " & DG.Rows.Count
+            Cash.Text = ""
+            Card.Text = ""
+            Credit.Text = ""
+            Total.Text = ""
+            VAT.Text = ""
+            Eatin.Text = ""
+            Takeaway.Text = ""
+            Delivery.Text = ""
+            NoVAT.Text = ""
 
             If DatabaseType = 0 Then
                 If Option1.Checked Then
@@ -314,6 +323,8 @@ Public Class FrmIAE34
         ' Stock_G.
         For w = 0 To DatS.Tables("Stock_F").Rows.Count - 1
             T_NumRec = DatS.Tables("Stock_F").Rows(w).Item("Number").ToString
+            Err.Clear()
+            Dim RevFailed As Boolean = False
             If DatabaseType = 0 Then
                 DatSI = New SqlDataAdapter("SELECT * FROM [Stock_G] Where [Number] = " & T_NumRec & " Order By [Num]", GSQLConnection)
                 DatSI.Fill(DatS, "Stock_G")
@@ -324,25 +335,30 @@ Public Class FrmIAE34
                 DatSIM = New MySqlDataAdapter("SELECT * FROM Stock_G Where Number = " & T_NumRec & " Order By Num", MySQLConnection)
                 DatSIM.Fill(DatS, "Stock_G")
             End If
+            If Err.Number <> 0 Then RevFailed = True
             For W2 = 0 To DatS.Tables("Stock_G").Rows.Count - 1
                 If DatS.Tables("Stock_G").Rows(W2).Item("TypeE").ToString = "" Then
                     Remove_Items_Balance(DatS.Tables("Stock_F").Rows(w).Item("NoInv").ToString, DatS.Tables("Stock_F").Rows(w).Item("Money").ToString, DatS.Tables("Stock_F").Rows(w).Item("SolM").ToString, DatS.Tables("Stock_F").Rows(w).Item("Total").ToString, DatS.Tables("Stock_F").Rows(w).Item("SolOther").ToString, DatS.Tables("Stock_F").Rows(w).Item("SolH").ToString, DatS.Tables("Stock_F").Rows(w).Item("Send").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Code").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Stock").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Mensure").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Color").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Type").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Qty").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Total").ToString, DatS.Tables("Stock_G").Rows(W2).Item("SolRet").ToString, DatS.Tables("Stock_F").Rows(w).Item("Number").ToString)
                 Else
                     Remove_Items_Gather(DatS.Tables("Stock_F").Rows(w).Item("NoInv").ToString, DatS.Tables("Stock_F").Rows(w).Item("Money").ToString, DatS.Tables("Stock_F").Rows(w).Item("SolM").ToString, DatS.Tables("Stock_F").Rows(w).Item("Send").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Code").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Stock").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Mensure").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Color").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Type").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Qty").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Total").ToString, DatS.Tables("Stock_G").Rows(W2).Item("Gather").ToString, DatS.Tables("Stock_F").Rows(w).Item("Number").ToString)
                 End If
+                If Err.Number <> 0 Then RevFailed = True
             Next
             ' Fill appends to "Stock_G", so it is cleared after each sale to keep lines from
             ' carrying over to the next.
             DatS.Tables("Stock_G").Clear()
-            ' NumInv <> 0 stops a sale number of 0 from matching Stock_D rows whose NumInv is 0.
-            Data_Delete("Stock_D", " Where [NumInv] <> 0 And [NumInv] = " & T_NumRec)
-            Data_Delete("Stock_F", " Where [Number] = " & T_NumRec)
-            Data_Delete("Stock_G", " Where [Number] = " & T_NumRec)
+            ' A sale whose lines were not all reversed keeps its rows.
+            If Not RevFailed Then
+                ' NumInv <> 0 stops a sale number of 0 from matching Stock_D rows whose NumInv is 0.
+                Data_Delete("Stock_D", " Where [NumInv] <> 0 And [NumInv] = " & T_NumRec)
+                Data_Delete("Stock_F", " Where [Number] = " & T_NumRec)
+                Data_Delete("Stock_G", " Where [Number] = " & T_NumRec)
+            End If
         Next
         DatS.Clear()
         Me.Cursor = Cursors.Default
-        ' The grid is not reloaded here. F5 or P07 shows the result.
         Close_Net()
+        Flex_Ref()
     End Sub
     '=========================================================
     Private Sub P06_Click(ByVal sender As Object, ByVal e As EventArgs) Handles P06.Click
