@@ -135,7 +135,9 @@ Public Class FrmINA25
 
         DataRc = New OleDb.OleDbDataAdapter("SELECT [Number], " & STable & ", [NumInv], [CodeInv] FROM [" & TableName & "] Where [Number] > 0" & TSFilter & " Order By [Number]", TempCon)
 
+        Err.Clear()
         DataRc.Fill(DataSet1, TableName)
+        If Err.Number <> 0 Then MsgBox(Err.Description)
         DG.DataSource = DataSet1
         DG.DataMember = TableName
 
@@ -270,6 +272,11 @@ Public Class FrmINA25
         dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & "\Report\Report.mdb")
         dbTemp.Execute("Delete * From [Save]")
         dbTemp.Execute("Delete * From FrmIN24")
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description)
+            If dbTemp.State = ObjectStateEnum.adStateOpen Then dbTemp.Close()
+            Exit Sub
+        End If
 
         If Open_Rec(dbTemp, RsTemp, "Select * From [Save]") = 0 Then
             RsTemp.AddNew()
