@@ -156,6 +156,12 @@ Public Class FrmImpA2
     Private Sub Add_To_Data(ByVal NumRec As Integer, ByVal S As String, ByVal Y As Integer)
         On Error Resume Next
         If NumRec = 0 Then Exit Sub
+        If tDS.Tables.Contains(S) Then
+            Dim tRow As DataRow = tDS.Tables(S).Rows(Y)
+            For Each tCol As DataColumn In tDS.Tables(S).Columns
+                If tCol.DataType Is GetType(String) AndAlso Not tCol.ReadOnly AndAlso Not IsDBNull(tRow(tCol)) Then tRow(tCol) = SqlText(tRow(tCol))
+            Next
+        End If
         Select Case S
             Case "ACC_A"
                 Data_UpDate("ACC_A", "[Code] = '" & tDS.Tables("ACC_A").Rows(Y)("Code").ToString & "', " & _
@@ -357,12 +363,12 @@ Public Class FrmImpA2
                             "[Money], [SolM], [Type]", _
                             CStr(NumRec) & ", '" & _
                             tDS.Tables("Stock_F").Rows(FoFo)("Code").ToString & "', '" & _
-                            tDS.Tables("Stock_G").Rows(Y)("Code").ToString & "', '" & _
+                            SqlText(tDS.Tables("Stock_G").Rows(Y)("Code")) & "', '" & _
                             Format(CDate(tDS.Tables("Stock_F").Rows(FoFo)("Date").ToString), S_Date) & "', " & _
                             tDS.Tables("Stock_G").Rows(Y)("UPrice").ToString & ", '" & _
                             tDS.Tables("Stock_F").Rows(FoFo)("Money").ToString & "', " & _
                             tDS.Tables("Stock_F").Rows(FoFo)("SolM").ToString & ", '" & _
-                            tDS.Tables("Stock_G").Rows(Y)("Type").ToString & "'")
+                            SqlText(tDS.Tables("Stock_G").Rows(Y)("Type")) & "'")
             Case "Stock_F"
                 Data_UpDate("Stock_F", "NumB = " & CStr(NumB) & ", " & _
                     "NumRec = 0, SP = " & Change_To_String(False) & ", " & _
@@ -377,7 +383,7 @@ Public Class FrmImpA2
                     "[SolH] = " & tDS.Tables("Stock_F").Rows(Y)("SolH").ToString & ", " & _
                     "[SolOther] = " & tDS.Tables("Stock_F").Rows(Y)("SolOther").ToString & ", " & _
                     "[SolD] = " & tDS.Tables("Stock_F").Rows(Y)("SolD").ToString & ", " & _
-                    "[SolPay] = " & tDS.Tables("Stock_F").Rows(Y)("SolD").ToString & ", " & _
+                    "[SolPay] = " & tDS.Tables("Stock_F").Rows(Y)("SolPay").ToString & ", " & _
                     "[SolRet] = " & tDS.Tables("Stock_F").Rows(Y)("SolRet").ToString & ", " & _
                     "[MVAT] = " & tDS.Tables("Stock_F").Rows(Y)("MVAT").ToString & ", " & _
                     "[Discount] = " & tDS.Tables("Stock_F").Rows(Y)("Discount").ToString & ", " & _
@@ -438,6 +444,10 @@ Public Class FrmImpA2
         End Select
     End Sub
     '---------------------------------------------------------------------------
+    Private Function SqlText(ByVal V As Object) As String
+        Return V.ToString.Replace("'", "''")
+    End Function
+    '---------------------------------------------------------------------------
     Private Function Dest_FileName() As String
         Dest_FileName = ""
         Dim Generator As New Random
@@ -450,7 +460,7 @@ Public Class FrmImpA2
     '---------------------------------------------------------------------------
     Private Sub CmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdOk.Click
 
-        On Error Resume Next
+        On Error GoTo ImportError
         Dim Dest As String = Dest_FileName()
         If MsgBox(LMessage(16), MsgBoxStyle.YesNo + MsgBoxStyle.Question, STitle) = MsgBoxResult.Yes Then
             Me.Cursor = Cursors.WaitCursor
@@ -553,7 +563,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("ACC_A").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = '" & tDS.Tables("ACC_A").Rows(Q)("Code").ToString & "'", "ACC_A", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = @P0", "ACC_A", DS, tDS.Tables("ACC_A").Rows(Q)("Code").ToString)
                         If DS.Tables("ACC_A").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(10, "ACC_A")
                         Else
@@ -598,7 +608,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("ACC_B").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = '" & tDS.Tables("ACC_B").Rows(Q)("Code").ToString & "'", "ACC_B", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = @P0", "ACC_B", DS, tDS.Tables("ACC_B").Rows(Q)("Code").ToString)
                         If DS.Tables("ACC_B").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(19, "ACC_B")
                         Else
@@ -641,7 +651,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("ACC_X").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = '" & tDS.Tables("ACC_X").Rows(Q)("UserName").ToString & "'", "ACC_X", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = @P0", "ACC_X", DS, tDS.Tables("ACC_X").Rows(Q)("UserName").ToString)
                         If DS.Tables("ACC_X").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(18, "ACC_X")
                         Else
@@ -677,7 +687,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("ACC_Z").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = '" & tDS.Tables("ACC_Z").Rows(Q)("Ras").ToString & "'", "ACC_Z", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = @P0", "ACC_Z", DS, tDS.Tables("ACC_Z").Rows(Q)("Ras").ToString)
                         If DS.Tables("ACC_Z").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(9, "ACC_Z")
                         Else
@@ -718,7 +728,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("Stock_A").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = '" & tDS.Tables("Stock_A").Rows(Q)("Code").ToString & "'", "Stock_A", DS)
+                        Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = @P0", "Stock_A", DS, tDS.Tables("Stock_A").Rows(Q)("Code").ToString)
                         If DS.Tables("Stock_A").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(1, "Stock_A")
                         Else
@@ -753,14 +763,14 @@ Public Class FrmImpA2
                         T_NumRec = DS.Tables("Stock_A").Rows(Q)("Number").ToString
 
                         Data_UpDate("Stock_A", "[NumG] = " & CStr(T_NumRec), _
-                                                 " Where [CodeG] = '" & tCode & "'")
+                                                 " Where [CodeG] = '" & SqlText(tCode) & "'")
                         Data_UpDate("Stock_C", "[NumCode] = " & CStr(T_NumRec) & _
-                                               ", [Name] = '" & DS.Tables("Stock_A").Rows(Q)("NameA").ToString & "'", _
-                                               " Where [Code] = '" & tCode & "' And [NumCode] <> 0")
+                                               ", [Name] = '" & SqlText(DS.Tables("Stock_A").Rows(Q)("NameA")) & "'", _
+                                               " Where [Code] = '" & SqlText(tCode) & "' And [NumCode] <> 0")
                         Data_UpDate("Stock_G", "[NumCode] = " & CStr(T_NumRec) & _
-                                               ", [SGroup] = '" & DS.Tables("Stock_A").Rows(Q)("SGroup").ToString & _
-                                               "', [Name] = '" & DS.Tables("Stock_A").Rows(Q)("NameA").ToString & "'", _
-                                               " Where [Code] = '" & tCode & "' And [SGroup] <> '*'")
+                                               ", [SGroup] = '" & SqlText(DS.Tables("Stock_A").Rows(Q)("SGroup")) & _
+                                               "', [Name] = '" & SqlText(DS.Tables("Stock_A").Rows(Q)("NameA")) & "'", _
+                                               " Where [Code] = '" & SqlText(tCode) & "' And [SGroup] <> '*'")
                         Bar1.Value = Q + 1
                         Application.DoEvents()
                     Next Q
@@ -788,7 +798,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("Stock_V").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = '" & tDS.Tables("Stock_V").Rows(Q)("Name").ToString & "'", "Stock_V", DS)
+                        Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = @P0", "Stock_V", DS, tDS.Tables("Stock_V").Rows(Q)("Name").ToString)
                         If DS.Tables("Stock_V").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(17, "Stock_V")
                         Else
@@ -824,7 +834,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("Stock_W").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = '" & tDS.Tables("Stock_W").Rows(Q)("Name").ToString & "'", "Stock_W", DS)
+                        Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = @P0", "Stock_W", DS, tDS.Tables("Stock_W").Rows(Q)("Name").ToString)
                         If DS.Tables("Stock_W").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(17, "Stock_W")
                         Else
@@ -867,7 +877,7 @@ Public Class FrmImpA2
                 Bar1.Value = 0
                 For Q As Integer = 0 To tDS.Tables("ACC_S").Rows.Count - 1
                     If Check2.Checked = True Then
-                        Read_To_DataSet("SELECT * FROM [ACC_S] Where [NumInv] = '" & tDS.Tables("ACC_S").Rows(Q)("NumInv").ToString & "'", "ACC_S", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_S] Where [NumInv] = @P0", "ACC_S", DS, tDS.Tables("ACC_S").Rows(Q)("NumInv").ToString)
                         If DS.Tables("ACC_S").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(5, "ACC_S")
                         Else
@@ -935,7 +945,7 @@ Public Class FrmImpA2
                                      "Stock_G", tDS)
                     For W As Integer = 0 To tDS.Tables("Stock_G").Rows.Count - 1
                         If CBool(tDS.Tables("Stock_G").Rows(W)("Gather").ToString) Then
-                            Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = '" & tDS.Tables("Stock_G").Rows(W)("Code").ToString & "'", "Stock_A", DS)
+                            Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = @P0", "Stock_A", DS, tDS.Tables("Stock_G").Rows(W)("Code").ToString)
                             Add_Items_Gather(tNumInv, "نقاط البيع", SM, SO, Send, DS.Tables("Stock_A").Rows(0)("Number").ToString, tDS.Tables("Stock_G").Rows(W)("Stock").ToString, "", "", "", CDbl(tDS.Tables("Stock_G").Rows(W)("Qty").ToString), False, SolRet, True, CDate(tDS.Tables("Stock_F").Rows(Z)("Date").ToString), tDS.Tables("Stock_G").Rows(W)("Serial").ToString)
                             If CDbl(tDS.Tables("Stock_G").Rows(W)("Qty").ToString) <> 0 Then
                                 SolRet = Math.Round((SolRet / CDbl(tDS.Tables("Stock_G").Rows(W)("Qty").ToString)), Users_Digits)
@@ -949,19 +959,19 @@ Public Class FrmImpA2
                                         "[Total], [TVAT], [SolRet], [Gather]", _
                                         CStr(tNumInv) & ", " & _
                                         CStr(NumP) & ", '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Stock").ToString & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("SGroup").ToString & "', " & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Stock")) & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("SGroup")) & "', " & _
                                         DS.Tables("Stock_A").Rows(0)("Number").ToString & ", '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Code").ToString & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Name").ToString & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Serial").ToString & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("BarCode").ToString & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Note").ToString & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Mensure").ToString & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Color").ToString & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Code")) & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Name")) & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Serial")) & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("BarCode")) & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Note")) & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Mensure")) & "', '" & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Color")) & "', '" & _
                                         DT1 & "', '" & _
                                         DT1 & "', '" & _
-                                        tDS.Tables("Stock_G").Rows(W)("Type").ToString & "', " & _
+                                        SqlText(tDS.Tables("Stock_G").Rows(W)("Type")) & "', " & _
                                         "'X', 0, 0, " & _
                                         tDS.Tables("Stock_G").Rows(W)("Qty").ToString & ", " & _
                                         SolRet & ", " & Math.Round((CDbl(tDS.Tables("Stock_G").Rows(W)("Qty").ToString) * SolRet), Users_Digits) & ", 0, 0, " & _
@@ -984,20 +994,20 @@ Public Class FrmImpA2
                                     "[Total], [TVAT], [SolRet], [Gather]", _
                                     CStr(tNumInv) & ", " & _
                                     CStr(NumP) & ", '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Stock").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("SGroup").ToString & "', " & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Stock")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("SGroup")) & "', " & _
                                     tDS.Tables("Stock_G").Rows(W)("NumCode").ToString & ", '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Code").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Name").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Serial").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("BarCode").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Note").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Mensure").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Color").ToString & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Code")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Name")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Serial")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("BarCode")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Note")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Mensure")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Color")) & "', '" & _
                                     DT1 & "', '" & _
                                     DT1 & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("Type").ToString & "', '" & _
-                                    tDS.Tables("Stock_G").Rows(W)("TypeE").ToString & "', " & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("Type")) & "', '" & _
+                                    SqlText(tDS.Tables("Stock_G").Rows(W)("TypeE")) & "', " & _
                                     tDS.Tables("Stock_G").Rows(W)("Discount").ToString & ", " & _
                                     tDS.Tables("Stock_G").Rows(W)("VAT").ToString & ", " & _
                                     tDS.Tables("Stock_G").Rows(W)("Qty").ToString & ", " & _
@@ -1027,10 +1037,11 @@ Public Class FrmImpA2
                 tDS.Clear()
             End If
 
-            If Ext = False Then IO.File.Delete(Dest)
             tGSQLConnection.Close()
             tAccessConnection.Close()
             tMySQLConnection.Close()
+            tSQLiteConnection.Close()
+            If Ext = False Then IO.File.Delete(Dest)
             tSQLiteConnection.Close()
             Me.Cursor = Cursors.Default
 
@@ -1045,6 +1056,18 @@ Public Class FrmImpA2
             Me.CmdServer.Enabled = True
             Me.Close()
         End If
+        Exit Sub
+ImportError:
+        Me.Cursor = Cursors.Default
+        tGSQLConnection.Close()
+        tAccessConnection.Close()
+        tMySQLConnection.Close()
+        tSQLiteConnection.Close()
+        MsgBox(Err.Description, MsgBoxStyle.OkOnly, STitle)
+        Me.CmdOk.Enabled = True
+        Me.CmdCancel.Enabled = True
+        Me.CmdEdit.Enabled = True
+        Me.CmdServer.Enabled = True
     End Sub
     '---------------------------------------------------------------------------
     Private Sub CmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdCancel.Click
