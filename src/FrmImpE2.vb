@@ -141,6 +141,12 @@ Public Class FrmImpE2
     Private Sub Add_To_Data(ByVal NumRec As Integer, ByVal S As String, ByVal Y As Integer)
         On Error Resume Next
         If NumRec = 0 Then Exit Sub
+        If tDS.Tables.Contains(S) Then
+            Dim tRow As DataRow = tDS.Tables(S).Rows(Y)
+            For Each tCol As DataColumn In tDS.Tables(S).Columns
+                If tCol.DataType Is GetType(String) AndAlso Not tCol.ReadOnly AndAlso Not IsDBNull(tRow(tCol)) Then tRow(tCol) = tRow(tCol).ToString.Replace("'", "''")
+            Next
+        End If
 
         Select Case S
 
@@ -349,8 +355,8 @@ Public Class FrmImpE2
             Case "Stock_D"
 
                 Data_Insert("Stock_D", "[NumInv], [CodeA], [CodeB], [Date], [UPrice], [Money], [SolM], [Type]",
-                            NumRec & ", '" & tDS.Tables("Stock_F").Rows(FoFo)("Code").ToString & "', '" & tDS.Tables("Stock_G").Rows(Y)("Code").ToString & "', '" & Format(CDate(tDS.Tables("Stock_F").Rows(FoFo)("Date").ToString), S_Date) & "', " &
-                            tDS.Tables("Stock_G").Rows(Y)("UPrice").ToString & ", '" & tDS.Tables("Stock_F").Rows(FoFo)("Money").ToString & "', " & tDS.Tables("Stock_F").Rows(FoFo)("SolM").ToString & ", '" & tDS.Tables("Stock_G").Rows(Y)("Type").ToString & "'")
+                            NumRec & ", '" & tDS.Tables("Stock_F").Rows(FoFo)("Code").ToString & "', '" & tDS.Tables("Stock_G").Rows(Y)("Code").ToString.Replace("'", "''") & "', '" & Format(CDate(tDS.Tables("Stock_F").Rows(FoFo)("Date").ToString), S_Date) & "', " &
+                            tDS.Tables("Stock_G").Rows(Y)("UPrice").ToString & ", '" & tDS.Tables("Stock_F").Rows(FoFo)("Money").ToString & "', " & tDS.Tables("Stock_F").Rows(FoFo)("SolM").ToString & ", '" & tDS.Tables("Stock_G").Rows(Y)("Type").ToString.Replace("'", "''") & "'")
 
             Case "Stock_F"
 
@@ -366,7 +372,7 @@ Public Class FrmImpE2
                                      "[SolH] = " & tDS.Tables("Stock_F").Rows(Y)("SolH").ToString & ", " &
                                      "[SolOther] = " & tDS.Tables("Stock_F").Rows(Y)("SolOther").ToString & ", " &
                                      "[SolD] = " & tDS.Tables("Stock_F").Rows(Y)("SolD").ToString & ", " &
-                                     "[SolPay] = " & tDS.Tables("Stock_F").Rows(Y)("SolD").ToString & ", " &
+                                     "[SolPay] = " & tDS.Tables("Stock_F").Rows(Y)("SolPay").ToString & ", " &
                                      "[SolRet] = " & tDS.Tables("Stock_F").Rows(Y)("SolRet").ToString & ", " &
                                      "[MVAT] = " & tDS.Tables("Stock_F").Rows(Y)("MVAT").ToString & ", " &
                                      "[Discount] = " & tDS.Tables("Stock_F").Rows(Y)("Discount").ToString & ", " &
@@ -438,7 +444,7 @@ Public Class FrmImpE2
     End Function
 
     Private Sub CmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdOk.Click
-        On Error Resume Next
+        On Error GoTo ImportError
 
         Dim RndNumber As String : RndNumber = Dest_FileName()
 
@@ -513,7 +519,7 @@ Public Class FrmImpE2
                 For I As Integer = 0 To tDS.Tables("ACC_A").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = '" & tDS.Tables("ACC_A").Rows(I)("Code").ToString & "'", "ACC_A", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = @P0", "ACC_A", DS, tDS.Tables("ACC_A").Rows(I)("Code").ToString)
 
                         If DS.Tables("ACC_A").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(10, "ACC_A")
@@ -555,7 +561,7 @@ Public Class FrmImpE2
                 For J As Integer = 0 To tDS.Tables("ACC_B").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = '" & tDS.Tables("ACC_B").Rows(J)("Code").ToString & "'", "ACC_B", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_B] Where [Code] = @P0", "ACC_B", DS, tDS.Tables("ACC_B").Rows(J)("Code").ToString)
 
                         If DS.Tables("ACC_B").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(19, "ACC_B")
@@ -599,7 +605,7 @@ Public Class FrmImpE2
                 For I As Integer = 0 To tDS.Tables("ACC_X").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = '" & tDS.Tables("ACC_X").Rows(I)("UserName").ToString & "'", "ACC_X", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_X] Where [UserName] = @P0", "ACC_X", DS, tDS.Tables("ACC_X").Rows(I)("UserName").ToString)
 
                         If DS.Tables("ACC_X").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(18, "ACC_X")
@@ -636,7 +642,7 @@ Public Class FrmImpE2
                 For J As Integer = 0 To tDS.Tables("ACC_Z").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = '" & tDS.Tables("ACC_Z").Rows(J)("Ras").ToString & "'", "ACC_Z", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_Z] Where [Ras] = @P0", "ACC_Z", DS, tDS.Tables("ACC_Z").Rows(J)("Ras").ToString)
 
                         If DS.Tables("ACC_Z").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(9, "ACC_Z")
@@ -674,7 +680,7 @@ Public Class FrmImpE2
                 For J As Integer = 0 To tDS.Tables("Stock_A").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = '" & tDS.Tables("Stock_A").Rows(J)("Code").ToString & "'", "Stock_A", DS)
+                        Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = @P0", "Stock_A", DS, tDS.Tables("Stock_A").Rows(J)("Code").ToString)
 
                         If DS.Tables("Stock_A").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(1, "Stock_A")
@@ -719,11 +725,11 @@ Public Class FrmImpE2
                         tCode = DS.Tables("Stock_A").Rows(I)("Code").ToString
                         T_NumRec = DS.Tables("Stock_A").Rows(I)("Number").ToString
 
-                        Data_UpDate("Stock_A", "[NumG] = " & T_NumRec, " Where [CodeG] = '" & tCode & "'")
-                        Data_UpDate("Stock_C", "[NumCode] = " & T_NumRec & ", [Name] = '" & DS.Tables("Stock_A").Rows(I)("NameA").ToString & "'", " Where [Code] = '" & tCode & "' And [NumCode] <> 0")
-                        Data_UpDate("Stock_G", "[NumCode] = " & T_NumRec & ", [SGroup] = '" & DS.Tables("Stock_A").Rows(I)("SGroup").ToString & "', " &
-                                           "[Name] = '" & DS.Tables("Stock_A").Rows(I)("NameA").ToString & "'",
-                                           " Where [Code] = '" & tCode & "' And [SGroup] <> '*'")
+                        Data_UpDate("Stock_A", "[NumG] = " & T_NumRec, " Where [CodeG] = '" & Replace(tCode, "'", "''") & "'")
+                        Data_UpDate("Stock_C", "[NumCode] = " & T_NumRec & ", [Name] = '" & DS.Tables("Stock_A").Rows(I)("NameA").ToString.Replace("'", "''") & "'", " Where [Code] = '" & Replace(tCode, "'", "''") & "' And [NumCode] <> 0")
+                        Data_UpDate("Stock_G", "[NumCode] = " & T_NumRec & ", [SGroup] = '" & DS.Tables("Stock_A").Rows(I)("SGroup").ToString.Replace("'", "''") & "', " &
+                                           "[Name] = '" & DS.Tables("Stock_A").Rows(I)("NameA").ToString.Replace("'", "''") & "'",
+                                           " Where [Code] = '" & Replace(tCode, "'", "''") & "' And [SGroup] <> '*'")
                         Bar1.Value = I + 1 : Application.DoEvents()
 
                     Next
@@ -751,7 +757,7 @@ Public Class FrmImpE2
                 For I As Integer = 0 To tDS.Tables("Stock_V").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = '" & tDS.Tables("Stock_V").Rows(I)("Name").ToString & "'", "Stock_V", DS)
+                        Read_To_DataSet("SELECT * FROM [Stock_V] Where [Name] = @P0", "Stock_V", DS, tDS.Tables("Stock_V").Rows(I)("Name").ToString)
 
                         If DS.Tables("Stock_V").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(17, "Stock_V")
@@ -787,7 +793,7 @@ Public Class FrmImpE2
                 For I As Integer = 0 To tDS.Tables("Stock_W").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = '" & tDS.Tables("Stock_W").Rows(I)("Name").ToString & "'", "Stock_W", DS)
+                        Read_To_DataSet("SELECT * FROM [Stock_W] Where [Name] = @P0", "Stock_W", DS, tDS.Tables("Stock_W").Rows(I)("Name").ToString)
 
                         If DS.Tables("Stock_W").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(17, "Stock_W")
@@ -829,7 +835,7 @@ Public Class FrmImpE2
                 For J As Integer = 0 To tDS.Tables("ACC_S").Rows.Count - 1
 
                     If Check2.Checked Then
-                        Read_To_DataSet("SELECT * FROM [ACC_S] Where [NumInv] = '" & tDS.Tables("ACC_S").Rows(J)("NumInv").ToString & "'", "ACC_S", DS)
+                        Read_To_DataSet("SELECT * FROM [ACC_S] Where [NumInv] = @P0", "ACC_S", DS, tDS.Tables("ACC_S").Rows(J)("NumInv").ToString)
 
                         If DS.Tables("ACC_S").Rows.Count = 0 Then
                             T_NumRec = Add_Rec_Empty(5, "ACC_S")
@@ -896,7 +902,7 @@ Public Class FrmImpE2
 
                         If CBool(tDS.Tables("Stock_G").Rows(I)("Gather").ToString) = True Then
 
-                            Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = '" & tDS.Tables("Stock_G").Rows(I)("Code").ToString & "'", "Stock_A", DS)
+                            Read_To_DataSet("SELECT * FROM [Stock_A] Where [Code] = @P0", "Stock_A", DS, tDS.Tables("Stock_G").Rows(I)("Code").ToString)
                             Add_Items_Gather(tNumInv, "نقاط البيع", SM, SO, Send, DS.Tables("Stock_A").Rows(0)("Number").ToString,
                                              tDS.Tables("Stock_G").Rows(I)("Stock").ToString, "", "", "", tDS.Tables("Stock_G").Rows(I)("Qty").ToString, False, SolRet, True, CDate(tDS.Tables("Stock_F").Rows(J)("Date").ToString), tDS.Tables("Stock_G").Rows(I)("Serial").ToString)
 
@@ -906,8 +912,8 @@ Public Class FrmImpE2
                             End If
 
                             Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]",
-                                        tNumInv & ", " & NumP & ", '" & tDS.Tables("Stock_G").Rows(I)("Stock").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("SGroup").ToString & "', " & DS.Tables("Stock_A").Rows(0)("Number").ToString & ", '" & tDS.Tables("Stock_G").Rows(I)("Code").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Name").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Serial").ToString & "', " &
-                                       "'" & tDS.Tables("Stock_G").Rows(I)("BarCode").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Note").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Mensure").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Color").ToString & "', '" & DT1 & "', '" & DT1 & "', '" & tDS.Tables("Stock_G").Rows(I)("Type").ToString & "', " &
+                                        tNumInv & ", " & NumP & ", '" & tDS.Tables("Stock_G").Rows(I)("Stock").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("SGroup").ToString.Replace("'", "''") & "', " & DS.Tables("Stock_A").Rows(0)("Number").ToString & ", '" & tDS.Tables("Stock_G").Rows(I)("Code").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Name").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Serial").ToString.Replace("'", "''") & "', " &
+                                       "'" & tDS.Tables("Stock_G").Rows(I)("BarCode").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Note").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Mensure").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Color").ToString.Replace("'", "''") & "', '" & DT1 & "', '" & DT1 & "', '" & tDS.Tables("Stock_G").Rows(I)("Type").ToString.Replace("'", "''") & "', " &
                                        "'X', 0, 0, " & tDS.Tables("Stock_G").Rows(I)("Qty").ToString & ", " & SolRet & ", " & Math.Round(tDS.Tables("Stock_G").Rows(I)("Qty").ToString * SolRet, Users_Digits) & ", 0, 0, " & Change_To_String(True))
 
                             Add_Items_Gather(tNumInv, "نقاط البيع", SM, SO, Send, DS.Tables("Stock_A").Rows(0)("Number").ToString, tDS.Tables("Stock_G").Rows(I)("Stock").ToString,
@@ -923,9 +929,9 @@ Public Class FrmImpE2
                         Add_Items_Balance("نقاط البيع", SM, SO, SolRet, Send, tDS.Tables("Stock_G").Rows(I)("Code").ToString, tDS.Tables("Stock_G").Rows(I)("Stock").ToString, tDS.Tables("Stock_G").Rows(I)("Mensure").ToString, tDS.Tables("Stock_G").Rows(I)("Color").ToString, tDS.Tables("Stock_G").Rows(I)("Type").ToString, tDS.Tables("Stock_G").Rows(I)("Qty").ToString, tDS.Tables("Stock_G").Rows(I)("UPrice").ToString, tDS.Tables("Stock_G").Rows(I)("Total").ToString, SolRet, tNumInv, CDate(tDS.Tables("Stock_F").Rows(J)("Date").ToString))
 
                         Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]",
-                                        tNumInv & ", " & NumP & ", '" & tDS.Tables("Stock_G").Rows(I)("Stock").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("SGroup").ToString & "', " & tDS.Tables("Stock_G").Rows(I)("NumCode").ToString & ", '" & tDS.Tables("Stock_G").Rows(I)("Code").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Name").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Serial").ToString & "', " &
-                                       "'" & tDS.Tables("Stock_G").Rows(I)("BarCode").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Note").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Mensure").ToString & "', '" & tDS.Tables("Stock_G").Rows(I)("Color").ToString & "', '" & DT1 & "', '" & DT1 & "', '" & tDS.Tables("Stock_G").Rows(I)("Type").ToString & "', " &
-                                       "'" & tDS.Tables("Stock_G").Rows(I)("TypeE").ToString & "', " & tDS.Tables("Stock_G").Rows(I)("Discount").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("VAT").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("Qty").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("UPrice").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("Total").ToString & ", " &
+                                        tNumInv & ", " & NumP & ", '" & tDS.Tables("Stock_G").Rows(I)("Stock").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("SGroup").ToString.Replace("'", "''") & "', " & tDS.Tables("Stock_G").Rows(I)("NumCode").ToString & ", '" & tDS.Tables("Stock_G").Rows(I)("Code").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Name").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Serial").ToString.Replace("'", "''") & "', " &
+                                       "'" & tDS.Tables("Stock_G").Rows(I)("BarCode").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Note").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Mensure").ToString.Replace("'", "''") & "', '" & tDS.Tables("Stock_G").Rows(I)("Color").ToString.Replace("'", "''") & "', '" & DT1 & "', '" & DT1 & "', '" & tDS.Tables("Stock_G").Rows(I)("Type").ToString.Replace("'", "''") & "', " &
+                                       "'" & tDS.Tables("Stock_G").Rows(I)("TypeE").ToString.Replace("'", "''") & "', " & tDS.Tables("Stock_G").Rows(I)("Discount").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("VAT").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("Qty").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("UPrice").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("Total").ToString & ", " &
                                        tDS.Tables("Stock_G").Rows(I)("TVAT").ToString & ", " & tDS.Tables("Stock_G").Rows(I)("SolRet").ToString & ", " & Change_To_String(CBool(tDS.Tables("Stock_G").Rows(I)("Gather").ToString)))
 
                         FoFo = J
@@ -952,8 +958,8 @@ Public Class FrmImpE2
 
             End If
 
-            If Ext = False Then System.IO.File.Delete(RndNumber)
             tGSQLConnection.Close() : tAccessConnection.Close() : tMySQLConnection.Close() : tSQLiteConnection.Close()
+            If Ext = False Then System.IO.File.Delete(RndNumber) : tSQLiteConnection.Close()
             Cursor = Cursors.Default
 
             If Exporter = True Then Call POS_Export_Database_Access(True, False, False, True)
@@ -962,6 +968,12 @@ Public Class FrmImpE2
             CmdOk.Enabled = True : CmdCancel.Enabled = True : CmdEdit.Enabled = True : CmdServer.Enabled = True : Me.Close()
 
         End If
+        Exit Sub
+ImportError:
+        Cursor = Cursors.Default
+        tGSQLConnection.Close() : tAccessConnection.Close() : tMySQLConnection.Close() : tSQLiteConnection.Close()
+        MsgBox(Err.Description, MsgBoxStyle.OkOnly, STitle)
+        CmdOk.Enabled = True : CmdCancel.Enabled = True : CmdEdit.Enabled = True : CmdServer.Enabled = True
     End Sub
 
     Private Sub CmdCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdCancel.Click
