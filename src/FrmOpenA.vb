@@ -13,9 +13,14 @@ Public Class FrmOpenA
         ' The grid is unbound first so it holds no binding to the rows being cleared.
         DataSet1.Clear()
 
+        Err.Clear()
         PassGo = Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
         DataRc = New OleDb.OleDbDataAdapter("Select * From [Files] Where [SType] = " & DatabaseType, Cn)
         DataRc.Fill(DataSet1, "Files")
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, STitle)
+            Err.Clear()
+        End If
 
         CLose_DataBaseAccess(Cn)
         DG.DataSource = DataSet1
@@ -234,16 +239,21 @@ Public Class FrmOpenA
                 ' entries store the uppercased full file path.
                 DataName = UCase(FrmLServer.List1.Text)
 
+                Err.Clear()
                 PassGo = Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
                 Cmd.Connection = Cn
                 Cmd.Parameters.Clear()
                 Cmd.CommandText = "UPDATE [Files] SET FileName = ? Where [Id] = " & DG.Item(0, DG.CurrentRow.Index).Value
                 Cmd.Parameters.AddWithValue("@FileName", DataName)
-                Cmd.ExecuteNonQuery()
+                If Err.Number = 0 Then Cmd.ExecuteNonQuery()
                 Cmd.Parameters.Clear()
                 CLose_DataBaseAccess(Cn)
 
-                DG.Item(2, DG.CurrentRow.Index).Value = DataName
+                If Err.Number = 0 Then
+                    DG.Item(2, DG.CurrentRow.Index).Value = DataName
+                Else
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, STitle)
+                End If
             End If
         Else
             FrmMain.OpenFileDialog1.Filter = "Database Access Files (*.DAT) | *.DAT"
@@ -258,16 +268,21 @@ Public Class FrmOpenA
 
                 DataName = UCase(FrmMain.OpenFileDialog1.FileName)
 
+                Err.Clear()
                 PassGo = Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
                 Cmd.Connection = Cn
                 Cmd.Parameters.Clear()
                 Cmd.CommandText = "UPDATE [Files] SET FileName = ? Where [Id] = " & DG.Item(0, DG.CurrentRow.Index).Value
                 Cmd.Parameters.AddWithValue("@FileName", DataName)
-                Cmd.ExecuteNonQuery()
+                If Err.Number = 0 Then Cmd.ExecuteNonQuery()
                 Cmd.Parameters.Clear()
                 CLose_DataBaseAccess(Cn)
 
-                DG.Item(2, DG.CurrentRow.Index).Value = DataName
+                If Err.Number = 0 Then
+                    DG.Item(2, DG.CurrentRow.Index).Value = DataName
+                Else
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, STitle)
+                End If
 
             End If
         End If
