@@ -17,9 +17,14 @@ Public Class FrmOpenE
         DG.ClearSelection()
         DG.DataSource = Nothing
         DataSet1.Clear()
+        Err.Clear()
         PassGo = Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
         DataRc = New Data.OleDb.OleDbDataAdapter("Select * From [Files] Where [SType] = " & DatabaseType, Cn)
         DataRc.Fill(DataSet1, "Files")
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, STitle)
+            Err.Clear()
+        End If
         CLose_DataBaseAccess(Cn)
         DG.DataSource = DataSet1
         DG.DataMember = "Files"
@@ -157,7 +162,7 @@ Public Class FrmOpenE
         Dim dn As String
         ' Double-clicking column 1 renames the entry and column 3 toggles the default flag. Other
         ' columns do nothing.
-        If DG.RowCount > 0 And DG.CurrentCell.ColumnIndex = 1 Then
+        If DG.RowCount > 0 AndAlso DG.CurrentCell.ColumnIndex = 1 Then
             dn = DG.Item(1, Me.DG.CurrentRow.Index).Value
             dn = InputBox(LMessage(4), STitle, dn)
             ' An empty answer or Cancel leaves the name unchanged.
@@ -172,7 +177,7 @@ Public Class FrmOpenE
             Cmd.Parameters.Clear()
             CLose_DataBaseAccess(Cn)
             DG.Item(1, Me.DG.CurrentRow.Index).Value = dn
-        ElseIf DG.RowCount > 0 And DG.CurrentCell.ColumnIndex = 3 Then
+        ElseIf DG.RowCount > 0 AndAlso DG.CurrentCell.ColumnIndex = 3 Then
             ' The cell is flipped first, and that new value is written to [Type].
             If CBool(DG.Item(3, Me.DG.CurrentRow.Index).Value) = True Then
                 DG.Item(3, Me.DG.CurrentRow.Index).Value = False
@@ -210,15 +215,20 @@ Public Class FrmOpenE
             If FrmLServer.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 ' Server database names are stored in upper case.
                 DataName = UCase(FrmLServer.List1.Text)
+                Err.Clear()
                 PassGo = Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
                 Cmd.Connection = Cn
                 Cmd.CommandText = "UPDATE [Files] SET FileName = ? Where [Id] = " & DG.Item(0, Me.DG.CurrentRow.Index).Value
                 Cmd.Parameters.Clear()
                 Cmd.Parameters.AddWithValue("@FileName", DataName)
-                Cmd.ExecuteNonQuery()
+                If Err.Number = 0 Then Cmd.ExecuteNonQuery()
                 Cmd.Parameters.Clear()
                 CLose_DataBaseAccess(Cn)
-                DG.Item(2, Me.DG.CurrentRow.Index).Value = DataName
+                If Err.Number = 0 Then
+                    DG.Item(2, Me.DG.CurrentRow.Index).Value = DataName
+                Else
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, STitle)
+                End If
             End If
         Else
             FrmMain.OpenFileDialog1.Filter = "Database Access Files (*.DAT) | *.DAT"
@@ -230,15 +240,20 @@ Public Class FrmOpenE
             FrmMain.OpenFileDialog1.ShowDialog()
             If FrmMain.OpenFileDialog1.SafeFileName <> "" Then
                 DataName = UCase(FrmMain.OpenFileDialog1.FileName)
+                Err.Clear()
                 PassGo = Open_DatabaseAccess(Cn, Application.StartupPath & "\DataBase.Mdb")
                 Cmd.Connection = Cn
                 Cmd.CommandText = "UPDATE [Files] SET FileName = ? Where [Id] = " & DG.Item(0, Me.DG.CurrentRow.Index).Value
                 Cmd.Parameters.Clear()
                 Cmd.Parameters.AddWithValue("@FileName", DataName)
-                Cmd.ExecuteNonQuery()
+                If Err.Number = 0 Then Cmd.ExecuteNonQuery()
                 Cmd.Parameters.Clear()
                 CLose_DataBaseAccess(Cn)
-                DG.Item(2, Me.DG.CurrentRow.Index).Value = DataName
+                If Err.Number = 0 Then
+                    DG.Item(2, Me.DG.CurrentRow.Index).Value = DataName
+                Else
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, STitle)
+                End If
             End If
         End If
         DataName = ""
