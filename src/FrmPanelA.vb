@@ -10,6 +10,7 @@ Public Class FrmPanelA
     Dim DS As New DataSet
     Dim Adapt As New SqlClient.SqlDataAdapter
     Dim bDoNotEdit As Boolean = False
+    Dim bF2Key As Boolean = False
     Dim AAdapt As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter
     Dim MAdapt As New MySqlDataAdapter
     Dim LastCol As Integer
@@ -61,17 +62,21 @@ Public Class FrmPanelA
                 ' the loop starts.
                 .Rows.RemoveAt(0)
             Next i
+            Err.Clear()
             If DatabaseType = 0 Then
                 Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [Panel] Order By [Number]", GSQLConnection)
                 Call Adapt.Fill(DS, "Panel")
+                If Err.Number <> 0 Then CmdSave.Enabled = False
                 Call DG_Size()
             ElseIf DatabaseType = 1 Then
                 AAdapt = New OleDb.OleDbDataAdapter("SELECT * FROM [Panel] Order By [Number]", AccessConnection)
                 AAdapt.Fill(DS, "Panel")
+                If Err.Number <> 0 Then CmdSave.Enabled = False
                 Call DG_Size()
             ElseIf DatabaseType = 2 Then
                 MAdapt = New MySqlDataAdapter("SELECT * FROM Panel Order By Number", MySQLConnection)
                 MAdapt.Fill(DS, "Panel")
+                If Err.Number <> 0 Then CmdSave.Enabled = False
                 Call DG_Size()
             End If
 
@@ -205,7 +210,7 @@ Public Class FrmPanelA
         ' Enter and Escape never open an editor here; DG_KeyDown and the overlays' own KeyDown
         ' handlers deal with them.
         If Asc(KeyCode) <> Keys.Enter And Asc(KeyCode) <> Keys.Escape Then
-            If Asc(KeyCode) = Keys.F2 Then
+            If Asc(KeyCode) = Keys.F2 And bF2Key Then
                 If Col = 1 Then
                     Call Read_Text(ACombo1, "Panel", "Type")
                     Call Activation_Item(1)
@@ -239,7 +244,7 @@ Public Class FrmPanelA
                     ACombo1.Text = ""
                     ' The editor opens empty and the pressed key is replayed into it, so the key
                     ' that started the edit becomes its first character.
-                    SendKeys.Send(KeyCode)
+                    SendKeys.Send(SendKeysText(KeyCode))
                 ElseIf Col = 2 Then
                     Call Activation_Item(3)
                     If DG.Item(Col, Row).Value = "" Then
@@ -251,16 +256,21 @@ Public Class FrmPanelA
                     Call Read_SAlert(ACombo1)
                     Call Activation_Item(1)
                     ACombo1.Text = ""
-                    SendKeys.Send(KeyCode)
+                    SendKeys.Send(SendKeysText(KeyCode))
                 Else
                     Call Activation_Item(2)
                     Text1.Text = ""
-                    SendKeys.Send(KeyCode)
+                    SendKeys.Send(SendKeysText(KeyCode))
                     SendKeys.Send("{End}")
                 End If
             End If
         End If
     End Sub
+
+    Private Function SendKeysText(ByVal C As Char) As String
+        If "+^%~(){}[]".IndexOf(C) >= 0 Then Return "{" & C & "}"
+        Return C
+    End Function
 
     ''' <summary>
     ''' This saves the grid back to the Panel table.
@@ -274,6 +284,8 @@ Public Class FrmPanelA
         ' row missing from the grid is gone from the table once this runs.
         Call Data_Delete("Panel", "")
         Dim I As Integer
+        Dim sErr As String = ""
+        Ok = True
         With DG
             For I = 0 To .RowCount - 1
                 ' Rows with an empty description are skipped, which keeps the 30 blank padding
@@ -289,15 +301,28 @@ Public Class FrmPanelA
                     ' goes through Val and is written unquoted, so "7x" is stored as 7 and "x" as
                     ' 0. The date is written with S_Date rather than the grid's yyyy/MM/dd display
                     ' format.
+                    Err.Clear()
                     Call Data_Insert("Panel", "[SDesc], [Type], [Alert], [SAlert], [Date]", _
-               "'" & Replace(CStr(.Item(0, I).Value), "'", "''") & "', '" & Replace(CStr(.Item(1, I).Value), "'", "''") & "', " & Val(.Item(4, I).Value) & _
-                ", '" & Replace(CStr(.Item(3, I).Value), "'", "''") & "', '" & Format(CDate(.Item(2, I).Value), S_Date) & "'")
+               "'" & SqlText(.Item(0, I).Value) & "', '" & SqlText(.Item(1, I).Value) & "', " & Val(.Item(4, I).Value) & _
+                ", '" & SqlText(.Item(3, I).Value) & "', '" & Format(CDate(.Item(2, I).Value), S_Date) & "'")
+                    If Err.Number <> 0 Then
+                        Ok = False
+                        sErr = Err.Description
+                        Err.Clear()
+                    End If
                 End If
             Next I
         End With
         Call Close_Net()
         Me.Cursor = Cursors.Default
+        If Not Ok Then MsgBox(sErr, MsgBoxStyle.Critical, STitle)
     End Sub
+
+    Private Function SqlText(ByVal V As Object) As String
+        Dim S As String = Replace(CStr(V), "'", "''")
+        If DatabaseType = 2 Then S = Replace(S, "\", "\\")
+        Return S
+    End Function
 
     Private Sub CmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdSave.Click
         Call S_Save()
@@ -453,7 +478,9 @@ Public Class FrmPanelA
         On Error Resume Next
         If DG.RowCount > 0 Then
             If e.KeyCode = Keys.F2 Then
+                bF2Key = True
                 Call pEditGrid(Chr(e.KeyCode), DG.CurrentCell.ColumnIndex, DG.CurrentCell.RowIndex)
+                bF2Key = False
             ElseIf e.KeyCode = Keys.F3 And DG.CurrentCell.RowIndex > 0 Then
                 ' F3 copies the value from the row above and is skipped on the first row.
                 DG.Item(DG.CurrentCell.ColumnIndex, DG.CurrentRow.Index).Value = DG.Item(DG.CurrentCell.ColumnIndex, DG.CurrentRow.Index - 1).Value
