@@ -5,6 +5,7 @@ Public Class FrmPanelE
     Dim DS As New DataSet 'holds the records locally
     Dim Adapt As New SqlClient.SqlDataAdapter
     Dim bDoNotEdit As Boolean = False
+    Dim bF2 As Boolean = False
 
     ''' <summary>
     ''' There is one adapter per DatabaseType: 0 SQL Server, 1 Access, 2 MySQL.
@@ -62,20 +63,24 @@ Public Class FrmPanelE
             Next
             'Read The table and fill the dbygrdview
             '==========
+            Err.Clear()
             If DatabaseType = 0 Then
                 'SQL Database
                 Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [Panel] Order By [Number]", GSQLConnection)
                 Adapt.Fill(DS, "Panel")
+                If Err.Number <> 0 Then CmdSave.Enabled = False
                 DG_Size()
             ElseIf DatabaseType = 1 Then
                 'Microsoft Access
                 AAdapt = New OleDb.OleDbDataAdapter("SELECT * FROM [Panel] Order By [Number]", AccessConnection)
                 AAdapt.Fill(DS, "Panel")
+                If Err.Number <> 0 Then CmdSave.Enabled = False
                 DG_Size()
             ElseIf DatabaseType = 2 Then
                 'My Sql
                 MAdapt = New MySqlDataAdapter("SELECT * FROM Panel Order By Number", MySQLConnection)
                 MAdapt.Fill(DS, "Panel")
+                If Err.Number <> 0 Then CmdSave.Enabled = False
                 DG_Size()
             End If
 
@@ -200,7 +205,7 @@ Public Class FrmPanelE
 
 
         If Asc(KeyCode) <> 13 And Asc(KeyCode) <> 27 Then
-            If Asc(KeyCode) = 113 Then 'F2
+            If Asc(KeyCode) = 113 And bF2 Then 'F2
                 If Col = 1 Then
                     Read_Text(ACombo1, "Panel", "Type")
                     Activation_Item(1)
@@ -210,7 +215,7 @@ Public Class FrmPanelE
                     If DG.Item(Col, Row).Value = "" Then
                         TDate.Value = Now.Date
                     Else
-                        TDate.Value = CDate(DG.Item(Col, Row).Value)
+                        TDate.Value = CellDate(DG.Item(Col, Row).Value)
                     End If
                 ElseIf Col = 3 Then
                     Read_SAlert(ACombo1)
@@ -229,7 +234,7 @@ Public Class FrmPanelE
                 Read_Text(ACombo1, "Panel", "Type")
                 Activation_Item(1)
                 ACombo1.Text = ""
-                SendKeys.Send(KeyCode)
+                SendKeys.Send(SendKeyText(KeyCode))
 
             ElseIf Col = 2 Then
                 ' A typed key is not forwarded to the date picker; it only opens on the cell's
@@ -238,17 +243,17 @@ Public Class FrmPanelE
                 If DG.Item(Col, Row).Value = "" Then
                     TDate.Value = Now.Date
                 Else
-                    TDate.Value = CDate(DG.Item(Col, Row).Value)
+                    TDate.Value = CellDate(DG.Item(Col, Row).Value)
                 End If
             ElseIf Col = 3 Then
                 Read_SAlert(ACombo1)
                 Activation_Item(1)
                 ACombo1.Text = ""
-                SendKeys.Send(KeyCode)
+                SendKeys.Send(SendKeyText(KeyCode))
             Else
                 Activation_Item(2)
                 Text1.Text = ""
-                SendKeys.Send(KeyCode)
+                SendKeys.Send(SendKeyText(KeyCode))
                 SendKeys.Send("{End}")
             End If
         End If
@@ -268,6 +273,8 @@ Public Class FrmPanelE
             'Clear Old database Data
             Data_Delete("Panel", "")
             Dim i As Integer
+            Dim sErr As String = ""
+            Ok = True
             For i = 0 To .RowCount - 1
                 If .Item(0, i).Value <> "" Then
                     ' A blank date is saved as today so that CDate below always gets a value.
@@ -278,20 +285,40 @@ Public Class FrmPanelE
 
                     ' Single quotes are doubled because the values are spliced into SQL text. Qty
                     ' Days goes in unquoted through Val, so non-numeric text is stored as 0.
+                    Err.Clear()
                     Data_Insert("Panel", "[SDesc], [Type], [Alert], [SAlert], [Date]", _
-                                "'" & Replace(CStr(.Item(0, i).Value), "'", "''") & "', '" & Replace(CStr(.Item(1, i).Value), "'", "''") & "', " & _
+                                "'" & SqlText(.Item(0, i).Value) & "', '" & SqlText(.Item(1, i).Value) & "', " & _
                                 Val(.Item(4, i).Value) & _
-                                ", '" & Replace(CStr(.Item(3, i).Value), "'", "''") & "', '" & _
-                                Format(CDate(.Item(2, i).Value), S_Date) & "'")
+                                ", '" & SqlText(.Item(3, i).Value) & "', '" & _
+                                Format(CellDate(.Item(2, i).Value), S_Date) & "'")
+                    If Err.Number <> 0 Then
+                        Ok = False
+                        sErr = Err.Description
+                        Err.Clear()
+                    End If
                 End If
             Next
             Close_Net()
             Me.Cursor = Cursors.Default
+            If Not Ok Then MsgBox(sErr, MsgBoxStyle.Critical, STitle)
         End With
     End Sub
     Private Sub CmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdSave.Click
         S_Save()
     End Sub
+    Private Function SqlText(ByVal V As Object) As String
+        Dim S As String = Replace(CStr(V), "'", "''")
+        If DatabaseType = 2 Then S = Replace(S, "\", "\\")
+        Return S
+    End Function
+    Private Function CellDate(ByVal V As Object) As Date
+        If TypeOf V Is Date Then Return CDate(V)
+        Return Date.ParseExact(CStr(V), "dd/MM/yyyy", Globalization.CultureInfo.CurrentCulture)
+    End Function
+    Private Function SendKeyText(ByVal C As Char) As String
+        If "+^%~(){}[]".IndexOf(C) >= 0 Then Return "{" & C & "}"
+        Return C
+    End Function
     Private Sub CmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdExit.Click
         If CmdSave.Enabled And Users_Check(3) Then
             Dim Msg As Integer
@@ -419,7 +446,9 @@ Public Class FrmPanelE
         On Error Resume Next
         If DG.RowCount > 0 Then
             If e.KeyCode = Keys.F2 Then
+                bF2 = True
                 pEditGrid(Chr(e.KeyCode), DG.CurrentCell.ColumnIndex, DG.CurrentCell.RowIndex)
+                bF2 = False
             ElseIf e.KeyCode = Keys.F3 And DG.CurrentCell.RowIndex > 0 Then 'F3
                 ' F3 copies the value from the cell above, so there is nothing to copy on the
                 ' first row.
@@ -433,7 +462,7 @@ Public Class FrmPanelE
                 If DG.Item(2, DG.CurrentRow.Index).Value = "" Then
                     TDate.Value = Now.Date
                 Else
-                    TDate.Value = CDate(DG.Item(2, DG.CurrentRow.Index).Value)
+                    TDate.Value = CellDate(DG.Item(2, DG.CurrentRow.Index).Value)
                 End If
             ElseIf e.KeyCode = Keys.F4 And DG.CurrentCell.ColumnIndex = 3 Then
                 Read_SAlert(ACombo1)
@@ -477,7 +506,7 @@ Public Class FrmPanelE
             If DG.Item(2, DG.CurrentRow.Index).Value = "" Then
                 TDate.Value = Now.Date
             Else
-                TDate.Value = CDate(DG.Item(2, DG.CurrentRow.Index).Value)
+                TDate.Value = CellDate(DG.Item(2, DG.CurrentRow.Index).Value)
             End If
         ElseIf DG.CurrentCell.ColumnIndex = 3 Then
             Read_SAlert(ACombo1)
