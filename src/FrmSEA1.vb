@@ -91,12 +91,13 @@ Public Class FrmSEA1
             Try
                 ' The drawer port opens with default serial settings and is sent "o". Errors are
                 ' swallowed so the checkout still completes when the drawer fails.
-                Dim sp As New System.IO.Ports.SerialPort
+                Using sp As New System.IO.Ports.SerialPort
                 sp.PortName = Users_ACC_T_NumDoc1
                 sp.Open()
                 Call sp.Write("o")
                 sp.Close()
                 sp.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
@@ -137,12 +138,13 @@ Public Class FrmSEA1
                 Call OpenCashdrawer()
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
                 Try
-                    Dim sp As New System.IO.Ports.SerialPort
+                    Using sp As New System.IO.Ports.SerialPort
                     sp.PortName = Users_ACC_T_NumDoc1
                     sp.Open()
                     Call sp.Write("o")
                     sp.Close()
                     sp.Dispose()
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
@@ -176,12 +178,13 @@ Public Class FrmSEA1
             Call OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             Try
-                Dim sp As New System.IO.Ports.SerialPort
+                Using sp As New System.IO.Ports.SerialPort
                 sp.PortName = Users_ACC_T_NumDoc1
                 sp.Open()
                 Call sp.Write("o")
                 sp.Close()
                 sp.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
