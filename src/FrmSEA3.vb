@@ -155,6 +155,7 @@ Public Class FrmSEA3
             SendKeys.Send(Key)
         Else
             CPrint.Focus()
+            If Key.StartsWith("{") And Key <> "{BACKSPACE}" Then Exit Sub
             SendKeys.Send(Key)
         End If
 
@@ -171,13 +172,13 @@ Public Class FrmSEA3
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             ' Open Cash Draw
             Try
-                Dim SerialPort As System.IO.Ports.SerialPort
-                SerialPort = New System.IO.Ports.SerialPort
+                Using SerialPort As New System.IO.Ports.SerialPort
                 SerialPort.PortName = Users_ACC_T_NumDoc1
                 SerialPort.Open()
                 SerialPort.Write("o")
                 SerialPort.Close()
                 SerialPort.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
@@ -216,13 +217,13 @@ Public Class FrmSEA3
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
                 ' Open Cash Draw
                 Try
-                    Dim SerialPort As System.IO.Ports.SerialPort
-                    SerialPort = New System.IO.Ports.SerialPort
+                    Using SerialPort As New System.IO.Ports.SerialPort
                     SerialPort.PortName = Users_ACC_T_NumDoc1
                     SerialPort.Open()
                     SerialPort.Write("o")
                     SerialPort.Close()
                     SerialPort.Dispose()
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
@@ -375,7 +376,7 @@ Public Class FrmSEA3
                 Else
                     lines = lines.PadLeft(Users_ACC_T_MaxChar - 10, " ") & " " & Users_ACC_T_Currency
                 End If
-                lines = lines & Format(Val(SolNet.Text), "0.00").PadLeft(8)
+                lines = lines & Format(Val(Debit.Text), "0.00").PadLeft(8)
                 Pole.Write(lines)
 
             Else ' ArabPos
@@ -390,7 +391,7 @@ Public Class FrmSEA3
 
                 Pole.Write(Convert.ToString(lines))
 
-                Pole.Write(Format(Val(SolNet.Text), "0.00"))
+                Pole.Write(Format(Val(Debit.Text), "0.00"))
 
             End If
         End If
@@ -409,13 +410,13 @@ Public Class FrmSEA3
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             ' Open Cash Draw
             Try
-                Dim SerialPort As System.IO.Ports.SerialPort
-                SerialPort = New System.IO.Ports.SerialPort
+                Using SerialPort As New System.IO.Ports.SerialPort
                 SerialPort.PortName = Users_ACC_T_NumDoc1
                 SerialPort.Open()
                 SerialPort.Write("o")
                 SerialPort.Close()
                 SerialPort.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
@@ -438,13 +439,13 @@ Public Class FrmSEA3
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             ' Open Cash Draw
             Try
-                Dim SerialPort As System.IO.Ports.SerialPort
-                SerialPort = New System.IO.Ports.SerialPort
+                Using SerialPort As New System.IO.Ports.SerialPort
                 SerialPort.PortName = Users_ACC_T_NumDoc1
                 SerialPort.Open()
                 SerialPort.Write("o")
                 SerialPort.Close()
                 SerialPort.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
@@ -472,13 +473,13 @@ Public Class FrmSEA3
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             ' Open Cash Draw
             Try
-                Dim SerialPort As System.IO.Ports.SerialPort
-                SerialPort = New System.IO.Ports.SerialPort
+                Using SerialPort As New System.IO.Ports.SerialPort
                 SerialPort.PortName = Users_ACC_T_NumDoc1
                 SerialPort.Open()
                 SerialPort.Write("o")
                 SerialPort.Close()
                 SerialPort.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
@@ -510,6 +511,7 @@ Public Class FrmSEA3
             If Customer = "" Then Customer = SF.DG.Item(2, SF.DG.CurrentRow.Index).Value
             CmdAccount.BackColor = Color.Yellow
         End If
+        SF.Dispose()
     End Sub
 
 End Class
