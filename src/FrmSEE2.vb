@@ -126,7 +126,7 @@ Public Class FrmSEE2
         If Users_ACC_T_NumDoc1 = "Printer" Then
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
-            Dim Pro As SerialPort
+            Dim Pro As SerialPort = Nothing
             Try
                 Pro = New SerialPort
                 Pro.PortName = Users_ACC_T_NumDoc1
@@ -135,6 +135,11 @@ Public Class FrmSEE2
                 Pro.Close()
                 Pro.Dispose()
             Catch ex As Exception
+            Finally
+                Try
+                    If Pro IsNot Nothing Then Pro.Dispose()
+                Catch ex As Exception
+                End Try
             End Try
         End If
         ' A received value of zero counts as exact payment. Filling SolD fires TextChanged, so
@@ -165,7 +170,7 @@ Public Class FrmSEE2
             If Users_ACC_T_NumDoc1 = "Printer" Then
                 OpenCashdrawer()
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
-                Dim Pro As SerialPort
+                Dim Pro As SerialPort = Nothing
                 Try
                     Pro = New SerialPort
                     Pro.PortName = Users_ACC_T_NumDoc1
@@ -174,6 +179,11 @@ Public Class FrmSEE2
                     Pro.Close()
                     Pro.Dispose()
                 Catch ex As Exception
+                Finally
+                    Try
+                        If Pro IsNot Nothing Then Pro.Dispose()
+                    Catch ex As Exception
+                    End Try
                 End Try
             End If
             If Val(SolD.Text) = 0 Then _
@@ -302,7 +312,7 @@ Public Class FrmSEE2
         If Users_ACC_T_NumDoc1 = "Printer" Then
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
-            Dim Pro As SerialPort
+            Dim Pro As SerialPort = Nothing
             Try
                 Pro = New SerialPort
                 Pro.PortName = Users_ACC_T_NumDoc1
@@ -311,6 +321,11 @@ Public Class FrmSEE2
                 Pro.Close()
                 Pro.Dispose()
             Catch ex As Exception
+            Finally
+                Try
+                    If Pro IsNot Nothing Then Pro.Dispose()
+                Catch ex As Exception
+                End Try
             End Try
         End If
         ' Pay Invoice returns Yes, Print returns OK, and Close returns Cancel unless Ok is set.
