@@ -143,6 +143,8 @@ Public Class FrmSEE3
             Key = Sender.Text
         End If
 
+        ' Quick-amount keys have no meaning for the print-copies field.
+        If Key <> "{BACKSPACE}" AndAlso Key.StartsWith("{") Then Exit Sub
         ' Clicking a keypad button takes focus, so focus must go back to the target field before
         ' SendKeys, which types into the focused control.
         If FF = 0 Then
@@ -165,12 +167,13 @@ Public Class FrmSEE3
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             Try
-                Dim sp As New IO.Ports.SerialPort
+                Using sp As New IO.Ports.SerialPort
                 sp.PortName = Users_ACC_T_NumDoc1
                 sp.Open()
                 sp.Write("o")
                 sp.Close()
                 sp.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
@@ -205,12 +208,13 @@ Public Class FrmSEE3
                 OpenCashdrawer()
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
                 Try
-                    Dim sp As New IO.Ports.SerialPort
+                    Using sp As New IO.Ports.SerialPort
                     sp.PortName = Users_ACC_T_NumDoc1
                     sp.Open()
                     sp.Write("o")
                     sp.Close()
                     sp.Dispose()
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
@@ -346,7 +350,7 @@ Public Class FrmSEE3
                 Else
                     Tx = Tx.PadLeft(Users_ACC_T_MaxChar - 10, " ") & " " & Users_ACC_T_Currency
                 End If
-                Tx = Tx & Format(Val(SolNet.Text), "0.00").PadLeft(8)
+                Tx = Tx & Format(Val(Debit.Text), "0.00").PadLeft(8)
                 Pole.Write(Tx)
             Else
                 Dim Tx As String = ""
@@ -360,7 +364,7 @@ Public Class FrmSEE3
                     End If
                 Next
                 Pole.Write(Convert.ToString(Tx))
-                Pole.Write(Format(Val(SolNet.Text), "0.00"))
+                Pole.Write(Format(Val(Debit.Text), "0.00"))
             End If
         End If
         ' The second screen is only updated when the pole is enabled and more than one monitor is
@@ -376,12 +380,13 @@ Public Class FrmSEE3
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             Try
-                Dim sp As New IO.Ports.SerialPort
+                Using sp As New IO.Ports.SerialPort
                 sp.PortName = Users_ACC_T_NumDoc1
                 sp.Open()
                 sp.Write("o")
                 sp.Close()
                 sp.Dispose()
+                End Using
             Catch ex As Exception
             End Try
         End If
@@ -400,12 +405,13 @@ Public Class FrmSEE3
                 OpenCashdrawer()
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
                 Try
-                    Dim sp As New IO.Ports.SerialPort
+                    Using sp As New IO.Ports.SerialPort
                     sp.PortName = Users_ACC_T_NumDoc1
                     sp.Open()
                     sp.Write("o")
                     sp.Close()
                     sp.Dispose()
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
@@ -431,12 +437,13 @@ Public Class FrmSEE3
                 OpenCashdrawer()
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
                 Try
-                    Dim sp As New IO.Ports.SerialPort
+                    Using sp As New IO.Ports.SerialPort
                     sp.PortName = Users_ACC_T_NumDoc1
                     sp.Open()
                     sp.Write("o")
                     sp.Close()
                     sp.Dispose()
+                    End Using
                 Catch ex As Exception
                 End Try
             End If
@@ -471,6 +478,7 @@ Public Class FrmSEE3
                 ' and Customer unchanged.
                 CmdAccount.BackColor = Color.Yellow
         End Select
+        Fr.Dispose()
     End Sub
 
 End Class
