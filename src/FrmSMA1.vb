@@ -9,10 +9,11 @@ Public Class FrmSMA1
     Public CodeInv As Byte
     Public tFoFo As Integer
     Private ItemsList As New List(Of Button)
+    Private BtnFont As New Font("Tahoma", 10, FontStyle.Bold)
     Private Sub Ref()
         On Error Resume Next
         If Dano Then
-            Dim tt As Integer
+            Dim tt As Integer = 2
             ' Each date change rebuilds all buttons, so the old ones are disposed and the list
             ' emptied first.
             For i = 0 To ItemsList.Count - 1
@@ -20,6 +21,7 @@ Public Class FrmSMA1
             Next i
             ItemsList.Clear()
             DT.Clear()
+            Err.Clear()
             ' A nonzero tFoFo limits the drafts to that customer.
             If tFoFo Then SS = " And NCustomer = " & tFoFo
             If DatabaseType = 0 Then
@@ -38,6 +40,7 @@ Public Class FrmSMA1
                 DT.Load(MyDR)
                 MyDR.Close()
             End If
+            If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
             ' Column count and button width, e.g. a 600-wide panel gives (600-27)\115 = 4 columns,
             ' each 573/4 = 143 wide.
             Dim Col As Integer = (Panel1.Width - 27) \ 115
@@ -85,7 +88,7 @@ Public Class FrmSMA1
                 ItemsList(i).BackColor = Color.White
                 ItemsList(i).Cursor = Cursors.Hand
                 ItemsList(i).TextAlign = ContentAlignment.MiddleCenter
-                ItemsList(i).Font = New Font("Tahoma", 10, FontStyle.Bold)
+                ItemsList(i).Font = BtnFont
 
                 ' After every Col-th button, wrap to the left edge of the next 115-high row.
                 If (i + 1) Mod Col = 0 Then
