@@ -8,6 +8,7 @@ Public Class FrmSMA2
     Public CodeInv As Byte
 
     Dim ItemsList As New List(Of Button)
+    Dim ItemFont As New Font("Tahoma", 10, FontStyle.Bold)
 
 
     Private Sub Ref()
@@ -43,6 +44,10 @@ Public Class FrmSMA2
             DT.Load(MyDR)
             MyDR.Close()
         End If
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description)
+            Exit Sub
+        End If
 
         ' Columns are at least 115 pixels and share the width evenly, e.g. width 600 gives 573 \
         ' 115 = 4 columns of 143.
@@ -56,6 +61,7 @@ Public Class FrmSMA2
         End If
         ' When all rows fit the panel height, only 14 pixels are kept back, e.g. width 600 then
         ' gives 5 columns of 117.
+        FTopLoc = 2
         If RowCount * 115 + FTopLoc < Panel1.Height Then
             X1 = (Panel1.Width - 14) \ 115
             Btn_W = (Panel1.Width - 14) / X1
@@ -101,7 +107,7 @@ Public Class FrmSMA2
             ItemsList(X).Cursor = Cursors.Hand
             ItemsList(X).TextAlign = ContentAlignment.MiddleCenter
 
-            ItemsList(X).Font = New Font("Tahoma", 10, FontStyle.Bold)
+            ItemsList(X).Font = ItemFont
 
 
             If (X + 1) Mod X1 = 0 Then
