@@ -5,13 +5,14 @@ Public Class FrmSME1
     Public CodeInv As Byte
     Public tFoFo As Integer
     Private ItemsList As List(Of Button) = New List(Of Button)
+    Private BtnFont As New Font("Tahoma", 10, FontStyle.Bold)
 
     Private Sub Ref()
         On Error Resume Next
         ' Get_Dates changes both pickers, which fires ValueChanged; this flag keeps Ref from
         ' querying until Load has set the range.
         If Not Dano Then Exit Sub
-        Dim H As Integer
+        Dim H As Integer = 2
         For I As Integer = 0 To ItemsList.Count - 1
             ' Old buttons are disposed before the list is rebuilt, so repeated refreshes do not
             ' pile up controls.
@@ -19,6 +20,7 @@ Public Class FrmSME1
         Next
         ItemsList.Clear()
         DT.Clear()
+        Err.Clear()
         ' A zero tFoFo adds no customer condition.
         If tFoFo Then SS = " And NCustomer = " & tFoFo
         If DatabaseType = 0 Then
@@ -37,6 +39,7 @@ Public Class FrmSME1
             DT.Load(MyDR)
             MyDR.Close()
         End If
+        If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
         Dim TList As Integer
         Dim Js As Integer
         Dim Element As Integer
@@ -87,7 +90,7 @@ Public Class FrmSME1
             ItemsList(W).BackColor = Color.White
             ItemsList(W).Cursor = Cursors.Hand
             ItemsList(W).TextAlign = ContentAlignment.MiddleCenter
-            ItemsList(W).Font = New Font("Tahoma", 10, FontStyle.Bold)
+            ItemsList(W).Font = BtnFont
             ' After TList buttons, wrap to column 0 of the next 115-pixel row.
             If (W + 1) Mod TList = 0 Then
                 R = 0
@@ -97,6 +100,7 @@ Public Class FrmSME1
             End If
         Next
         DT.Clear()
+        If Err.Number <> 0 Then MsgBox(Err.Description)
     End Sub
 
     Public Sub ButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
