@@ -3,6 +3,7 @@ Public Class FrmSME2
     Private DT As New DataTable
     Public CodeInv As Byte
     Private ItemsList As New List(Of Button)
+    Private ItemFont As New Drawing.Font("Tahoma", 10, FontStyle.Bold)
 
     ''' <summary>
     ''' Any failing step, such as a query or a row whose date cannot be read, is skipped and the
@@ -37,6 +38,7 @@ Public Class FrmSME2
             DT.Load(MyDR)
             MyDR.Close()
         End If
+        If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
         ' Columns are at least 115 pixels wide. For example, a 600-pixel panel gives (600-27)\115
         ' = 4 columns, each 573/4, rounded to 143 pixels.
         ColumnCount = (Panel1.Width - 27) \ 115
@@ -48,6 +50,7 @@ Public Class FrmSME2
         End If
         ' When every row fits in the panel height, only 14 pixels are held back. The same panel
         ' then gets (600-14)\115 = 5 columns of 117 pixels.
+        ButtonHeight = 2
         If (RowCount * 115) + ButtonHeight < Panel1.Height Then
             ColumnCount = (Panel1.Width - 14) \ 115
             ItemGap = (Panel1.Width - 14) / ColumnCount
@@ -84,7 +87,7 @@ Public Class FrmSME2
             ItemsList(CountNew).BackColor = Color.White
             ItemsList(CountNew).Cursor = Cursors.Hand
             ItemsList(CountNew).TextAlign = ContentAlignment.MiddleCenter
-            ItemsList(CountNew).Font = New Drawing.Font("Tahoma", 10, FontStyle.Bold)
+            ItemsList(CountNew).Font = ItemFont
             ' After every ColumnCount buttons, the next one starts a new 115-pixel row at the left
             ' edge.
             NewBC = CountNew + 1
