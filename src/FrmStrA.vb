@@ -14,9 +14,9 @@ Public Class FrmStrA
     Private SumRate As Double
     Private SolRet As Double
     Private Sub CmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOk.Click
-        ' Any failing statement is skipped and the next one runs, so the dialog still re-enables
-        ' and closes even when only some updates went through.
-        On Error Resume Next
+        ' A failing statement jumps to ErrHandler, which re-enables the dialog, reports the error
+        ' and leaves the dialog open.
+        On Error GoTo ErrHandler
         Me.Cursor = Cursors.WaitCursor
         Me.CmdOk.Enabled = False
         Me.CmdCancel.Enabled = False
@@ -168,6 +168,26 @@ Public Class FrmStrA
         Me.CmdOk.Enabled = True
         Me.CmdCancel.Enabled = True
         Me.Close()
+        Exit Sub
+ErrHandler:
+        Dim sErr As String = Err.Description
+        Resume Failed
+Failed:
+        ' A load that failed halfway leaves the Stock_F_G reader open on the shared connection.
+        On Error Resume Next
+        If DatabaseType = 0 Then GDR.Close()
+        If DatabaseType = 1 Then AccessDR.Close()
+        If DatabaseType = 2 Then MyDR.Close()
+        Me.Cursor = Cursors.Default
+        DS.Clear()
+        DT2.Clear()
+        Close_Net()
+        Check1.Enabled = True
+        Check2.Enabled = True
+        Check4.Enabled = True
+        Me.CmdOk.Enabled = True
+        Me.CmdCancel.Enabled = True
+        MsgBox(sErr, MsgBoxStyle.Critical, STitle)
     End Sub
 
     Private Sub CmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdCancel.Click
