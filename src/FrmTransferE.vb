@@ -127,8 +127,10 @@ Public Class FrmTransferE
         Dim FrmSF As New FrmSME3
         FrmSF.xMain = True
         Dim FormSME As FrmSNE1
-        Dim NumB As Integer
-        If FrmSF.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+        Dim NumB As Integer, NumStart As Integer
+        Dim SFResult As Windows.Forms.DialogResult = FrmSF.ShowDialog(Me)
+        FrmSF.Dispose()
+        If SFResult = Windows.Forms.DialogResult.OK Then
             ' A target equal to the source bill moves nothing.
             If T_NumRec = NumRec Then
                 Exit Sub
@@ -196,6 +198,9 @@ Public Class FrmTransferE
                     TPay = DS.Tables("Stock_F").Rows(0)("TPay").ToString
                     PayE = DS.Tables("Stock_F").Rows(0)("PayE").ToString
 
+                    Read_To_DataSet("SELECT MAX([Num]) AS [MaxNum] FROM [Stock_G] Where [Number] = @P0", "MaxNum", DS, T_NumRec)
+                    NumStart = Val(DS.Tables("MaxNum").Rows(0)("MaxNum").ToString)
+
                     DS.Clear()
                 End If
 
@@ -215,6 +220,12 @@ Public Class FrmTransferE
                         MAdapt = New MySqlDataAdapter("SELECT * FROM Stock_G Where Code = '" & SqlText(ListCode2.Items(y).ToString) & "' And Number = " & NumRec & " And TypeE = ''", MySQLConnection)
                         MAdapt.Fill(DS, "Stock_G")
                     End If
+                    ' A unit whose line cannot be read is skipped; the others still move and the
+                    ' target bill still gets its header.
+                    If DS.Tables("Stock_G").Rows.Count = 0 Then
+                        MsgBox("The item " & ListCode2.Items(y).ToString & " could not be read.", MsgBoxStyle.Critical, STitle)
+                        Continue For
+                    End If
 
                     ' Price of one unit. The discount applies only when Users_Check(20) is set.
                     ' Example: UPrice 10, Discount 5, VAT 10 gives totl 9.5 and totaltv 0.95.
@@ -229,7 +240,7 @@ Public Class FrmTransferE
                     Dim SDateX As String = Format(SDate.Value, S_Date)
                     Dim DateS As String = Format(SDate.Value, S_Date)
                     Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]", T_NumRec & ", " _
-                                 & y + 1 & ", '" _
+                                 & NumStart + y + 1 & ", '" _
                                  & SqlText(DS.Tables("Stock_G").Rows(0)("Stock").ToString) & "', '" _
                                  & SqlText(DS.Tables("Stock_G").Rows(0)("SGroup").ToString) & "', " _
                                  & DS.Tables("Stock_G").Rows(0)("NumCode").ToString & ", '" _
@@ -279,6 +290,7 @@ Public Class FrmTransferE
                 FormSME = New FrmSNE1
                 New_Edit(18) = True
                 FormSME.ShowDialog(Me)
+                FormSME.Dispose()
 
                 Me.DialogResult = Windows.Forms.DialogResult.OK
 
