@@ -90,6 +90,7 @@ Public Class FrmZAE4
         DG.ClearSelection()
         DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If DatabaseType = 0 Then
             GSQLCmd = New SqlClient.SqlCommand("SELECT [Number], " & STable & " FROM Phones" & SWhere & TSFilter & " Order By [FirstName], [LastName]", GSQLConnection)
             Add_Search_Parameters(GSQLCmd)
@@ -119,6 +120,8 @@ Public Class FrmZAE4
                 End If
             End If
         End If
+        ' Only the read is checked; the reader was closed above even when it failed.
+        If Err.Number <> 0 Then Me.Cursor = Cursors.Default : MsgBox(Err.Description, MsgBoxStyle.Critical, STitle) : Err.Clear()
         Call Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
         If DG.RowCount > 0 Then
             TQty.Text = "Records Total : " & DG.Rows.Count
