@@ -100,7 +100,8 @@ Public Class FrmZNA4
     ''' it.
     ''' </summary>
     Private Sub Is_Older()
-        On Error Resume Next
+        ' A failing query goes up to S_Save, which reports it and keeps the card unsaved.
+        On Error GoTo 0
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "Select [Number] From [Phones] Where [FirstName] = '" & SqlText(FirstName.Text) & "' And [LastName] = '" & SqlText(LastName.Text) & "' And [Father] = '" & SqlText(Father.Text) & "' And [Code] = '" & SqlText(SCode.Text) & "'"
             GDR = GSQLCmd.ExecuteReader
@@ -149,7 +150,7 @@ Public Class FrmZNA4
         End If
     End Sub
     Private Sub S_Save()
-        On Error Resume Next
+        On Error GoTo SaveFailed
         If FirstName.Text.Trim = "" Then
             MsgBox("أدخل الإسم أولاً", MsgBoxStyle.Exclamation, STitle)
             FirstName.Focus()
@@ -157,9 +158,9 @@ Public Class FrmZNA4
             Ok = False
             Exit Sub
         End If
+        Open_Net()
         Is_Older()
         If Ok Then
-            Open_Net()
             ' A NumRec of 0 means a new card. An empty row is added first and its number kept, so
             ' the single update below serves both new and existing records.
             If NumRec = 0 Then NumRec = Add_Rec_Empty(8, "Phones")
@@ -198,10 +199,19 @@ Public Class FrmZNA4
             FirstName.Focus()
             Majed()
         Else
+            Close_Net()
             MsgBox("الإسم المدخل موجود مسبقاً", MsgBoxStyle.Exclamation, STitle)
             FirstName.Focus()
             Ok = False
         End If
+        Exit Sub
+SaveFailed:
+        Ok = False
+        MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
+        Resume CloseAfterFail
+CloseAfterFail:
+        On Error Resume Next
+        Close_Net()
     End Sub
 
     Private Sub CmdNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdNew.Click
