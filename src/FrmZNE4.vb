@@ -74,7 +74,7 @@ Public Class FrmZNE4
     ''' NumRec.
     ''' </summary>
     Private Sub Is_Older()
-        On Error Resume Next
+        On Error GoTo 0
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "Select [Number] From [Phones] Where [FirstName] = '" & SqlText(FirstName.Text) & "' And [LastName] = '" & SqlText(LastName.Text) & "' And " & "[Father] = '" & SqlText(Father.Text) & "' And [Code] = '" & SqlText(SCode.Text) & "'"
             GDR = GSQLCmd.ExecuteReader : GDR.Read()
@@ -119,19 +119,19 @@ Public Class FrmZNE4
         End If
     End Sub
     ''' <summary>
-    ''' Ok ends False when the first name is blank or the name is a duplicate. Callers test it to
+    ''' Ok ends False when the first name is blank, the name is a duplicate or the save fails. Callers test it to
     ''' decide whether to clear or close the card.
     ''' </summary>
     Private Sub S_Save()
-        On Error Resume Next
+        On Error GoTo SaveFailed
         If FirstName.Text.Trim = "" Then
             MsgBox("Type The First Name !", MsgBoxStyle.Exclamation, STitle)
             FirstName.Focus() : Ok = False
             Exit Sub
         End If
+        Call Open_Net()
         Call Is_Older()
         If Ok = True Then
-            Call Open_Net()
             ' NumRec 0 marks a card not yet stored. An empty row is added first and its number
             ' kept, so later saves update that same row and Is_Older treats it as this card.
             If NumRec = 0 Then NumRec = Add_Rec_Empty(8, "Phones")
@@ -168,9 +168,15 @@ Public Class FrmZNE4
             Is_Save(22) = True : Call Close_Net()
             FirstName.Focus() : Majed()
         Else
+            Call Close_Net()
             MsgBox("Name entry already exists", MsgBoxStyle.Exclamation, STitle)
             FirstName.Focus() : Ok = False
         End If
+        Exit Sub
+SaveFailed:
+        Ok = False
+        MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
+        Call Close_Net()
     End Sub
     Private Sub CmdNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdNew.Click
         ' Ok starts True so that answering No still goes on to a new card. A failed save sets it
