@@ -121,12 +121,14 @@ Public Class FrmAAA5
             .ClearSelection()
             .DataSource = Nothing
             DT.Clear()
+            Err.Clear()
             If DatabaseType = 0 Then
                 GSQLCmd = New SqlCommand("SELECT [Number], " & STable & " FROM ACC_B" & SWhere & TSFilter & " Order By [Code]", GSQLConnection)
                 GDR = GSQLCmd.ExecuteReader
                 DT.Load(GDR)
                 .DataSource = DT
                 GDR.Close()
+                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
                 S_Enabled()
             ElseIf DatabaseType = 1 Then
                 AccessCmd = New OleDbCommand("SELECT [Number], " & STable & " FROM ACC_B" & SWhere & TSFilter & " Order By [Code]", AccessConnection)
@@ -134,6 +136,7 @@ Public Class FrmAAA5
                 DT.Load(AccessDR)
                 .DataSource = DT
                 AccessDR.Close()
+                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
                 S_Enabled()
             ElseIf DatabaseType = 2 Then
                 MySQLCmd = New MySqlCommand("SELECT Number, " & STable & " FROM ACC_B" & SWhere & TSFilter & " Order By Code", MySQLConnection)
@@ -141,6 +144,7 @@ Public Class FrmAAA5
                 DT.Load(MyDR)
                 .DataSource = DT
                 MyDR.Close()
+                If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
                 S_Enabled()
             End If
             Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
@@ -212,6 +216,7 @@ Public Class FrmAAA5
             Open_Net()
             For Each Xrow As DataGridViewRow In DG.SelectedRows
                 PassGo = True
+                Err.Clear()
                 If PassGo Then
                     If DatabaseType = 0 Then
                         GSQLCmd.CommandText = "SELECT * FROM ACC_E Where [CCode] = '" & Sql_Text(DG(1, Xrow.Index).Value & "") & "'"
@@ -239,6 +244,7 @@ Public Class FrmAAA5
                         MyDR.Close()
                     End If
                 End If
+                If Err.Number <> 0 Then PassGo = False
 
                 If PassGo Then
                     If DatabaseType = 0 Then
@@ -266,6 +272,7 @@ Public Class FrmAAA5
                         End If
                         MyDR.Close()
                     End If
+                    If Err.Number <> 0 Then PassGo = False
 
                     If PassGo Then
                         Data_Delete("ACC_B", " Where [Number] = " & DG(0, Xrow.Index).Value)
@@ -301,10 +308,14 @@ Public Class FrmAAA5
         Is_Save(1) = False
         T_NumRec = Val(DG(0, DG.CurrentRow.Index).Value)
         If Users_Check(10) Then
+            AddHandler FrmF.FormClosed, AddressOf FrmF_FormClosed
             FrmF.Show(Me)
         Else
             FrmF.ShowDialog(Me)
         End If
+        If Is_Save(1) Then Flex_Ref()
+    End Sub
+    Private Sub FrmF_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
         If Is_Save(1) Then Flex_Ref()
     End Sub
 
@@ -316,6 +327,7 @@ Public Class FrmAAA5
         Is_Save(1) = False
         New_Edit(1) = True
         If Users_Check(10) Then
+            AddHandler FrmF.FormClosed, AddressOf FrmF_FormClosed
             FrmF.Show(Me)
         Else
             FrmF.ShowDialog(Me)
@@ -382,6 +394,7 @@ Public Class FrmAAA5
             New_Edit(1) = P04.Enabled
             Is_Save(1) = False
             If Users_Check(10) Then
+                AddHandler FrmF.FormClosed, AddressOf FrmF_FormClosed
                 FrmF.Show(Me)
             Else
                 FrmF.ShowDialog(Me)
