@@ -156,6 +156,7 @@ Public Class FrmANE1
             End If
             MyDR.Close()
         End If
+        If Err.Number <> 0 Then Ok = False
     End Sub
     Private Sub S_Save()
         On Error Resume Next
@@ -175,12 +176,14 @@ Public Class FrmANE1
 
         Is_Older()
         If Ok = True Then
+            Err.Clear()
             ' A new card first gets an empty row, and its number is kept in NumRec. The
             ' Data_UpDate below then fills that row by Number.
             If NumRec = 0 Then
                 NumRec = Add_Rec_Empty(10, "ACC_A")
             End If
             Data_UpDate("ACC_A", "[Mos] = 4, [Code] = '" & SqlText(SCode.Text) & "', [Name] = '" & SqlText(SName.Text) & "', [CodeR] = '" & SqlText(Users_Code13) & "', [NameR] = '" & SqlText(Users_Name13) & "', [Note] = '" & SqlText(Note.Text) & "', [Phone1] = '" & SqlText(Phone1.Text) & "', [Phone2] = '" & SqlText(Phone2.Text) & "', [Phone3] = '" & SqlText(Phone3.Text) & "', [Fax] = '" & SqlText(Fax.Text) & "', [EMail] = '" & SqlText(EMail.Text) & "', [Addr1] = '" & SqlText(Addr1.Text) & "', [Addr2] = '" & SqlText(Addr2.Text) & "', [Addr3] = '" & SqlText(Addr3.Text) & "', [Addr4] = '" & SqlText(Addr4.Text) & "', [Addr5] = '" & SqlText(Addr5.Text) & "', [Addr6] = '" & SqlText(Addr6.Text) & "', [Tools] = " & Change_To_String(False) & ", [UserName] = '" & SqlText(Users_UserName) & "', [LastDate] = '" & Format(Now.Date, S_Date) & "'", " Where [Number] = " & NumRec)
+            If Err.Number <> 0 Then Ok = False : MsgBox(Err.Description, MsgBoxStyle.Critical, STitle) : GoTo 10
             Is_Save(0) = True
 
             ' Related records are rewritten only for a card that already had a code, and only if
