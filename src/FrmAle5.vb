@@ -57,6 +57,7 @@ Public Class FrmALE5
             DG(9, DG.CurrentRow.Index).Value = MyDR("KindR")
             MyDR.Close()
         End If
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
     End Sub
 
     Private Sub S_Enabled()
@@ -96,6 +97,7 @@ Public Class FrmALE5
             DT.Load(GDR)
             DG.DataSource = DT
             GDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         ElseIf DatabaseType = 1 Then
             ' OleDb placeholders are positional. The code pattern is added four times, and all
@@ -111,6 +113,7 @@ Public Class FrmALE5
             DT.Load(AccessDR)
             DG.DataSource = DT
             AccessDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         ElseIf DatabaseType = 2 Then
             MySQLCmd = New MySqlCommand("SELECT Number, Code, Name, SNoNameE, Rased, RMoney, SRasedE, Phone3, SSelect, KindR FROM ACC_B Where (Code Like @Code or Phone1 Like @Code Or Phone2 Like @Code Or Phone3 Like @Code) And Name Like @Name And CodeR = @CodeR" & TSFilter & " Order By Code", MySQLConnection)
@@ -121,6 +124,7 @@ Public Class FrmALE5
             DT.Load(MyDR)
             DG.DataSource = DT
             MyDR.Close()
+            If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle)
             S_Enabled()
         End If
         '==============================================
