@@ -168,6 +168,7 @@ Public Class FrmCAA3
 
         For Each SelRow In DG.SelectedRows
             PassGo = True
+            Err.Clear()
 
             '============== Usage ================
             If PassGo Then
@@ -236,6 +237,7 @@ Public Class FrmCAA3
                     MySQLCmd.Parameters.Clear()
                 End If
             End If
+            If Err.Number <> 0 Then PassGo = False
 
             If PassGo Then
                 ' Deletes by Number, which is hidden column 0. The grid row is removed only after
