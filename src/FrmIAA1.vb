@@ -16,6 +16,11 @@ Public Class FrmIAA1
   Dim STable As String
 
 
+  Private Function Esc_Text(ByVal S As String) As String
+    If DatabaseType = 2 Then S = S.Replace("\", "\\")
+    Return S.Replace("'", "''")
+  End Function
+
   Private Sub Reading_Record(ByRef S1 As String)
     On Error Resume Next
 
@@ -30,7 +35,7 @@ Public Class FrmIAA1
     End If
     ' An empty box gives Like '%%', which matches any non-null value. Rows with NULL in one of
     ' these columns are still left out.
-    S1 = S1 & " And [Name] Like '%" & Replace(SName.Text, "'", "''") & "%' And [Note] Like '%" & Replace(Note.Text, "'", "''") & "%' And [Customer] Like '%" & Replace(Customer.Text, "'", "''") & "%' And [NumInv] Like '%" & Replace(NumInv.Text, "'", "''") & "%' And [TPay] Like '%" & Replace(TPay.Text, "'", "''") & "%'"
+    S1 = S1 & " And [Name] Like '%" & Esc_Text(SName.Text) & "%' And [Note] Like '%" & Esc_Text(Note.Text) & "%' And [Customer] Like '%" & Esc_Text(Customer.Text) & "%' And [NumInv] Like '%" & Esc_Text(NumInv.Text) & "%' And [TPay] Like '%" & Esc_Text(TPay.Text) & "%'"
     ' Index 0 adds no code filter. Indexes 1 to 3 map to codes 8 to 10, the same index + 7 that
     ' P10 puts in FoFo.
     If CodeInv.SelectedIndex = 1 Then S1 = S1 & " And [CodeInv] = 8"
