@@ -146,7 +146,7 @@ Public Class FrmIAA22
         DG.DataMember = ""
         DG.ClearSelection()
         DG.DataSource = Nothing
-        DT.Clear()
+        DT.Clear() : Err.Clear()
 
         If DatabaseType = 0 Then
             GSQLCmd = New SqlCommand("SELECT [Number], " + STable + ", [TypeE], [Gather], CASE WHEN [CodeInv] = 6 THEN [VAT] ELSE 0 END AS SVAT FROM Stock_F_G" + SWhere + " Group By [Number], [Rmoney], [Stock], [SGroup], [Tsale] , [NumInv], [Date], [Code], [Name], [Ccode], [Customer], [Ssend] , [TypeE], [Gather], CASE WHEN [CodeInv] = 6 THEN [VAT] ELSE 0 END" + TSFilter + " Order By [Date], [Number]", GSQLConnection)
@@ -170,6 +170,7 @@ Public Class FrmIAA22
             MyDR.Close()
             Call S_Enabled()
         End If
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Critical) : Err.Clear()
 
         Call Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
         TQtyIn.Text = "مجموع الإدخال : 0"
@@ -373,6 +374,7 @@ Public Class FrmIAA22
     End Sub
     Private Sub Open_Form()
         On Error Resume Next
+        tNumInv = 0
         If DatabaseType = 0 Then
             GSQLCmd.CommandText = "SELECT * FROM [Stock_F_G] Where [Number] = " & Val(DG(0, DG.CurrentRow.Index).Value)
             GDR = GSQLCmd.ExecuteReader
