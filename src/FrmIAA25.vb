@@ -7,6 +7,11 @@ Public Class FrmIAA25
     Dim TDataRc As ADODB.Recordset = New ADODB.Recordset
     Dim LRMoney As New ListBox, LSolM As New ListBox
     '##############################################################################################################################
+    Private Function SqlStr(ByVal S As String) As String
+        ' Doubles quotes, and for MySQL backslashes, so the text stays inside its literal.
+        If DatabaseType = DatabaseTypes.MySqlServer Then S = S.Replace("\", "\\")
+        Return S.Replace("'", "''")
+    End Function
     Private Sub Add_To_Ti(ByVal Sam As Byte, ByVal X As Integer)
         ' A failing field assignment is skipped and the row is still saved with whatever was set.
         On Error Resume Next
@@ -102,10 +107,10 @@ Public Class FrmIAA25
         Create_Tables(TTi, 1)
 
         ' The group filter is always applied, with quotes doubled for the SQL string.
-        S1 += " And [SGroup] = '" & SGroup.Text.Replace("'", "''") & "'"
+        S1 += " And [SGroup] = '" & SqlStr(SGroup.Text) & "'"
         ' The account filter applies only while SName is filled, that is, when SCode matched an
         ' account in ACC_A. An unmatched code gives every account.
-        If SName.Text <> "" Then S1 += " And [Code] = '" & SCode.Text.Replace("'", "''") & "'"
+        If SName.Text <> "" Then S1 += " And [Code] = '" & SqlStr(SCode.Text) & "'"
         S1 += " And [NoInv] <> 'نموذج صنع' And [CodeInv] <> 4"
 
         ' S1 is written with bracketed names, which MySQL does not accept as they stand.
@@ -132,11 +137,14 @@ Public Class FrmIAA25
             DT1.Load(MyDR) : MyDR.Close()
         End If
 
-        ' DoEvents lets the title counter repaint while rows are added.
+        ' DoEvents lets the title counter repaint while rows are added. The form is disabled
+        ' meanwhile, so a second OK cannot re-enter MoveAC.
+        Me.Enabled = False
         For I As Integer = 0 To DT1.Rows.Count - 1
             Add_To_Ti(1, I)
             Application.DoEvents()
         Next
+        Me.Enabled = True
         ' DataTable.Load adds to the rows already there, so the table is cleared to keep the next
         ' run from repeating this run's rows.
         DT1.Clear()
@@ -179,7 +187,7 @@ Public Class FrmIAA25
     Private Sub SCode_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SCode.TextChanged
         On Error Resume Next
         If SCode.Text <> "" Then
-            Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = '" & SCode.Text.Replace("'", "''") & "'", "ACC_A", DS)
+            Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = @P0", "ACC_A", DS, SCode.Text)
             If DS.Tables("ACC_A").Rows.Count > 0 Then
                 SName.Text = DS.Tables("ACC_A").Rows(0).Item("Name").ToString
             Else
