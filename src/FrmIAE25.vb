@@ -12,6 +12,11 @@ Public Class FrmIAE25
     Dim LRMoney As New ListBox
     Dim LSolM As New ListBox
 
+    Private Function SqlStr(ByVal S As String) As String
+        If DatabaseType = 2 Then S = S.Replace("\", "\\")
+        Return S.Replace("'", "''")
+    End Function
+
     Private Sub Add_To_Ti(ByVal Sam As Byte, ByVal X As Integer)
         On Error Resume Next
         With TDataRc
@@ -101,12 +106,12 @@ Public Class FrmIAE25
         Create_Tables(TTi, 1)
 
         ' The group filter is always applied, and quotes are doubled for the SQL literal.
-        S1 = S1 & " And [SGroup] = '" & SGroup.Text.Replace("'", "''") & "'"
+        S1 = S1 & " And [SGroup] = '" & SqlStr(SGroup.Text) & "'"
 
         ' The account filter uses SCode only when SName is filled. SName is filled only once SCode
         ' matches a row in ACC_A, so an unknown code adds no filter at all.
         If SName.Text <> "" Then
-            S1 = S1 & " And [Code] = '" & SCode.Text.Replace("'", "''") & "'"
+            S1 = S1 & " And [Code] = '" & SqlStr(SCode.Text) & "'"
         End If
         ' Rows with this NoInv value or with CodeInv 4 are left out.
         S1 = S1 & " And [NoInv] <> 'نموذج صنع' And [CodeInv] <> 4"
@@ -131,10 +136,13 @@ Public Class FrmIAE25
             DT1.Load(MyDR)
             MyDR.Close()
         End If
+        ' The form is disabled while DoEvents runs, so a second OK cannot re-enter MoveAC.
+        Me.Enabled = False
         For X As Integer = 0 To DT1.Rows.Count - 1
             Add_To_Ti(1, X)
             Application.DoEvents()
         Next
+        Me.Enabled = True
         ' DataTable.Load merges into rows already present, so DT1 must be emptied here or the next
         ' run would repeat these rows.
         DT1.Clear()
@@ -183,7 +191,7 @@ Public Class FrmIAE25
     Private Sub SCode_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SCode.TextChanged
         On Error Resume Next
         If SCode.Text <> "" Then
-            Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = '" & SCode.Text.Replace("'", "''") & "'", "ACC_A", DS)
+            Read_To_DataSet("SELECT * FROM [ACC_A] Where [Code] = @P0", "ACC_A", DS, SCode.Text)
             If DS.Tables("ACC_A").Rows.Count > 0 Then
                 SName.Text = DS.Tables("ACC_A").Rows(0)("Name").ToString
             Else
