@@ -138,12 +138,13 @@ Public Class FrmSEA2
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             Try
-                Dim COM As New IO.Ports.SerialPort
+                Using COM As New IO.Ports.SerialPort
                 COM.PortName = Users_ACC_T_NumDoc1
                 COM.Open()
                 COM.Write("o")
                 COM.Close()
                 COM.Dispose()
+                End Using
             Catch ex As Exception
 
             End Try
@@ -176,12 +177,13 @@ Public Class FrmSEA2
                 OpenCashdrawer()
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
                 Try
-                    Dim COM As New IO.Ports.SerialPort
+                    Using COM As New IO.Ports.SerialPort
                     COM.PortName = Users_ACC_T_NumDoc1
                     COM.Open()
                     COM.Write("o")
                     COM.Close()
                     COM.Dispose()
+                    End Using
                 Catch ex As Exception
 
                 End Try
@@ -324,12 +326,13 @@ Public Class FrmSEA2
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             Try
-                Dim COM As New IO.Ports.SerialPort
+                Using COM As New IO.Ports.SerialPort
                 COM.PortName = Users_ACC_T_NumDoc1
                 COM.Open()
                 COM.Write("o")
                 COM.Close()
                 COM.Dispose()
+                End Using
             Catch ex As Exception
 
             End Try
