@@ -83,12 +83,13 @@ Public Class FrmSEE1
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             Try
-                Dim Sp As New SerialPort
+                Using Sp As New SerialPort
                 Sp.PortName = Users_ACC_T_NumDoc1
                 Sp.Open()
                 Sp.Write("o")
                 Sp.Close()
                 Sp.Dispose()
+                End Using
             Catch ex As Exception
 
             End Try
@@ -127,12 +128,13 @@ Public Class FrmSEE1
                 OpenCashdrawer()
             ElseIf Users_ACC_T_NumDoc1 <> "" Then
                 Try
-                    Dim Sp As New SerialPort
+                    Using Sp As New SerialPort
                     Sp.PortName = Users_ACC_T_NumDoc1
                     Sp.Open()
                     Sp.Write("o")
                     Sp.Close()
                     Sp.Dispose()
+                    End Using
                 Catch ex As Exception
 
                 End Try
@@ -165,12 +167,13 @@ Public Class FrmSEE1
             OpenCashdrawer()
         ElseIf Users_ACC_T_NumDoc1 <> "" Then
             Try
-                Dim Sp As New SerialPort
+                Using Sp As New SerialPort
                 Sp.PortName = Users_ACC_T_NumDoc1
                 Sp.Open()
                 Sp.Write("o")
                 Sp.Close()
                 Sp.Dispose()
+                End Using
             Catch ex As Exception
 
             End Try
