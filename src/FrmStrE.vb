@@ -5,9 +5,9 @@ Public Class FrmStrE
     Dim Number As Integer = 0
     Dim Rased1, Rased2, R, SumRate, SolRet As Double
     Private Sub CmdOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdOk.Click
-        ' A failing statement is skipped and the run continues, so the form still closes at the
-        ' end.
-        On Error Resume Next
+        ' A failing statement jumps to ErrHandler, which re-enables the dialog, reports the error
+        ' and leaves the dialog open.
+        On Error GoTo ErrHandler
         ' Buttons and check boxes stay disabled because Application.DoEvents in the loops lets
         ' clicks through during the run.
         Me.Cursor = Cursors.WaitCursor : CmdOk.Enabled = False : CmdCancel.Enabled = False
@@ -88,6 +88,19 @@ Public Class FrmStrE
             Next I : DT2.Clear()
         End If
         Me.Cursor = Cursors.Default : Close_Net() : Check1.Enabled = True : Check2.Enabled = True : Check4.Enabled = True : CmdOk.Enabled = True : CmdCancel.Enabled = True : Close()
+        Exit Sub
+ErrHandler:
+        Dim sErr As String = Err.Description
+        Resume Failed
+Failed:
+        ' A load that failed halfway leaves the Stock_F_G reader open on the shared connection.
+        On Error Resume Next
+        If DatabaseType = 0 Then GDR.Close()
+        If DatabaseType = 1 Then AccessDR.Close()
+        If DatabaseType = 2 Then MyDR.Close()
+        Me.Cursor = Cursors.Default : DS.Clear() : DT2.Clear() : Close_Net()
+        Check1.Enabled = True : Check2.Enabled = True : Check4.Enabled = True : CmdOk.Enabled = True : CmdCancel.Enabled = True
+        MsgBox(sErr, MsgBoxStyle.Critical, STitle)
     End Sub
     Private Sub CmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdCancel.Click
         Close()
