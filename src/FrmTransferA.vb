@@ -110,7 +110,9 @@ Public Class FrmTransferA
         On Error Resume Next
         Dim FrmSMA1 As New FrmSMA3
         FrmSMA1.xMain = True
-        If FrmSMA1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+        Dim SMResult As Windows.Forms.DialogResult = FrmSMA1.ShowDialog(Me)
+        FrmSMA1.Dispose()
+        If SMResult = Windows.Forms.DialogResult.OK Then
             ' If the chosen target is the source order itself, nothing is moved.
             If T_NumRec = NumRec Then
                 Exit Sub
@@ -121,7 +123,7 @@ Public Class FrmTransferA
                 Dim UPrice As Double
                 Dim TVAT As Double
                 Dim Dat1, Dat2 As String
-                Dim lCount As Integer
+                Dim lCount As Integer, NumStart As Integer
                 Cursor = Cursors.WaitCursor
                 Open_Net()
                 ' T_NumRec 0 means a new sale: reserve its numbers, create an empty Stock_F row
@@ -172,6 +174,9 @@ Public Class FrmTransferA
                     CCode = DS.Tables("Stock_F").Rows(0)("CCode").ToString
                     TPay = DS.Tables("Stock_F").Rows(0)("TPay").ToString
                     PayE = DS.Tables("Stock_F").Rows(0)("PayE").ToString
+                    ' New lines are numbered after the target's last line.
+                    Read_To_DataSet("SELECT MAX([Num]) AS [MaxNum] FROM [Stock_G] Where [Number] = @P0", "MaxNum", DS, T_NumRec)
+                    NumStart = Val(DS.Tables("MaxNum").Rows(0)("MaxNum").ToString)
                     DS.Clear()
                 End If
 
@@ -189,6 +194,12 @@ Public Class FrmTransferA
                         MAdapt = New MySqlDataAdapter("SELECT * FROM Stock_G Where Code = '" & SqlText(CStr(ListCode2.Items(lCount))) & "' And Number = " & NumRec & " And TypeE = ''", MySQLConnection)
                         MAdapt.Fill(DS, "Stock_G")
                     End If
+                    ' A unit whose line cannot be read is skipped; the others still move and the
+                    ' target sale still gets its header.
+                    If DS.Tables("Stock_G").Rows.Count = 0 Then
+                        MsgBox("تعذرت قراءة المادة " & CStr(ListCode2.Items(lCount)), MsgBoxStyle.Critical, STitle)
+                        Continue For
+                    End If
 
                     UPrice = DS.Tables("Stock_G").Rows(0)("UPrice").ToString
                     ' Net unit price. UPrice 10 with Discount 20 gives 8, and VAT 5 then gives
@@ -198,9 +209,9 @@ Public Class FrmTransferA
                     Dat1 = Format(SDate.Value, S_Date)
                     Dat2 = Format(SDate.Value, S_Date)
                     ' Each moved unit becomes its own line with Qty 1. UPrice keeps the list price
-                    ' and Total holds the discounted price. Num is the unit's position in the
-                    ' transfer list, starting at 1.
-                    Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]", T_NumRec & ", " & (lCount + 1) & ", '" & SqlText(DS.Tables("Stock_G").Rows(0)("Stock").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("SGroup").ToString) & "', " & DS.Tables("Stock_G").Rows(0)("NumCode").ToString & ", '" & SqlText(DS.Tables("Stock_G").Rows(0)("Code").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Name").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Serial").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("BarCode").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Note").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Mensure").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Color").ToString) & "', '" & Dat1 & "', '" & Dat2 & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Type").ToString) & "', '', " & DS.Tables("Stock_G").Rows(0)("Discount").ToString & ", " & DS.Tables("Stock_G").Rows(0)("VAT").ToString & ", 1, " & DS.Tables("Stock_G").Rows(0)("UPrice").ToString & ", " & UPrice & ", " & TVAT & ", 0, " & Change_To_String(DS.Tables("Stock_G").Rows(0)("Gather").ToString))
+                    ' and Total holds the discounted price. Num continues after the target's last
+                    ' line (1 on a new sale).
+                    Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]", T_NumRec & ", " & (NumStart + lCount + 1) & ", '" & SqlText(DS.Tables("Stock_G").Rows(0)("Stock").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("SGroup").ToString) & "', " & DS.Tables("Stock_G").Rows(0)("NumCode").ToString & ", '" & SqlText(DS.Tables("Stock_G").Rows(0)("Code").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Name").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Serial").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("BarCode").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Note").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Mensure").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Color").ToString) & "', '" & Dat1 & "', '" & Dat2 & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Type").ToString) & "', '', " & DS.Tables("Stock_G").Rows(0)("Discount").ToString & ", " & DS.Tables("Stock_G").Rows(0)("VAT").ToString & ", 1, " & DS.Tables("Stock_G").Rows(0)("UPrice").ToString & ", " & UPrice & ", " & TVAT & ", 0, " & Change_To_String(DS.Tables("Stock_G").Rows(0)("Gather").ToString))
                     ' Total of the units left in the source. Qty 3, UPrice 10 and Discount 20 give
                     ' 20 - 4 = 16, and VAT 5 gives TVAT 0.8.
                     UPrice = Math.Round(Val(DS.Tables("Stock_G").Rows(0)("Qty").ToString - 1) * Val(DS.Tables("Stock_G").Rows(0)("UPrice").ToString), Users_Digits)
@@ -223,6 +234,7 @@ Public Class FrmTransferA
                 Dim FrmQUABELIX1 As New FrmQUABELIX1
                 New_Edit(18) = True
                 FrmQUABELIX1.ShowDialog(Me)
+                FrmQUABELIX1.Dispose()
                 ' OK tells the caller that units were moved.
                 DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
