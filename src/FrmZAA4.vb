@@ -118,6 +118,7 @@ Public Class FrmZAA4
         DG.ClearSelection()
         DG.DataSource = Nothing
         DT.Clear()
+        Err.Clear()
         If DatabaseType = 0 Then
             ' TSFilter is appended straight after the WHERE clause, so it must be empty or a
             ' fragment that continues it.
@@ -148,6 +149,7 @@ Public Class FrmZAA4
             MyDR.Close()
             S_Enabled()
         End If
+        If Err.Number <> 0 Then Cursor = Cursors.Default : MsgBox(Err.Description, MsgBoxStyle.Critical, STitle) : Err.Clear()
         Flex_Size_Caption(DG, Field_List, Caption2_List, Width_List)
         If DG.RowCount > 0 Then
             TQty.Text = "عدد السجلات : " & DG.Rows.Count
