@@ -160,10 +160,10 @@ Partial Class FrmImpA2
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
         Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
-        Me.TableLayoutPanel1.Controls.Add(Me.CmdServer, 0, 0)
-        Me.TableLayoutPanel1.Controls.Add(Me.CmdEdit, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.CmdServer, 2, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.CmdEdit, 1, 0)
         Me.TableLayoutPanel1.Controls.Add(Me.CmdOk, 0, 0)
-        Me.TableLayoutPanel1.Controls.Add(Me.CmdCancel, 2, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.CmdCancel, 3, 0)
         Me.TableLayoutPanel1.Location = New System.Drawing.Point(131, 240)
         Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
         Me.TableLayoutPanel1.RowCount = 1
