@@ -108,7 +108,9 @@ Public Class FrmINE25
         ' fields, then NumInv and CodeInv last. Open_Form reads the last two grid columns by
         ' position.
         DataRc = New OleDbDataAdapter("SELECT [Number], " & STable & ", [NumInv], [CodeInv] FROM [" & TableName & "] Where [Number] > 0" & TSFilter & " Order By [Number]", TempCon)
+        Err.Clear()
         DataRc.Fill(DataSet1, TableName)
+        If Err.Number <> 0 Then MsgBox(Err.Description)
         DG.DataSource = DataSet1
         DG.DataMember = TableName
         ' This must run after binding, because button states depend on DG.RowCount.
@@ -238,6 +240,11 @@ Public Class FrmINE25
         ' Both report tables are emptied so the report holds only this run.
         dbTemp.Execute("Delete * From [Save]")
         dbTemp.Execute("Delete * From FrmIN24")
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description)
+            If dbTemp.State = 1 Then dbTemp.Close()
+            Exit Sub
+        End If
         If Open_Rec(dbTemp, AdoRds, "Select * From [Save]") = 0 Then
             AdoRds.AddNew()
             AdoRds.Fields("FDate").Value = F_Date
