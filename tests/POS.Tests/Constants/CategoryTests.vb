@@ -30,10 +30,14 @@ Public Class CategoryTests
                           End Sub)
             Screen.OnForm(lang, "FrmDORLEZO3", "FrmCNE3",
                           Sub(K)
+                              ' The name of another category is refused.
+                              K("SName").Text = "Food"
+                              K("CmdSave").PerformClick()
                               K("SName").Text = "Drinks2"
                               K("CmdSave").PerformClick()
                               K("CmdExit").PerformClick()
                           End Sub)
+            Ui.OnMessage()
             Screen.OnForm(lang, "FrmCAA3", "FrmCAE3",
                           Sub(L)
                               Edited = Screen.Column(L("DG"), 2)
@@ -55,7 +59,8 @@ Public Class CategoryTests
             Assert.Equal({"Drinks2", "Food"}, Edited)
             Assert.Equal({"Food"}, Left)
             Assert.Contains(If(lang = 0, "إسم المجموعة", "Type the category name"), Ui.Messages(0))
-            Assert.Contains(If(lang = 0, "لا تستطيع حذف المجموعة", "You can't delete category"), Ui.Messages(1))
+            Assert.Contains(If(lang = 0, "موجود مسبقاً", "already exists"), Ui.Messages(1))
+            Assert.Contains(If(lang = 0, "لا تستطيع حذف المجموعة", "You can't delete category"), Ui.Messages(2))
             Assert.Equal("2|Food", String.Join("|", C.Query("SELECT Code, Name FROM Stock_W").Rows(0).ItemArray))
             Assert.Equal(1L, C.Scalar("SELECT COUNT(*) FROM Stock_W"))
         End Using

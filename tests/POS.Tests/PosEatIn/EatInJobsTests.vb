@@ -54,14 +54,18 @@ Public Class EatInJobsTests
 
     ''' <summary>
     ''' I23: a unit moved in FrmTransferE/A goes to the order of the table picked (a new one on a free table); the
-    ''' picked table's screen opens over this one, and each is left by Exit.
+    ''' picked table's screen opens over this one, and each is left by Exit. On a busy table (busy) the
+    ''' unit joins its order, numbered after the order's own line.
     ''' </summary>
     <Theory>
-    <InlineData(0)>
-    <InlineData(1)>
-    Public Sub TransferMovesUnitsToAnotherTable(ByVal lang As Integer)
+    <InlineData(0, False)>
+    <InlineData(1, False)>
+    <InlineData(0, True)>
+    <InlineData(1, True)>
+    Public Sub TransferMovesUnitsToAnotherTable(ByVal lang As Integer, ByVal busy As Boolean)
         Using C = EatIn.Open(lang)
             EatIn.Hold(C, lang, 1, EatIn.Burger, EatIn.Cola)
+            If busy Then EatIn.Hold(C, lang, 2, EatIn.Cola)
             Dim Listed As String() = Nothing
             EatIn.OnTable(C, lang, 1,
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdTransfer")),
@@ -78,7 +82,9 @@ Public Class EatInJobsTests
                     Sub() EatIn.OnScreen(lang, Sub(F) EatIn.Press(F, "CmdExit")))
             Assert.Equal({"Drinks - Cola", "Meals - Burger"}, Listed)
             Assert.Equal("Burger 1", EatIn.Saved(C, 1))
-            Assert.Equal("Cola 1", EatIn.Saved(C, 2))
+            Assert.Equal(If(busy, "Cola 1|Cola 1", "Cola 1"), EatIn.Saved(C, 2))
+            Dim Nums = C.Query("SELECT G.Num FROM Stock_G G JOIN Stock_F F ON F.Number = G.Number WHERE F.Customer = '" & EatIn.Table(C, 2) & "' ORDER BY G.Num")
+            Assert.Equal(If(busy, "1|2", "1"), String.Join("|", Nums.Rows.Cast(Of DataRow).Select(Function(r) r("Num").ToString)))
         End Using
     End Sub
 
