@@ -183,7 +183,7 @@ Public Class FrmIAA24
 
         Me.Cursor = Cursors.WaitCursor
 
-        If dbTemp.State = 1 Then
+        If dbTemp.State = ObjectStateEnum.adStateOpen Then
             dbTemp.Close()
         End If
         ' The temporary database is reopened and a fresh table is created on every run, so earlier

@@ -118,7 +118,7 @@ Public Class FrmINA24
         Me.Text = "حركة مادة محددة - خلال الفترة من " & F_Date & " ولغاية " & T_Date
     End Sub
     Private Sub FrmINA24_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        If dbTemp.State = 1 Then dbTemp.Close()
+        If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
         dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & "\Temp\Temp.mdb")
         dbTemp.Execute("Drop table [" & TableName & "]") : dbTemp.Close()
         DataSet1.Clear()
@@ -158,7 +158,7 @@ Public Class FrmINA24
     Private Sub P12_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles P12.Click
         On Error Resume Next
         Dim Rs As New ADODB.Recordset
-        If dbTemp.State = 1 Then dbTemp.Close()
+        If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
         dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & "\Report\Report.mdb") : dbTemp.Execute("Delete * From [Save]")
         dbTemp.Execute("Delete * From FrmIN24") : If Open_Rec(dbTemp, Rs, "Select * From [Save]") = False Then
             Rs.AddNew() : Rs.Fields("FDate").Value = F_Date : Rs.Fields("TDate").Value = T_Date : Rs.Fields("SMoney").Value = SMoney.Text

@@ -236,7 +236,7 @@ Public Class FrmINE24
     Private Sub FrmINE24_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' An ADODB connection cannot be opened while already open, so it is closed first if State
         ' is 1 (open).
-        If dbTemp.State = 1 Then dbTemp.Close()
+        If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
         dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & "\Temp\Temp.mdb")
         ' The statement's working table is dropped when the form closes.
         dbTemp.Execute("Drop table [" & TableName & "]")
@@ -305,7 +305,7 @@ Public Class FrmINE24
         On Error Resume Next
 
         Dim RS As New ADODB.Recordset
-        If dbTemp.State = 1 Then dbTemp.Close()
+        If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
         dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & "\Report\Report.mdb")
         ' Both report tables are emptied first, so the report holds only this run: one header row
         ' in Save and the filtered rows in FrmIN24.

@@ -190,7 +190,7 @@ Public Class FrmINE25
     End Sub
     Private Sub FrmINE25_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Close first so Open does not fail on an already open connection.
-        If dbTemp.State = 1 Then dbTemp.Close()
+        If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
         dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & "\Temp\Temp.mdb")
         ' The temp table is dropped on close, so it is not kept after this window.
         dbTemp.Execute("Drop table [" & TableName & "]")
@@ -234,7 +234,7 @@ Public Class FrmINE25
     Private Sub P12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles P12.Click
         On Error Resume Next
         Dim AdoRds As New ADODB.Recordset
-        If dbTemp.State = 1 Then dbTemp.Close()
+        If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
 
         dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & "\Report\Report.mdb")
         ' Both report tables are emptied so the report holds only this run.
@@ -242,7 +242,7 @@ Public Class FrmINE25
         dbTemp.Execute("Delete * From FrmIN24")
         If Err.Number <> 0 Then
             MsgBox(Err.Description)
-            If dbTemp.State = 1 Then dbTemp.Close()
+            If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
             Exit Sub
         End If
         If Open_Rec(dbTemp, AdoRds, "Select * From [Save]") = 0 Then

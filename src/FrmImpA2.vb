@@ -147,8 +147,8 @@ Public Class FrmImpA2
                 Me.CmdOk.Enabled = False
             Finally
                 Ext = False
-                If TRP.State = 1 Then TRP.Close()
-                If dbTemp.State = 1 Then dbTemp.Close()
+                If TRP.State = ADODB.ObjectStateEnum.adStateOpen Then TRP.Close()
+                If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
                 If tSQLiteConnection.State = ConnectionState.Open Then tSQLiteConnection.Close()
             End Try
         End If

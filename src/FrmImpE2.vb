@@ -129,8 +129,8 @@ Public Class FrmImpE2
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, STitle) : CmdOk.Enabled = False
             Finally
-                Ext = False : If Rs.State = 1 Then Rs.Close()
-                If dbTemp.State = 1 Then dbTemp.Close()
+                Ext = False : If Rs.State = ADODB.ObjectStateEnum.adStateOpen Then Rs.Close()
+                If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
                 If tSQLiteConnection.State = ConnectionState.Open Then tSQLiteConnection.Close()
             End Try
 

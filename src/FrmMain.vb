@@ -1123,7 +1123,7 @@ Partial Public Class FrmMain
             Cursor = Cursors.WaitCursor
             Try
                 ''*********************************** Report ********************************
-                If dbTemp.State = 1 Then dbTemp.Close()
+                If dbTemp.State = ObjectStateEnum.adStateOpen Then dbTemp.Close()
                 dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & _
                              "\Report\Report.mdb")
                 ' All rows of these report tables are deleted before the compaction, so the
@@ -1156,7 +1156,7 @@ Partial Public Class FrmMain
                 dbTemp.Execute("Delete * From [Temp]")
 
                 ''*********************************** Temp ********************************
-                If dbTemp.State = 1 Then dbTemp.Close()
+                If dbTemp.State = ObjectStateEnum.adStateOpen Then dbTemp.Close()
                 dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Application.StartupPath & _
                              "\Temp\Temp.mdb")
                 ' Runs while dbTemp is connected to Temp.mdb, not to Report.mdb.

@@ -1014,7 +1014,7 @@ Module Module5
 
             ' A State of 1 means the connection is open. ADO raises an error when Open is called
             ' on an open connection, so any earlier connection is closed first.
-            If dbTemp.State = 1 Then dbTemp.Close()
+            If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
             dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & FrmMain.SaveFileDialog1.FileName)
 
             ' Every table uses the same pattern. Open_Rec opens TDataRc on the backup file.
@@ -1492,7 +1492,7 @@ Module Module5
             FrmMain.Bar1.Visible = True
             ' dbTemp is shared, so a connection left open (State 1) is closed before the new file
             ' is opened.
-            If dbTemp.State = 1 Then dbTemp.Close()
+            If dbTemp.State = ADODB.ObjectStateEnum.adStateOpen Then dbTemp.Close()
             dbTemp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DataJet, "", "", -1)
             If Check1 = True Then
                 If xLang = 0 Then
