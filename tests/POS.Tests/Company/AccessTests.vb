@@ -3,7 +3,7 @@ Imports POS
 Partial Public Class DatabaseTests
 
     ''' <summary>
-    ''' A company on the Access engine (issue 21): Open Database's "Database Access" option, Create,
+    ''' A company on the Access engine: Open Database's "Database Access" option, Create,
     ''' open and sign in; a takeaway sale saved on the screen prints its line on the bill and shows
     ''' in the detailed daily sales (the program writes its dates as dd/MM/yyyy text there).
     ''' </summary>
@@ -41,7 +41,7 @@ Partial Public Class DatabaseTests
     End Sub
 
     ''' <summary>
-    ''' Backup &amp; Restore on the Access engine (issue 25): an account saved after the backup is
+    ''' Backup &amp; Restore on the Access engine: an account saved after the backup is
     ''' gone once the backup is restored, and only the usual closing message shows.
     ''' </summary>
     <Fact>

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Files > New Database, Open Database and sign-in (issue "Company databases").</summary>
+''' <summary>Files > New Database, Open Database and sign-in.</summary>
 Partial Public Class DatabaseTests
 
     ''' <summary>

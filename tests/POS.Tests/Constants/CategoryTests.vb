@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Constants > Categories: the list FrmCAA3/FrmCAE3 and the card FrmDORLEZO3/FrmCNE3 (jobs.md C4).</summary>
+''' <summary>Constants > Categories: the list FrmCAA3/FrmCAE3 and the card FrmDORLEZO3/FrmCNE3.</summary>
 Public Class CategoryTests
     <Theory>
     <InlineData(0)>

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Constants > Currencies: the list FrmCAA4/FrmCAE4 and the card FrmDORLEZO4/FrmCNE4 (jobs.md K3).</summary>
+''' <summary>Constants > Currencies: the list FrmCAA4/FrmCAE4 and the card FrmDORLEZO4/FrmCNE4.</summary>
 Public Class CurrencyTests
     <Theory>
     <InlineData(0)>

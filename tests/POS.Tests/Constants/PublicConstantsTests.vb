@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Constants > Public Constants: FrmDORLEZO1/FrmCNE1 with FrmUserA/FrmUserE (jobs.md K1).</summary>
+''' <summary>Constants > Public Constants: FrmDORLEZO1/FrmCNE1 with FrmUserA/FrmUserE.</summary>
 Public Class PublicConstantsTests
     <Theory>
     <InlineData(0)>

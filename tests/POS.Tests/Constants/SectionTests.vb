@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Constants > Sections: the list FrmCAA7/FrmCAE7 and the card FrmDORLEZO7/FrmCNE7 (jobs.md C5).</summary>
+''' <summary>Constants > Sections: the list FrmCAA7/FrmCAE7 and the card FrmDORLEZO7/FrmCNE7.</summary>
 Public Class SectionTests
     <Theory>
     <InlineData(0)>

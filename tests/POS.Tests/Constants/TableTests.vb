@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Constants > Tables: the list FrmCAA5/FrmCAE5 and the card FrmDORLEZO5/FrmCNE5 (jobs.md C6).</summary>
+''' <summary>Constants > Tables: the list FrmCAA5/FrmCAE5 and the card FrmDORLEZO5/FrmCNE5.</summary>
 Public Class TableTests
     <Theory>
     <InlineData(0)>

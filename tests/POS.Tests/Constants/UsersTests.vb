@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Constants > Users Manager: FrmDORLEZO2/FrmCNE2 with FrmUserA/FrmUserE (jobs.md K2).</summary>
+''' <summary>Constants > Users Manager: FrmDORLEZO2/FrmCNE2 with FrmUserA/FrmUserE.</summary>
 Public Class UsersTests
     ''' <summary>Files > Open Database on this company, signed in as UserName.</summary>
     Private Shared Sub SignInAs(ByVal C As Company, ByVal lang As Integer, ByVal UserName As String, ByVal Pass As String)

@@ -2,7 +2,7 @@ Imports System.Data.SQLite
 Imports POS
 
 ''' <summary>
-''' The Files menu (issue 9): Repair, Backup and Restore, the daily backup, Copy to Access and to
+''' The Files menu: Repair, Backup and Restore, the daily backup, Copy to Access and to
 ''' SQLite, Import and Export, in Arabic (0) and English (1), on a company holding a few cards and
 ''' POS invoices written the way the program's screens write them.
 ''' </summary>
@@ -359,7 +359,7 @@ Public Class FilesTests
                 Assert.Equal(3.0, CDbl(S.Scalar("SELECT Sale01 FROM Stock_A WHERE Code = 'P2'")))
                 Assert.Equal(1L, CLng(S.Scalar("SELECT COUNT(*) FROM Stock_W WHERE Name = 'Drinks'")))
                 Assert.Equal(0L, CLng(S.Scalar("SELECT COUNT(*) FROM Stock_F")))
-                ' The local rows are marked as exported (option C8 off), and the database is open again.
+                ' The local rows are marked as exported (option 8 off), and the database is open again.
                 Assert.Equal(0L, CLng(C.Scalar("SELECT COUNT(*) FROM ACC_A WHERE Tools = 0")))
                 Assert.Equal(C.File, MySQLConnection.Database, ignoreCase:=True)
 

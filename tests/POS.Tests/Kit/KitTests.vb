@@ -2,7 +2,7 @@ Imports System.IO
 Imports POS
 
 ''' <summary>
-''' The list-screen kit (issue "List-screen kit") on Cards > Accounts Table, in Arabic (0) and
+''' The list-screen kit on Cards > Accounts Table, in Arabic (0) and
 ''' English (1), over accounts made through the table's New button and the account card.
 ''' </summary>
 Public Class KitTests

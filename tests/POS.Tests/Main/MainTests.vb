@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports POS
 
 ''' <summary>
-''' The main window (issue "Start and main window"): sign-in by rights, clock, reminders, print
+''' The main window: sign-in by rights, clock, reminders, print
 ''' queue, language, toolbar chooser, Close Database, Exit, Calculator, About, cash drawer, and
 ''' every menu item opening its screen.
 ''' </summary>

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): editing the order's lines, and the second kitchen button.</summary>
+''' <summary>Point Of Sale > Eat in: editing the order's lines, and the second kitchen button.</summary>
 Public Class EatInEditTests
     ''' <summary>Presses a key in the order grid, on column Col of the current line.</summary>
     Private Shared Sub Key(ByVal F As Form, ByVal Col As Integer, ByVal K As Keys)
@@ -10,7 +10,7 @@ Public Class EatInEditTests
     End Sub
 
     ''' <summary>
-    ''' I4: the up arrow goes from the Cola line back to the Burger line; F4 on its name opens the
+    ''' The up arrow goes from the Cola line back to the Burger line; F4 on its name opens the
     ''' product lookup filtered by that line's category and name; the product picked there takes
     ''' the line, at its price, keeping the quantity.
     ''' </summary>
@@ -43,7 +43,7 @@ Public Class EatInEditTests
         End Using
     End Sub
 
-    ''' <summary>I4: with option 36, F4 on the note column offers the saved notes; the one picked is the line's note.</summary>
+    ''' <summary>With option 36, F4 on the note column offers the saved notes; the one picked is the line's note.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -67,7 +67,7 @@ Public Class EatInEditTests
     End Sub
 
     ''' <summary>
-    ''' I13: the second kitchen button sends tickets only for the sections whose printer is
+    ''' The second kitchen button sends tickets only for the sections whose printer is
     ''' Printer 3 (the Bar prints elsewhere), marks those lines sent and holds the order.
     ''' </summary>
     <Theory>

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): the order's header fields and its VAT and other charge.</summary>
+''' <summary>Point Of Sale > Eat in: the order's header fields and its VAT and other charge.</summary>
 Public Class EatInHeaderTests
     ''' <summary>Queues the answer typed in FrmKey.</summary>
     Private Shared Function Key(ByVal Text As String) As Action
@@ -35,7 +35,7 @@ Public Class EatInHeaderTests
         Return Seen
     End Function
 
-    ''' <summary>I8: waiter and note (FrmKey) and persons (FrmCalc) are saved with the order and shown when it is reopened.</summary>
+    ''' <summary>Waiter and note (FrmKey) and persons (FrmCalc) are saved with the order and shown when it is reopened.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -67,7 +67,7 @@ Public Class EatInHeaderTests
     End Sub
 
     ''' <summary>
-    ''' I9: with one eat-in VAT rate (C26, ACC_T row 1 Amount 10%) and prices holding VAT (M95),
+    ''' With one eat-in VAT rate (option 26, ACC_T row 1 Amount 10%) and prices holding VAT (M95),
     ''' the VAT is shown but kept in the price until "Add VAT" (U106) adds it to the net; the other
     ''' charge (FrmCalc, M90) adds to the net; the VAT label opens FrmCalc (M90), though the totals
     ''' then work the VAT out again from the rate; Stock_F keeps what the screen shows.
@@ -106,7 +106,7 @@ Public Class EatInHeaderTests
         End Using
     End Sub
 
-    ''' <summary>I9: without right M90 the discount, VAT and other-charge labels open no FrmCalc and their boxes are read-only.</summary>
+    ''' <summary>Without right M90 the discount, VAT and other-charge labels open no FrmCalc and their boxes are read-only.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>

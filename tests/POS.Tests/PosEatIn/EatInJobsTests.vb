@@ -1,10 +1,10 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): the screen's jobs on lines, tables and orders.</summary>
+''' <summary>Point Of Sale > Eat in: the screen's jobs on lines, tables and orders.</summary>
 Public Class EatInJobsTests
     ''' <summary>
-    ''' I6: a line sent to the kitchen is deleted only once a supervisor (a user with option C20)
-    ''' signs in FrmPassE/A for a user without C20, who is refused there; the saved invoice logs it in Stock_M.
+    ''' A line sent to the kitchen is deleted only once a supervisor (a user with option 20)
+    ''' signs in FrmPassE/A for a user without option 20, who is refused there; the saved invoice logs it in Stock_M.
     ''' </summary>
     <Theory>
     <InlineData(0)>
@@ -30,7 +30,7 @@ Public Class EatInJobsTests
                                                    EatIn.Press(F, "CmdDraftSave")
                                                    EatIn.Press(F, "CmdExit")
                                                End Sub))
-            ' The signed-in user, without C20, is refused first.
+            ' The signed-in user, without option 20, is refused first.
             Assert.Equal(LMessage(35), Ui.Messages.Last())
             Assert.Equal({"Cola|1|3.25|3.25"}, L.Select(Function(x) String.Join("|", x)).ToArray())
             Assert.Equal("Cola 1", EatIn.Saved(C, 1))
@@ -53,7 +53,7 @@ Public Class EatInJobsTests
     End Sub
 
     ''' <summary>
-    ''' I23: a unit moved in FrmTransferE/A goes to the order of the table picked (a new one on a free table); the
+    ''' A unit moved in FrmTransferE/A goes to the order of the table picked (a new one on a free table); the
     ''' picked table's screen opens over this one, and each is left by Exit. On a busy table (busy) the
     ''' unit joins its order, numbered after the order's own line.
     ''' </summary>
@@ -88,7 +88,7 @@ Public Class EatInJobsTests
         End Using
     End Sub
 
-    ''' <summary>I24: combining (C30) takes the other table's lines into this order and deletes the other order.</summary>
+    ''' <summary>Combining (option 30) takes the other table's lines into this order and deletes the other order.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -120,7 +120,7 @@ Public Class EatInJobsTests
         End Using
     End Sub
 
-    ''' <summary>I25: cancelling a held order (C20) deletes its rows and closes the screen.</summary>
+    ''' <summary>Cancelling a held order (option 20) deletes its rows and closes the screen.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -137,7 +137,7 @@ Public Class EatInJobsTests
         End Using
     End Sub
 
-    ''' <summary>I18: New order leaves the held order and starts an empty one on the table picked.</summary>
+    ''' <summary>New order leaves the held order and starts an empty one on the table picked.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): paying by card or on account, and leaving the screen.</summary>
+''' <summary>Point Of Sale > Eat in: paying by card or on account, and leaving the screen.</summary>
 Public Class EatInPayTests
     ' Burger 12.5 + Cola 3.25.
     Private Const Net As Double = 15.75
@@ -19,7 +19,7 @@ Public Class EatInPayTests
         Ui.Run(Sub() Company.Main.MenuI1.PerformClick())
     End Sub
 
-    ''' <summary>I16: card payment (FrmSEE1 / FrmSEA1) posts the order as paid by card and prints the bill; the screen closes.</summary>
+    ''' <summary>Card payment (FrmSEE1 / FrmSEA1) posts the order as paid by card and prints the bill; the screen closes.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -36,7 +36,7 @@ Public Class EatInPayTests
     End Sub
 
     ''' <summary>
-    ''' I17: split payment (FrmSEE3 / FrmSEA3): 5 in cash, 3 by card, the rest on an account chosen
+    ''' Split payment (FrmSEE3 / FrmSEA3): 5 in cash, 3 by card, the rest on an account chosen
     ''' in FrmALE1 / FrmALA1; one copy of the bill.
     ''' </summary>
     <Theory>
@@ -66,7 +66,7 @@ Public Class EatInPayTests
     End Sub
 
     ''' <summary>
-    ''' I28: leaving a held order with a line added saves it without asking under option 12; without
+    ''' Leaving a held order with a line added saves it without asking under option 12; without
     ''' it, option 3 asks, and Yes saves.
     ''' </summary>
     <Theory>

@@ -1,14 +1,14 @@
 Imports POS
 Imports System.Drawing
 
-''' <summary>Point Of Sale > Eat in (issue 7): the bill, order rounds and moving an order to another table.</summary>
+''' <summary>Point Of Sale > Eat in: the bill, order rounds and moving an order to another table.</summary>
 Public Class EatInTableTests
     ''' <summary>The colour of table n's button on the table map form F.</summary>
     Private Shared Function Colour(ByVal C As Company, ByVal F As Form, ByVal n As Integer) As Color
         Return CType(EatIn.Field(F, "Panel1"), Panel).Controls.OfType(Of Button)().Single(Function(x) x.Text = EatIn.Table(C, n)).BackColor
     End Function
 
-    ''' <summary>I12: the bill goes to Printer 1, counts one copy in Stock_F.CPay, and the table turns pink on the map.</summary>
+    ''' <summary>The bill goes to Printer 1, counts one copy in Stock_F.CPay, and the table turns pink on the map.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -37,7 +37,7 @@ Public Class EatInTableTests
         End Using
     End Sub
 
-    ''' <summary>I21: Add order moves the lines to the previous-orders grid; saving keeps both rounds.</summary>
+    ''' <summary>Add order moves the lines to the previous-orders grid; saving keeps both rounds.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -63,7 +63,7 @@ Public Class EatInTableTests
     End Sub
 
     ''' <summary>
-    ''' I22: Change table offers only free tables (touching a busy one does nothing); the order moves
+    ''' Change table offers only free tables (touching a busy one does nothing); the order moves
     ''' to the table picked, and each section's printer gets a "table changed" ticket.
     ''' </summary>
     <Theory>

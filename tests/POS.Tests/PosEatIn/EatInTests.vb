@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): FrmQUABELIX1 / FrmSNE1 and their dialogs.</summary>
+''' <summary>Point Of Sale > Eat in: FrmQUABELIX1 / FrmSNE1 and their dialogs.</summary>
 Public Class EatInTests
     ''' <summary>Steps that ring Burger by its barcode and Cola from the touch menu.</summary>
     Private Shared Sub RingUp(ByVal F As Form)
@@ -9,7 +9,7 @@ Public Class EatInTests
     End Sub
 
     ''' <summary>
-    ''' P1: an order of a scanned and a touched item with a discount goes to the kitchen (a ticket
+    ''' An order of a scanned and a touched item with a discount goes to the kitchen (a ticket
     ''' per section), is held, reopened from the open-orders list, paid in cash with change
     ''' (bill printed, stock moved) and shows in the paid-invoices list.
     ''' </summary>
@@ -92,7 +92,7 @@ Public Class EatInTests
         End Using
     End Sub
 
-    ''' <summary>I26: the Open Drawer key (shown with option 9) sends "o" to the drawer's serial port (ACC_T row 1).</summary>
+    ''' <summary>The Open Drawer key (shown with option 9) sends "o" to the drawer's serial port (ACC_T row 1).</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -106,7 +106,7 @@ Public Class EatInTests
         End Using
     End Sub
 
-    ''' <summary>I27: the pole display (ACC_T rows 22-25) greets, then shows each line's price and the total.</summary>
+    ''' <summary>The pole display (ACC_T rows 22-25) greets, then shows each line's price and the total.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
@@ -123,7 +123,7 @@ Public Class EatInTests
         End Using
     End Sub
 
-    ''' <summary>I1: a code no product has adds no line, and the next scan still adds its product.</summary>
+    ''' <summary>A code no product has adds no line, and the next scan still adds its product.</summary>
     <Theory>
     <InlineData(0)>
     <InlineData(1)>

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): finding and tidying lines, the VIP discount and rounding the total.</summary>
+''' <summary>Point Of Sale > Eat in: finding and tidying lines, the VIP discount and rounding the total.</summary>
 Public Class EatInTotalsTests
     ''' <summary>Queues typing Text in the on-screen keyboard FrmKey and OK.</summary>
     Private Shared Sub Type(ByVal Text As String)
@@ -20,7 +20,7 @@ Public Class EatInTotalsTests
     End Sub
 
     ''' <summary>
-    ''' I7: Find (text typed in FrmKey) selects the next line holding it, and F11 finds it again from
+    ''' Find (text typed in FrmKey) selects the next line holding it, and F11 finds it again from
     ''' where the cursor is; Sort orders the lines by name and removes the empty rows.
     ''' </summary>
     <Theory>
@@ -58,7 +58,7 @@ Public Class EatInTotalsTests
     End Sub
 
     ''' <summary>
-    ''' I10: a customer code or ID typed after a double-click on the VIP box gives the customer's
+    ''' A customer code or ID typed after a double-click on the VIP box gives the customer's
     ''' percent (ACC_B.KindR) off the order; the held order keeps it.
     ''' </summary>
     <Theory>
@@ -93,7 +93,7 @@ Public Class EatInTotalsTests
     End Sub
 
     ''' <summary>
-    ''' I11: with option C23 the Round key (and Alt+S) brings the net to the nearest multiple of the
+    ''' With option 23 the Round key (and Alt+S) brings the net to the nearest multiple of the
     ''' step in ACC_T row 7, the difference kept as Payment: 15.75 to 15, then 28.25 to 30.
     ''' </summary>
     <Theory>

@@ -1,7 +1,7 @@
 Imports POS
 
 ''' <summary>
-''' I27: the customer display on the second monitor. tests/run gives the whole run two monitors, so
+''' The customer display on the second monitor. tests/run gives the whole run two monitors, so
 ''' FrmMain shows Second_Screen on the last one at start.
 ''' </summary>
 Public Class SecondScreenTests

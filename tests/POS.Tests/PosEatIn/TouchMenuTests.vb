@@ -1,9 +1,9 @@
 Imports POS
 
-''' <summary>Point Of Sale > Eat in (issue 7): the touch menu's button sizes, edited from the screen.</summary>
+''' <summary>Point Of Sale > Eat in: the touch menu's button sizes, edited from the screen.</summary>
 Public Class TouchMenuTests
     ''' <summary>
-    ''' I3: a double-click on the categories box opens FrmZNA1 / FrmZNE1; the saved sizes go to ACC_T
+    ''' A double-click on the categories box opens FrmZNA1 / FrmZNE1; the saved sizes go to ACC_T
     ''' rows 17 (group buttons: width, height, font) and 18 (product buttons), and the screen rebuilds
     ''' its touch menu with them: groups wider than half the panel stand one a row.
     ''' </summary>

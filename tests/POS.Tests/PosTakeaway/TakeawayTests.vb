@@ -1,8 +1,8 @@
 Imports POS
 
 ''' <summary>
-''' Point Of Sale > Takeaway (FrmSNE2/FrmQUABELIX2) and Delivery (FrmSNE3/FrmQUABELIX3), jobs P2,
-''' P3 and the inner jobs of those screens. Each theory runs on the four screens: language 1
+''' Point Of Sale > Takeaway (FrmSNE2/FrmQUABELIX2) and Delivery (FrmSNE3/FrmQUABELIX3), and
+''' the inner jobs of those screens. Each theory runs on the four screens: language 1
 ''' English, 0 Arabic; delivery False takeaway, True delivery.
 ''' </summary>
 Public Class TakeawayTests
@@ -463,7 +463,7 @@ Public Class TakeawayTests
         End Using
     End Sub
 
-    ''' <summary>I7: the Sort key orders the lines by name and leaves them with the 50 empty rows for new entries.</summary>
+    ''' <summary>The Sort key orders the lines by name and leaves them with the 50 empty rows for new entries.</summary>
     <Theory>
     <InlineData(1, False)>
     <InlineData(1, True)>

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Daily Reports: the cancelled products table (R19).</summary>
+''' <summary>Daily Reports: the cancelled products table.</summary>
 Public Class CancelledItemsTests
     <Theory, InlineData(0), InlineData(1)>
     Public Sub CancelledItemsTableShowsALineDeletedFromASavedInvoice(ByVal lang As Integer)

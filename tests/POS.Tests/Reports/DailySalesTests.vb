@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 Imports POS
 
-''' <summary>Daily Reports: detailed and summary daily sales and their receipt prints (R15, R16).</summary>
+''' <summary>Daily Reports: detailed and summary daily sales and their receipt prints.</summary>
 Public Class DailySalesTests
     ''' <summary>
     ''' The texts of the count pages that print makes, oldest first, told by the open company's file

@@ -1,8 +1,8 @@
 Imports POS
 
-''' <summary>Daily Reports: the POS invoice table and what it opens (issue "Daily Reports", R1-R8).</summary>
+''' <summary>Daily Reports: the POS invoice table and what it opens.</summary>
 Public Class PosTableTests
-    ''' <summary>A company whose user has option C15 "POS Table" (the Daily Reports menu), with the day's sales.</summary>
+    ''' <summary>A company whose user has option 15 "POS Table" (the Daily Reports menu), with the day's sales.</summary>
     Public Shared Function ReportsCompany(ByVal lang As Integer, Optional ByVal sales As Boolean = True) As Company
         Dim C As New Company(lang)
         C.Query("UPDATE Constants SET Check15 = 1")
@@ -63,7 +63,7 @@ Public Class PosTableTests
 
     <Theory, InlineData(0), InlineData(1)>
     Public Sub FindInvoiceByDateAndDailyNumberOpensItInItsPosScreen(ByVal lang As Integer)
-        ' Without option C15 the toolbar's POS button opens the search by daily number.
+        ' Without option 15 the toolbar's POS button opens the search by daily number.
         Using C As New Company(lang)
             ReportSales.DaySales(C, Today)
             Dim Seen As New List(Of String)

@@ -1,6 +1,6 @@
 Imports POS
 
-''' <summary>Daily Reports: statements and movements (R9-R14).</summary>
+''' <summary>Daily Reports: statements and movements.</summary>
 Public Class StatementTests
     ' The day's sales (ReportSales.DaySales): 12 lines; 9 Burgers (90, cost 36) and 15 Colas (30, cost 7.5).
 

@@ -1,7 +1,7 @@
 Imports POS
 
 ''' <summary>
-''' Daily Reports: the Z report and the Z reports table (R17, R18). The Save button of the Z
+''' Daily Reports: the Z report and the Z reports table. The Save button of the Z
 ''' report is shown only with the flag ELVIZA22, which nothing in the program sets; the tests set
 ''' it for the screen's life, as the missing code that grants it would.
 ''' </summary>
