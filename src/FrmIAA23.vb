@@ -75,7 +75,7 @@ QueryClose:
         If DatabaseType = 0 AndAlso GDR IsNot Nothing Then GDR.Close()
         If DatabaseType = 1 AndAlso AccessDR IsNot Nothing Then AccessDR.Close()
         If DatabaseType = 2 AndAlso MyDR IsNot Nothing Then MyDR.Close()
-        MsgBox(ErrMsg, 16, STitle)
+        MsgBox(ErrMsg, MsgBoxStyle.Critical, STitle)
     End Sub
 
     Private Sub CmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdCancel.Click

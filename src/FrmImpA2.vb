@@ -1042,7 +1042,6 @@ Public Class FrmImpA2
             tMySQLConnection.Close()
             tSQLiteConnection.Close()
             If Ext = False Then IO.File.Delete(Dest)
-            tSQLiteConnection.Close()
             Me.Cursor = Cursors.Default
 
             If Exporter = True Then

@@ -959,7 +959,7 @@ Public Class FrmImpE2
             End If
 
             tGSQLConnection.Close() : tAccessConnection.Close() : tMySQLConnection.Close() : tSQLiteConnection.Close()
-            If Ext = False Then System.IO.File.Delete(RndNumber) : tSQLiteConnection.Close()
+            If Ext = False Then System.IO.File.Delete(RndNumber)
             Cursor = Cursors.Default
 
             If Exporter = True Then Call POS_Export_Database_Access(True, False, False, True)
