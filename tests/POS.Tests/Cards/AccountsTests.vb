@@ -142,7 +142,8 @@ Public Class AccountsTests
                                                      Cards.SetText(F, "SName", "Typed After The Message")
                                                      Process.Start("xdotool", "key F10").WaitForExit()
                                                  End Sub)
-            Cards.OnForm(Of FrmANA1, FrmANE1)(1, Sub(F) Cards.Click(F, "CmdExit"))
+            ' The card is left once the keys have saved it: an Exit clicked sooner would close it first.
+            Cards.OnForm(Of FrmANA1, FrmANE1)(1, Sub(F) Rpt.When_(Function() Is_Save(0), Sub() Cards.Click(F, "CmdExit")))
             Cards.OnForm(Of FrmAAA1, FrmAAE1)(1, Sub(F) Cards.Click(F, "P01"))
             Cards.Run(Sub() Company.Main.MenuA1.PerformClick())
             Assert.Equal(1, Ui.Messages.Count)
