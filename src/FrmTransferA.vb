@@ -211,7 +211,14 @@ Public Class FrmTransferA
                     ' Each moved unit becomes its own line with Qty 1. UPrice keeps the list price
                     ' and Total holds the discounted price. Num continues after the target's last
                     ' line (1 on a new sale).
+                    Err.Clear()
                     Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]", T_NumRec & ", " & (NumStart + lCount + 1) & ", '" & SqlText(DS.Tables("Stock_G").Rows(0)("Stock").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("SGroup").ToString) & "', " & DS.Tables("Stock_G").Rows(0)("NumCode").ToString & ", '" & SqlText(DS.Tables("Stock_G").Rows(0)("Code").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Name").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Serial").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("BarCode").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Note").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Mensure").ToString) & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Color").ToString) & "', '" & Dat1 & "', '" & Dat2 & "', '" & SqlText(DS.Tables("Stock_G").Rows(0)("Type").ToString) & "', '', " & DS.Tables("Stock_G").Rows(0)("Discount").ToString & ", " & DS.Tables("Stock_G").Rows(0)("VAT").ToString & ", 1, " & DS.Tables("Stock_G").Rows(0)("UPrice").ToString & ", " & UPrice & ", " & TVAT & ", 0, " & Change_To_String(DS.Tables("Stock_G").Rows(0)("Gather").ToString))
+                    ' A unit whose line could not be written stays in the source.
+                    If Err.Number <> 0 Then
+                        MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
+                        DS.Tables("Stock_G").Clear()
+                        Continue For
+                    End If
                     ' Total of the units left in the source. Qty 3, UPrice 10 and Discount 20 give
                     ' 20 - 4 = 16, and VAT 5 gives TVAT 0.8.
                     UPrice = Math.Round(Val(DS.Tables("Stock_G").Rows(0)("Qty").ToString - 1) * Val(DS.Tables("Stock_G").Rows(0)("UPrice").ToString), Users_Digits)

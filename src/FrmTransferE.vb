@@ -239,6 +239,7 @@ Public Class FrmTransferE
                     ' it keeps the picker's own value.
                     Dim SDateX As String = Format(SDate.Value, S_Date)
                     Dim DateS As String = Format(SDate.Value, S_Date)
+                    Err.Clear()
                     Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]", T_NumRec & ", " _
                                  & NumStart + y + 1 & ", '" _
                                  & SqlText(DS.Tables("Stock_G").Rows(0)("Stock").ToString) & "', '" _
@@ -260,6 +261,12 @@ Public Class FrmTransferE
                                  & totl & ", " _
                                  & totaltv & ", 0, " _
                                  & Change_To_String(DS.Tables("Stock_G").Rows(0)("Gather").ToString))
+                    ' A unit whose line could not be written stays in the source.
+                    If Err.Number <> 0 Then
+                        MsgBox(Err.Description, MsgBoxStyle.Critical, STitle)
+                        DS.Tables("Stock_G").Clear()
+                        Continue For
+                    End If
 
                     ' Recomputes the source line's total for the units that stay. Example: Qty 3,
                     ' UPrice 10 gives 20 before any discount.
