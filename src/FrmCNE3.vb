@@ -132,6 +132,10 @@ Public Class FrmCNE3
                     Data_UpDate("Stock_G", "[SGroup] = '" & Sql_Text(SName.Text) & "'", " Where [SGroup] = '" & Sql_Text(LName) & "'")
                     Data_UpDate("Constants", "[SGroup] = '" & Sql_Text(SName.Text) & "'", " Where [SGroup] = '" & Sql_Text(LName) & "'")
                 End If
+                ' A failed rename leaves the old names as the baseline, so the next save tries it again.
+                If Err.Number <> 0 Then
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle) : Ok = False : Close_Net() : Exit Sub
+                End If
                 ' Resets the baseline after saving, so the next save cascades only if the user
                 ' changes something again.
                 If Users_Group = LName Then Users_Group = SName.Text

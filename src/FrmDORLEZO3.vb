@@ -186,6 +186,10 @@ Public Class FrmDORLEZO3
                     Data_UpDate("Stock_G", "[SGroup] = '" & SqlStr(SName.Text) & "'", " Where [SGroup] = '" & SqlStr(LName) & "'")
                     Data_UpDate("Constants", "[SGroup] = '" & SqlStr(SName.Text) & "'", " Where [SGroup] = '" & SqlStr(LName) & "'")
                 End If
+                ' A failed rename leaves the old names as the baseline, so the next save tries it again.
+                If Err.Number <> 0 Then
+                    MsgBox(Err.Description, MsgBoxStyle.Exclamation, STitle) : Ok = False : Close_Net() : Exit Sub
+                End If
                 '=============================================================
                 If Users_Group = LName Then Users_Group = SName.Text
                 ' Reset the baseline so the next save compares against what was just written.
