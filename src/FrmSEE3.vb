@@ -230,7 +230,8 @@ Public Class FrmSEE3
         ' ends at 607, above the Exit button at 616.
         Dim tCoeff As Integer = 100
         CPrint.Text = Users_ACC_T_Amount2
-        ' Permission 92 gates every button that takes payment or opens the drawer.
+        ' Permission 92, "Enable Pay Without Printing", gates the buttons that close the sale
+        ' without printing; Print and Enter close it with the bill printed.
         CmdCash.Enabled = Users_EmpChk(92)
         CmdCard.Enabled = Users_EmpChk(92)
 
