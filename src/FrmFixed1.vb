@@ -17,6 +17,9 @@ Public Class FrmFixed1
                 If List1.GetItemChecked(i) = False Then
                     ' A width of 0 is how a hidden column is stored.
                     List3.Items(i) = 0
+                ElseIf Val(List3.Items(i)) = 0 Then
+                    ' A hidden button ticked again gets back the seeded width of 80.
+                    List3.Items(i) = 80
                 End If
 
                 ' Index i maps to Serial_Number i + 1, so the Tools rows must be numbered 1 to N

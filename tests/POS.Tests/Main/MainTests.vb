@@ -266,23 +266,26 @@ Public Class MainTests
     End Function
 
     <Theory, InlineData(0), InlineData(1)>
-    Public Sub ToolbarChooserHidesAButton(ByVal lang As Integer)
+    Public Sub ToolbarChooserHidesAButtonAndShowsItAgain(ByVal lang As Integer)
         Company.SetLanguage(lang)
         ' The chooser lists the Tools rows in order: the seventh is the Summary button.
-        Dim Hide As Action(Of CheckedListBox, Button) = Sub(List, Ok)
-                                                           Assert.Equal(9, List.Items.Count)
-                                                           List.SetItemChecked(6, False)
-                                                           Ok.PerformClick()
-                                                       End Sub
+        Dim Tick As Action(Of CheckedListBox, Button, Boolean) = Sub(List, Ok, Shown)
+                                                                     Assert.Equal(9, List.Items.Count)
+                                                                     List.SetItemChecked(6, Shown)
+                                                                     Ok.PerformClick()
+                                                                 End Sub
+        Dim Choose As Action(Of Boolean) = Sub(Shown)
+                                               If lang = 0 Then
+                                                   Ui.OnForm(Of FrmFixed1)(Sub(F) Tick(F.List1, F.CmdOk, Shown))
+                                               Else
+                                                   Ui.OnForm(Of FrmFixed2)(Sub(F) Tick(F.List1, F.CmdOk, Shown))
+                                               End If
+                                               Ui.OnMessage(DialogResult.Yes)
+                                               Ui.Run(Sub() DoubleClick(M.ToolStrip1))
+                                           End Sub
         Try
             Assert.True(M.ToolS32.Available)
-            If lang = 0 Then
-                Ui.OnForm(Of FrmFixed1)(Sub(F) Hide(F.List1, F.CmdOk))
-            Else
-                Ui.OnForm(Of FrmFixed2)(Sub(F) Hide(F.List1, F.CmdOk))
-            End If
-            Ui.OnMessage(DialogResult.Yes)
-            Ui.Run(Sub() DoubleClick(M.ToolStrip1))
+            Choose(False)
             Assert.False(M.ToolS32.Available)
             Assert.True(M.ToolS31.Available)
             Assert.Equal(0, CInt(SettingsScalar("Select [" & If(lang = 0, "Tool_Width", "Def_Tool_Width") & "] From [Tools] Where [Tool_Name] = 'ToolS32'")))
@@ -290,6 +293,10 @@ Public Class MainTests
             M.xLangMenu.PerformClick()
             M.xLangMenu.PerformClick()
             Assert.False(M.ToolS32.Available)
+            ' Ticked again with no width typed, it is shown again at the seeded width.
+            Choose(True)
+            Assert.True(M.ToolS32.Available)
+            Assert.Equal(80, CInt(SettingsScalar("Select [" & If(lang = 0, "Tool_Width", "Def_Tool_Width") & "] From [Tools] Where [Tool_Name] = 'ToolS32'")))
         Finally
             SettingsExecute("Update [Tools] Set [Tool_Width] = 80, [Def_Tool_Width] = 80 Where [Tool_Name] = 'ToolS32'")
             M.xLangMenu.PerformClick()
