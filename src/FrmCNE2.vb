@@ -56,7 +56,7 @@ Public Class FrmCNE2
             Next
             Call Data_UpDate("Constants", SqlToSave & "[UserName] = '" & Replace(STitle, "'", "''") & "'", " Where [Number] = " & NumRec)
         End If
-        If OldPass.Text = PassW Then PassW = NewPass.Text
+        If Pass_Check(OldPass.Text, PassW) Then PassW = Pass_Hash(NewPass.Text)
         If DatabaseType = 0 Then
             SqlToSave = ""
             For i = 1 To 168
@@ -469,7 +469,7 @@ Public Class FrmCNE2
             MyDR.Close()
         End If
 
-        If OldPass.Text = PassW Then
+        If Pass_Check(OldPass.Text, PassW) Then
             Label2.Enabled = True : NewPass.Enabled = True
         Else
             Label2.Enabled = False : NewPass.Enabled = False
@@ -564,7 +564,7 @@ Public Class FrmCNE2
         Users_List.SelectedIndex = 0
     End Sub
     Private Sub OldPass_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OldPass.TextChanged
-        If OldPass.Text = PassW Then
+        If Pass_Check(OldPass.Text, PassW) Then
             Label2.Enabled = True : NewPass.Enabled = True
         Else
             Label2.Enabled = False : NewPass.Enabled = False

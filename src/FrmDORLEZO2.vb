@@ -64,8 +64,8 @@ Public Class FrmDORLEZO2
             Data_UpDate("Constants", Msg & "[UserName] = '" & STitle & "'", " Where [Number] = " & NumRec)
         End If
 
-        If OldPass.Text = PassW Then
-            PassW = NewPass.Text
+        If Pass_Check(OldPass.Text, PassW) Then
+            PassW = Pass_Hash(NewPass.Text)
         End If
 
         If DatabaseType = ServerType.DataSQL Then
@@ -491,7 +491,7 @@ Public Class FrmDORLEZO2
             MyDR.Close()
         End If
 
-        If OldPass.Text = PassW Then
+        If Pass_Check(OldPass.Text, PassW) Then
             Label2.Enabled = True
             NewPass.Enabled = True
         Else
@@ -610,7 +610,7 @@ Public Class FrmDORLEZO2
         Users_List.SelectedIndex = 0
     End Sub
     Private Sub OldPass_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OldPass.TextChanged
-        If OldPass.Text = PassW Then
+        If Pass_Check(OldPass.Text, PassW) Then
             Label2.Enabled = True
             NewPass.Enabled = True
         Else

@@ -31,7 +31,7 @@ Public Class FrmPassE
             End If
         Next
 
-        If Row Is Nothing OrElse Row("PassWord").ToString <> PassWord.Text Then
+        If Row Is Nothing OrElse Not Pass_Check(PassWord.Text, Row("PassWord").ToString) Then
             MsgBox(LMessage(7), MsgBoxStyle.Exclamation, STitle)
             PassWord.Focus()
             PassWord.SelectAll()

@@ -1378,6 +1378,35 @@ Module MdlConnection
     End Sub
 #End Region
 
+#Region "User passwords"
+    ''' <summary>
+    ''' The form in which a user's password is kept in Users.PassWord: "$", then a random
+    ''' 8-byte salt and the 20-byte PBKDF2 key of Pass (10000 rounds), both in Base64, 41
+    ''' characters in all. Given Salt, the key is made with that salt (see Pass_Check).
+    ''' </summary>
+    Public Function Pass_Hash(ByVal Pass As String, Optional ByVal Salt() As Byte = Nothing) As String
+        If Salt Is Nothing Then
+            Salt = New Byte(7) {}
+            Using R As RandomNumberGenerator = RandomNumberGenerator.Create()
+                R.GetBytes(Salt)
+            End Using
+        End If
+        Using K As New Rfc2898DeriveBytes(Pass, Salt, 10000)
+            Return "$" & Convert.ToBase64String(Salt) & Convert.ToBase64String(K.GetBytes(20))
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' True when the typed password Pass is the one kept in Stored. A Stored value not in the
+    ''' form Pass_Hash makes (a password saved before passwords were hashed, or the empty
+    ''' PassWord of a user row not saved yet) is compared as it is, so those users still sign in.
+    ''' </summary>
+    Public Function Pass_Check(ByVal Pass As String, ByVal Stored As String) As Boolean
+        If Not Regex.IsMatch(Stored, "^\$[A-Za-z0-9+/]{11}=[A-Za-z0-9+/]{27}=$") Then Return Pass = Stored
+        Return Pass_Hash(Pass, Convert.FromBase64String(Stored.Substring(1, 12))) = Stored
+    End Function
+#End Region
+
 #Region "Devices and licence"
     ''' <summary>
     ''' Opens the cash drawer wired to the receipt printer (Users_Text01): prints a page that

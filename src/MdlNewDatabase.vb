@@ -121,7 +121,7 @@ Module MdlNewDatabase
 
         ' The first user owns the database and holds every right.
         SFields = "UserName, PassWord, Net, Code"
-        SValues.Add(SUserName) : SValues.Add(SPassWord) : SValues.Add(False) : SValues.Add(True)
+        SValues.Add(SUserName) : SValues.Add(Pass_Hash(SPassWord)) : SValues.Add(False) : SValues.Add(True)
         For I = 1 To 169
             SFields = SFields & ", U" & I
             SValues.Add(True)

@@ -64,9 +64,13 @@ Public Class UsersTests
             Assert.Equal({"admin", "cashier", "clerk"}, C.Query("SELECT UserName FROM Users ORDER BY Number").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
             Assert.Equal(3L, C.Scalar("SELECT COUNT(*) FROM Constants"))
             Assert.Equal(3L, C.Scalar("SELECT COUNT(*) FROM Emp_Users"))
-            Dim Rights = C.Query("SELECT UserName, PassWord, Code + 0, U135 + 0, U136 + 0, U137 + 0, U138 + 0, U139 + 0, U143 + 0 FROM Users WHERE Number > 1 ORDER BY Number")
-            Assert.Equal("cashier|2|0|1|1|0|0|0|1", String.Join("|", Rights.Rows(0).ItemArray))
-            Assert.Equal("clerk|3|0|1|1|0|0|0|1", String.Join("|", Rights.Rows(1).ItemArray))
+            Dim Rights = C.Query("SELECT UserName, Code + 0, U135 + 0, U136 + 0, U137 + 0, U138 + 0, U139 + 0, U143 + 0 FROM Users WHERE Number > 1 ORDER BY Number")
+            Assert.Equal("cashier|0|1|1|0|0|0|1", String.Join("|", Rights.Rows(0).ItemArray))
+            Assert.Equal("clerk|0|1|1|0|0|0|1", String.Join("|", Rights.Rows(1).ItemArray))
+            ' The passwords are kept hashed, not as typed; cashier still signs in with "2" below.
+            Dim Kept = C.Query("SELECT PassWord FROM Users WHERE Number > 1 ORDER BY Number")
+            Assert.NotEqual("2", CStr(Kept.Rows(0)(0)))
+            Assert.NotEqual("3", CStr(Kept.Rows(1)(0)))
 
             SignInAs(C, lang, "cashier", "2")
             Assert.Equal("cashier", Users_UserName)
@@ -103,8 +107,8 @@ Public Class UsersTests
                           End Sub)
             Ui.Run(Sub() Company.Main.MenuC2.PerformClick())
 
-            Assert.Equal(Company.Password, AfterWrongOld)
-            Assert.Equal("7", C.Scalar("SELECT PassWord FROM Users WHERE Number = 1"))
+            Assert.True(Pass_Check(Company.Password, AfterWrongOld))
+            Assert.True(Pass_Check("7", C.Scalar("SELECT PassWord FROM Users WHERE Number = 1")))
             Assert.False(Company.Main.MenuC4.Enabled)
             Assert.True(Company.Main.MenuC3.Enabled)
             C.Open("7")
