@@ -12,7 +12,7 @@ Public Class FrmCollE
         Collecting = False
         Dim Record_Info, Rec_CodeB, Rec_Num As String, J, l As Integer
 
-        Record_Info = " Where [CodeInv] = " & CodeInv & " And [Number] <> " & DS.Tables("Stock_F").Rows(i)("Number").ToString & " And [Money] = '" & DS.Tables("Stock_F").Rows(i)("Money").ToString & "' And [SolM] = " & DS.Tables("Stock_F").Rows(i)("SolM").ToString & " And [Code] = '" & Replace(DS.Tables("Stock_F").Rows(i)("Code").ToString, "'", "''") & "' And [TPay] = '" & DS.Tables("Stock_F").Rows(i)("TPay").ToString & "' And [SalesMan] = '" & Replace(DS.Tables("Stock_F").Rows(i)("SalesMan").ToString, "'", "''") & "' And [PayE] ='" & DS.Tables("Stock_F").Rows(i)("PayE").ToString & "'"
+        Record_Info = " Where [CodeInv] = " & CodeInv & " And [Number] <> " & DS.Tables("Stock_F").Rows(i)("Number").ToString & " And [Money] = '" & Replace(DS.Tables("Stock_F").Rows(i)("Money").ToString, "'", "''") & "' And [SolM] = " & DS.Tables("Stock_F").Rows(i)("SolM").ToString & " And [Code] = '" & Replace(DS.Tables("Stock_F").Rows(i)("Code").ToString, "'", "''") & "' And [TPay] = '" & DS.Tables("Stock_F").Rows(i)("TPay").ToString & "' And [SalesMan] = '" & Replace(DS.Tables("Stock_F").Rows(i)("SalesMan").ToString, "'", "''") & "' And [PayE] ='" & DS.Tables("Stock_F").Rows(i)("PayE").ToString & "'"
         If DatabaseType = SQLServer Then
             Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [Stock_F]" & Record_Info & " And [Date] = '" & Format(CType(DS.Tables("Stock_F").Rows(i)("Date").ToString, Date), R_Date) & "' And [SP] = '" & CBool(DS.Tables("Stock_F").Rows(i)("SP").ToString) & "' And [Send] = '" & CBool(DS.Tables("Stock_F").Rows(i)("Send").ToString) & "' Order By [Date], [NumB]", GSQLConnection)
             Adapt.Fill(DS1, "Stock_F")
@@ -26,6 +26,7 @@ Public Class FrmCollE
 
         For J = 0 To DS1.Tables("Stock_F").Rows.Count - 1
             Collecting = True
+            Err.Clear()
 
             If DatabaseType = SQLServer Then
                 Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [Stock_G] Where [Number] = " & DS1.Tables("Stock_F").Rows(J)("Number").ToString & " Order By [Num]", GSQLConnection)
@@ -39,7 +40,7 @@ Public Class FrmCollE
             End If
 
             For L = 0 To DS1.Tables("Stock_G").Rows.Count - 1
-                Rec_CodeB = " Where [Number] = " & DS.Tables("Stock_F").Rows(i)("Number").ToString & " And [Stock] = '" & DS1.Tables("Stock_G").Rows(L)("Stock").ToString & "' And [Code] = '" & DS1.Tables("Stock_G").Rows(L)("Code").ToString & "' And [Type] = '" & DS1.Tables("Stock_G").Rows(L)("Type").ToString & "' And [TypeE] = '" & DS1.Tables("Stock_G").Rows(L)("TypeE").ToString & "' And [UPrice] = " & DS1.Tables("Stock_G").Rows(L)("UPrice").ToString
+                Rec_CodeB = " Where [Number] = " & DS.Tables("Stock_F").Rows(i)("Number").ToString & " And [Stock] = '" & Replace(DS1.Tables("Stock_G").Rows(L)("Stock").ToString, "'", "''") & "' And [Code] = '" & Replace(DS1.Tables("Stock_G").Rows(L)("Code").ToString, "'", "''") & "' And [Type] = '" & Replace(DS1.Tables("Stock_G").Rows(L)("Type").ToString, "'", "''") & "' And [TypeE] = '" & Replace(DS1.Tables("Stock_G").Rows(L)("TypeE").ToString, "'", "''") & "' And [UPrice] = " & DS1.Tables("Stock_G").Rows(L)("UPrice").ToString
                 If DatabaseType = SQLServer Then
                     Rec_CodeB = Rec_CodeB & " And Gather = '" & CBool(DS1.Tables("Stock_G").Rows(L)("Gather").ToString) & "'"
                     Adapt = New SqlClient.SqlDataAdapter("SELECT * FROM [Stock_G]" & Rec_CodeB, GSQLConnection)
@@ -62,11 +63,12 @@ Public Class FrmCollE
                     Data_UpDate("Stock_G", "[Qty] = " & CardG_Qty & ", [Total] = " & CardG_Total & ", [TVAT] = " & CardG_Maden & ", [SolRet] = " & CardG_Daen, Rec_CodeB & " And [Num] = " & DS.Tables("Stock_G").Rows(0)("Num").ToString)
                 Else
                     Data_UpDate("Stock_G", "[Number] = " & DS.Tables("Stock_F").Rows(i)("Number").ToString & ", [Num] = " & NumP, " Where [Number] = " & DS1.Tables("Stock_G").Rows(L)("Number").ToString & " And [Num] = " & DS1.Tables("Stock_G").Rows(L)("Num").ToString)
-                    Data_UpDate("Stock_D", "[NumInv] = " & DS.Tables("Stock_F").Rows(i)("Number").ToString, " Where [Number] = " & DS1.Tables("Stock_G").Rows(L)("Number").ToString & " And CodeB = '" & DS1.Tables("Stock_G").Rows(L)("Code").ToString & "' And [Type] = '" & DS1.Tables("Stock_G").Rows(L)("Type").ToString & "'")
+                    Data_UpDate("Stock_D", "[NumInv] = " & DS.Tables("Stock_F").Rows(i)("Number").ToString, " Where [NumInv] = " & DS1.Tables("Stock_G").Rows(L)("Number").ToString & " And CodeB = '" & Replace(DS1.Tables("Stock_G").Rows(L)("Code").ToString, "'", "''") & "' And [Type] = '" & Replace(DS1.Tables("Stock_G").Rows(L)("Type").ToString, "'", "''") & "'")
                     NumP = NumP + 1
                 End If
                 DS.Tables("Stock_G").Clear()
             Next L
+            If Err.Number <> 0 Then Collecting = J > 0 : Exit For
             DS1.Tables("Stock_G").Clear()
 
             F_PayTime = F_PayTime + 1
