@@ -23,20 +23,21 @@ Public Class FrmCollA
 
     '---Text Literal For The Current Database
     Private Function SqlText(ByVal Value As String) As String
-        ' MySQL literals are escaped with backslashes through MySqlHelper. The other databases
-        ' only need single quotes doubled inside a quoted literal.
-        If DatabaseType = 2 Then Return MySqlHelper.EscapeString(Value)
+        ' Single quotes are doubled inside a quoted literal, the form Replace_MySql also reads as
+        ' one literal. MySQL takes a backslash as an escape too, so there it is doubled as well.
+        If DatabaseType = 2 Then Value = Value.Replace("\", "\\")
         Return Value.Replace("'", "''")
     End Function
 
     '---True - False Collecting
     Private Function Collecting(ByVal i As Integer) As Boolean
-        ' Any failing query or update is skipped and execution goes on with the next statement.
-        ' The result then reflects only the merges that ran.
+        ' A failing query or update is skipped and execution goes on with the next statement, but
+        ' an invoice whose lines did not all merge is neither counted nor deleted: the merge stops
+        ' there and the result reflects only the invoices merged before it.
         On Error Resume Next
 
-        ' This becomes True once any matching invoice is processed, telling the caller to write
-        ' totals and rescan.
+        ' This is True once any matching invoice has been merged and deleted, telling the caller
+        ' to write totals and rescan.
         Dim RetValue As Boolean = False
 
         '---Collect From [Stock_F],[Stock_G]
@@ -60,6 +61,7 @@ Public Class FrmCollA
         For m = 0 To DS1.Tables("Stock_F").Rows.Count - 1
             '---True 
             RetValue = True
+            Err.Clear()
 
             If DatabaseType = 0 Then
                 Adapt = New SqlDataAdapter("SELECT * FROM [Stock_G] Where [Number] = " & DS1.Tables("Stock_F").Rows(m).Item("Number").ToString & " Order By [Num]", GSQLConnection)
@@ -99,12 +101,13 @@ Public Class FrmCollA
                     '---Open Record
                     Data_UpDate("Stock_G", "[Number] = " & DS.Tables("Stock_F").Rows(i).Item("Number").ToString & ", [Num] = " & NumP, " Where [Number] = " & DS1.Tables("Stock_G").Rows(t).Item("Number").ToString & " And [Num] = " & DS1.Tables("Stock_G").Rows(t).Item("Num").ToString)
                     '---Update [Stock_D]
-                    Data_UpDate("Stock_D", "[NumInv] = " & DS.Tables("Stock_F").Rows(i).Item("Number").ToString, " Where [Number] = " & DS1.Tables("Stock_G").Rows(t).Item("Number").ToString & " And CodeB = '" & SqlText(DS1.Tables("Stock_G").Rows(t).Item("Code").ToString) & "' And [Type] = '" & SqlText(DS1.Tables("Stock_G").Rows(t).Item("Type").ToString) & "'")
+                    Data_UpDate("Stock_D", "[NumInv] = " & DS.Tables("Stock_F").Rows(i).Item("Number").ToString, " Where [NumInv] = " & DS1.Tables("Stock_G").Rows(t).Item("Number").ToString & " And CodeB = '" & SqlText(DS1.Tables("Stock_G").Rows(t).Item("Code").ToString) & "' And [Type] = '" & SqlText(DS1.Tables("Stock_G").Rows(t).Item("Type").ToString) & "'")
                     NumP += 1
                 End If
                 ' Clearing this keeps the lookup for the next line from seeing this line's match.
                 DS.Tables("Stock_G").Clear()
             Next
+            If Err.Number <> 0 Then RetValue = m > 0 : Exit For
             ' Fill appends, so the previous invoice's lines are cleared before the next matched
             ' invoice is loaded.
             DS1.Tables("Stock_G").Clear()
