@@ -160,6 +160,25 @@ Public Class PosTableTests
     End Sub
 
     <Theory, InlineData(0), InlineData(1)>
+    Public Sub CollectMergesTheLinesOfAProductCodeWithAnApostrophe(ByVal lang As Integer)
+        Using C = ReportsCompany(lang)
+            ' Fries, code P'3 as typed on its product card, on two more takeaway cash invoices: 1 (5), 2 (10).
+            C.Query("INSERT INTO Stock_A (Code, NameA, NameE, NoPec, NoPecE, Gather, SGroup, Type1, NumType, DefType, Sale01, Pur01, Money, RMoney, SP) VALUES ('P''3', 'Fries', 'Fries', 'مخزنية', 'Stock', 0, 'Food', 'Piece', 1, 0, 5, 1, 'Dollar', '$', 0)")
+            ReportSales.Sell(9, Today, "Cash", {"P'3", 1, 5})
+            ReportSales.Sell(9, Today, "Cash", {"P'3", 2, 5})
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) Rpt.G(F, "P10").PerformClick())
+            Rpt.OnForm(Of FrmCollA, FrmCollE)(lang, Sub(F) Rpt.G(F, "CmdOk").PerformClick())
+            Ui.OnMessage(DialogResult.Yes)
+            Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) Rpt.When_(Function() Not Application.OpenForms.OfType(Of FrmCollA).Any() And Not Application.OpenForms.OfType(Of FrmCollE).Any(), Sub() F.Close()))
+            With_SAMER22(Sub() Ui.Run(Sub() Company.Main.MenuS12.PerformClick()))
+            ' Both join the day's takeaway cash invoice (24): 39, the Fries one line of 3 (15) that keeps its price row.
+            Dim Survivor = " FROM Stock_F F JOIN Stock_G G ON F.Number = G.Number WHERE F.CodeInv = 9 And F.PayE = 'Cash' And F.Send = 1 And G.Code = 'P''3'"
+            Assert.Equal("39|3|15", String.Join("|", C.Query("SELECT F.SolNet, G.Qty, G.Total" & Survivor).Rows.Cast(Of DataRow).Select(Function(R) R(0) & "|" & R(1) & "|" & R(2))))
+            Assert.Equal(1L, CLng(C.Scalar("SELECT Count(*) FROM Stock_D D JOIN Stock_F F ON F.Number = D.NumInv WHERE F.CodeInv = 9 And F.PayE = 'Cash' And F.Send = 1 And D.CodeB = 'P''3'")))
+        End Using
+    End Sub
+
+    <Theory, InlineData(0), InlineData(1)>
     Public Sub RenumberGivesThePosInvoicesConsecutiveNumbers(ByVal lang As Integer)
         Using C = ReportsCompany(lang)
             Rpt.OnForm(Of FrmIAA1, FrmIAE1)(lang, Sub(F) Rpt.G(F, "P11").PerformClick())

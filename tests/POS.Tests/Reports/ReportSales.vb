@@ -22,7 +22,7 @@ Public Class ReportSales
     ''' <summary>
     ''' Saves a POS invoice of service type CodeInv (8 eat-in, 9 takeaway, 10 delivery) dated Day.
     ''' PayE "Cash", "Credit" (card) or "Debit" (on account) saves it paid; "" holds it as a draft.
-    ''' Lines are (code, qty, price). Returns the Stock_F Number.
+    ''' Lines are (code, qty, price); the code's quotes are doubled as SS_Save does. Returns the Stock_F Number.
     ''' </summary>
     Public Shared Function Sell(ByVal CodeInv As Integer, ByVal Day As Date, ByVal PayE As String, ParamArray Lines As Object()()) As Long
         Dim Send As Boolean = PayE <> ""
@@ -38,13 +38,13 @@ Public Class ReportSales
         For Each L In Lines
             Dim Code As String = L(0), Qty As Double = L(1), UPrice As Double = L(2)
             Dim LTotal As Double = Qty * UPrice
-            Dim Item = Company_Row("SELECT Number, NameA, SGroup FROM Stock_A WHERE Code = '" & Code & "'")
+            Dim Item = Company_Row("SELECT Number, NameA, SGroup FROM Stock_A WHERE Code = '" & Replace(Code, "'", "''") & "'")
             Dim CountStock As Double
             Add_Items_Balance("نقاط البيع", "Dollar", 1, 0, Send, Code, "", "", "", "Piece", Qty, UPrice, LTotal, CountStock, NumRec, Day)
             SolGG += CountStock
             Data_Insert("Stock_G", "[Number], [Num], [Stock], SGroup , [NumCode], [Code], [Name], [Serial], [BarCode], [Note], [Mensure], [Color], [Date1], [Date2], [Type], [TypeE], [Discount], [VAT], [Qty], [UPrice], [Total], [TVAT], [SolRet], [Gather]",
-                        NumRec & ", " & NumP & ", '', '" & Item("SGroup") & "', " & Item("Number") & ", '" & Code & "', '" & Item("NameA") & "', '', '', '', '', '', '" & Format(Day, S_Date) & "', '" & Format(Day, S_Date) & "', 'Piece', '', 0, 0, " & Qty & ", " & UPrice & ", " & LTotal & ", 0, " & CountStock & ", " & Change_To_String(False))
-            Data_Insert("Stock_D", "[NumInv], [CodeA], [CodeB], [Date], [UPrice], [Money], [SolM], [Type]", NumRec & ", '', '" & Code & "', '" & Format(Day, S_Date) & "', " & UPrice & ", 'Dollar', 1, 'Piece'")
+                        NumRec & ", " & NumP & ", '', '" & Item("SGroup") & "', " & Item("Number") & ", '" & Replace(Code, "'", "''") & "', '" & Item("NameA") & "', '', '', '', '', '', '" & Format(Day, S_Date) & "', '" & Format(Day, S_Date) & "', 'Piece', '', 0, 0, " & Qty & ", " & UPrice & ", " & LTotal & ", 0, " & CountStock & ", " & Change_To_String(False))
+            Data_Insert("Stock_D", "[NumInv], [CodeA], [CodeB], [Date], [UPrice], [Money], [SolM], [Type]", NumRec & ", '', '" & Replace(Code, "'", "''") & "', '" & Format(Day, S_Date) & "', " & UPrice & ", 'Dollar', 1, 'Piece'")
             NumP += 1
         Next
         Dim SolD As Double = 0, SolPay As Double = 0
