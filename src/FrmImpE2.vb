@@ -139,12 +139,16 @@ Public Class FrmImpE2
     End Sub
 
     Private Sub Add_To_Data(ByVal NumRec As Integer, ByVal S As String, ByVal Y As Integer)
-        On Error Resume Next
+        On Error GoTo 0
         If NumRec = 0 Then Exit Sub
         If tDS.Tables.Contains(S) Then
             Dim tRow As DataRow = tDS.Tables(S).Rows(Y)
             For Each tCol As DataColumn In tDS.Tables(S).Columns
                 If tCol.DataType Is GetType(String) AndAlso Not tCol.ReadOnly AndAlso Not IsDBNull(tRow(tCol)) Then tRow(tCol) = tRow(tCol).ToString.Replace("'", "''")
+                ' An empty flag, number or date is read as the empty record holds it: False, 0, today.
+                If IsDBNull(tRow(tCol)) AndAlso tCol.DataType Is GetType(Boolean) Then tRow(tCol) = False
+                If IsDBNull(tRow(tCol)) AndAlso tCol.DataType Is GetType(Date) Then tRow(tCol) = Today
+                If IsDBNull(tRow(tCol)) AndAlso Type.GetTypeCode(tCol.DataType) >= TypeCode.SByte AndAlso Type.GetTypeCode(tCol.DataType) <= TypeCode.Decimal Then tRow(tCol) = 0
             Next
         End If
 

@@ -323,6 +323,30 @@ Public Class FilesTests
         IO.File.Delete(Path)
     End Sub
 
+    ''' <summary>
+    ''' An invoice of the source file with no payment date (FPay empty) comes in with its own
+    ''' values, not as an empty invoice.
+    ''' </summary>
+    <Theory, InlineData(0), InlineData(1)>
+    Public Sub ImportTakesAnInvoiceWithAnEmptyPaymentDate(ByVal lang As Integer)
+        Dim Path = TempFile(".DB")
+        Using A As New Company(lang)
+            Seed(A)
+            FileDialogs.Answer(Path)
+            Ui.OnMessage()
+            Ui.Run(Sub() Company.Main.MenuF8.PerformClick())
+            FileScalar(Path, "UPDATE [Stock_F] SET [FPay] = NULL WHERE [Total] = 7.5")
+            Using B As New Company(lang)
+                FileDialogs.Answer(Path, 3)
+                Import(Sub(F) Ctl(Of Button)(F, "CmdEdit").PerformClick())
+                Assert.Equal(0, FileDialogs.Left())
+                Assert.Equal(1L, CLng(B.Scalar("SELECT COUNT(*) FROM Stock_F WHERE Total = 7.5 AND Code = '1101' AND Name = 'Cash box'")))
+                Assert.Equal(15.0, CDbl(B.Scalar("SELECT SUM(Total) FROM Stock_F")))
+            End Using
+        End Using
+        IO.File.Delete(Path)
+    End Sub
+
     <Theory, InlineData(0), InlineData(1)>
     Public Sub ImportReadsTheServerDatabaseAndMerges(ByVal lang As Integer)
         Using A As New Company(lang)
